@@ -1,0 +1,33 @@
+Imports App.Model
+Namespace App.Commands
+Public Class CommandBatch
+	Inherits CommandStack
+
+	Public Sub AddLabel(ByVal objectName As String, ByVal objectType As String, ByVal caption As String, ByVal parentName As String)
+		Me.Push(New ObjectCreateCommand(objectName, objectType, caption, parentName))
+	End Sub
+	''' <summary>
+	''' Each command receives this batch's SelectedNames.
+	''' </summary>
+	Public Sub AddNodeAt(ByVal name As String, ByVal x As Single, ByVal y As Single)
+		Me.Push(New PlaceTableCommand(name, x, y, MyBase.SelectedNames))
+	End Sub
+	Public Sub AddConnection(ByVal fromName As String, ByVal toName As String)
+		Me.Push(New ConnectTablesCommand(fromName, toName, MyBase.SelectedNames))
+	End Sub
+
+	''' <summary>
+	''' Returns Nothing when no names are selected. Otherwise the first selected name is looked up
+	''' with gb.
+	''' </summary>
+	Public Function GetFirstItem() As DiagramElement
+		Dim item As DiagramElement = Nothing
+
+		If 0 < MyBase.SelectedNames.Count Then
+			item = MainForm.Instance.CurrentView.gb(MyBase.SelectedNames(0))
+		End If
+
+		Return item
+	End Function
+End Class
+End Namespace

@@ -1,0 +1,13 @@
+Namespace App.Commands
+    Friend Module Program
+        <System.STAThreadAttribute()> _
+        Private Sub run()
+            Application.EnableVisualStyles()
+            Application.SetCompatibleTextRenderingDefault(False)
+            Dim mainWindow As New MainForm()
+            ' Passing the main window lets its Ready event close the splash.
+            SplashForm.Show(mainWindow)
+            Application.Run(mainWindow)
+        End Sub
+    End Module
+End Namespace

@@ -1,0 +1,123 @@
+Imports App.Model
+
+Namespace App.Commands
+    Partial Public Class ViewEditDialog
+        Inherits System.Windows.Forms.Form
+
+        Private Enum ViewEditMode As Integer
+            Create = 0
+            Edit = 1
+        End Enum
+
+        Private _DialogType As ViewEditMode
+        Private _EditView As Brilenex.Container.View
+
+        Public Sub New(view As Brilenex.Container.View)
+            InitializeComponent()
+            _DialogType = ViewEditMode.Edit
+            _EditView = view
+
+            txtViewName.Text = view.Title
+            txtWidth.Text = view.Width.ToString
+            txtHeight.Text = view.Height.ToString
+        End Sub
+
+        ''' <summary>
+        ''' Create mode: NextId gives the number in the default title. The size literals match
+        ''' View.DefaultWidth and View.DefaultHeight.
+        ''' </summary>
+        Public Sub New()
+            InitializeComponent()
+
+            '--追加時はデフォルト値をいれる
+            _DialogType = ViewEditMode.Create
+
+            Dim nextViewId As Integer = Brilenex.Container.ViewCollection.Current.NextId()
+
+            txtViewName.Text = "新規ビュー" + nextViewId.ToString
+            txtWidth.Text = (2560).ToString
+            txtHeight.Text = (2048).ToString
+        End Sub
+
+        Private Sub ViewEdit_Load(sender As System.Object, e As System.EventArgs)
+            Me.TopMost = True
+        End Sub
+
+        ''' <summary>
+        ''' Only digits and Backspace can be typed. Pasted text is not filtered, so an empty,
+        ''' non-numeric or too large value makes Integer.Parse throw on OK.
+        ''' </summary>
+        Private Sub txtWidth_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs)
+            If e.KeyChar < "0"c OrElse "9"c < e.KeyChar Then
+                If e.KeyChar <> ControlChars.Back Then
+                    e.Handled = True
+                End If
+            End If
+        End Sub
+
+        Private Sub txtHeight_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs)
+            If e.KeyChar < "0"c OrElse "9"c < e.KeyChar Then
+                If e.KeyChar <> ControlChars.Back Then
+                    e.Handled = True
+                End If
+            End If
+        End Sub
+
+        Private Sub button1_Click(sender As System.Object, e As System.EventArgs)
+
+            ' UndoManager.Execute only records the command, so it is applied here first.
+            If _DialogType = ViewEditMode.Create Then
+                Dim addView As UndoableCommand = New CreateViewCommand(txtViewName.Text, Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text))
+                addView.Apply()
+
+                UndoManager.Execute(addView)
+            Else
+                Dim alertBool As Boolean = True
+                Dim oldWidth As Integer = _EditView.Width
+                Dim oldHeight As Integer = _EditView.Height
+
+                ' The new size is set first so Bounds can test it; it is put back if any expanded
+                ' non-link item falls outside.
+                _EditView.Width = Integer.Parse(txtWidth.Text)
+                _EditView.Height = Integer.Parse(txtHeight.Text)
+
+                For Each node As ConnectorNodeBase In _EditView.Ports
+                    If CType(node, DiagramElement).IsExpanded AndAlso Not node.IsLink Then
+                        alertBool = _EditView.Bounds.Contains(node.Location)
+                        If Not alertBool Then
+                            Exit For
+                        End If
+                    End If
+                Next node
+
+                If Not alertBool Then
+                    _EditView.Width = oldWidth
+                    _EditView.Height = oldHeight
+
+                    MessageBox.Show("いくつかのノードがビューからはみ出ます。", "ビューの編集", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Return
+                End If
+
+                Dim oldName As String = _EditView.Title
+                ' Title and size are set on _EditView here, since Execute does not apply the
+                ' command. Undo and redo later act on MainForm.Instance.CurrentView, not on
+                ' _EditView.
+                _EditView.Title = txtViewName.Text
+
+                Dim modOn As ViewEditCommand = New ViewEditCommand(Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text), oldWidth, oldHeight, txtViewName.Text, oldName)
+
+                UndoManager.Execute(modOn)
+                MainForm.Instance.RefreshViewCombo()
+            End If
+
+            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.Close()
+        End Sub
+
+        Private Sub button2_Click(sender As System.Object, e As System.EventArgs)
+            Me.DialogResult = Windows.Forms.DialogResult.Cancel
+            Me.Close()
+        End Sub
+
+    End Class
+End Namespace

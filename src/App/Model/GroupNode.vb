@@ -1,0 +1,1158 @@
+Namespace App.Model
+''' <summary>
+''' Free-floating caption box tied to one node. Its position is kept here, apart from the node's, so
+''' the label can be moved without moving the node.
+''' </summary>
+<System.Runtime.InteropServices.ComVisible(True)> _
+Public Class LabelShape
+    Inherits BoundedShape
+
+    ''' <summary>
+    ''' Starts 130 right of and 130 above the node's center, since y grows downward. The size is 0
+    ''' by 0 until the first Draw measures the text.
+    ''' </summary>
+    Public Sub New(ByVal node As ImageObject)
+        MyBase.New(0, 0)
+        AsNs = node
+        _XCogPerDef = node.CenterX + 130
+        _YCogPerDef = node.CenterY - 130
+        Selected = False
+        Enabled = True
+        Active = True
+        ' The line to the node is created once here and painted at the end of every Draw.
+        _Pp = New ConnectorLine(Me, AsNs)
+    End Sub
+
+    ''' <summary>
+    ''' Always the node's name; assignments are ignored.
+    ''' </summary>
+    Public Overrides Property Caption() As String
+        Get
+            Return CurrentNode.Name
+        End Get
+        Set(ByVal value As String)
+        End Set
+    End Property
+
+    Public Overrides Property CenterX() As Single
+        Get
+            Return _XCogPerDef
+        End Get
+        Set(ByVal value As Single)
+            _XCogPerDef = value
+        End Set
+    End Property
+
+    Public Overrides Property CenterY() As Single
+        Get
+            Return _YCogPerDef
+        End Get
+        Set(ByVal value As Single)
+            _YCogPerDef = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Unlike ContainerShape, these three flags are kept on the label itself and never touch the
+    ''' node.
+    ''' </summary>
+    Public Overrides Property Active() As Boolean
+        Get
+            Return _BbEnable
+        End Get
+        Set(ByVal value As Boolean)
+            _BbEnable = value
+        End Set
+    End Property
+
+    Public Overrides Property Selected() As Boolean
+        Get
+            Return _BbSeiz
+        End Get
+        Set(ByVal value As Boolean)
+            _BbSeiz = value
+        End Set
+    End Property
+
+    Public Overrides Property Enabled() As Boolean
+        Get
+            Return _BbVisible
+        End Get
+        Set(ByVal value As Boolean)
+            _BbVisible = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Hidden whenever the node is detached. Paint and HitTest in the base class then do nothing.
+    ''' </summary>
+    Public Overrides ReadOnly Property IsHidden() As Boolean
+        Get
+            Return AsNs.IsDetached
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Reads and writes go straight to the node's data, so the label holds no text of its own.
+    ''' </summary>
+    Public Property Text() As String
+        Get
+            Return AsNs.Data.LabelText
+        End Get
+        Set(ByVal value As String)
+            AsNs.Data.LabelText = value
+        End Set
+    End Property
+
+    Public ReadOnly Property CurrentNode() As ImageObject
+        Get
+            Return AsNs
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Width and Height are recomputed from the text on every call, so they only mean something
+    ''' after a first Draw. Example: text measuring 40 by 12 gives a 44 by 16 box with padding 2.
+    ''' </summary>
+    Public Overrides Sub Draw(ByVal pG As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+        If Enabled <> True Then Exit Sub
+        ' Also skipped while the owning node is not visible, even if the label itself is enabled.
+        If CurrentNode.Visible <> True Then Exit Sub
+        Dim iSi As SizeF = pG.MeasureString(Text, New Font("MS PGothic", FontSize))
+        Width = iSi.Width + iNmgs * 2
+        Height = iSi.Height + iNmgs * 2
+
+
+        ' Left and Top derive from the Width and Height just set, so these reads must stay after
+        ' the measuring.
+        Dim iX As Single = Left
+        Dim iY As Single = Top
+        ' Display coordinates differ from model ones only while selected, by the shared offset.
+        If TrCheck Then
+            iX = DisplayLeft
+            iY = DisplayTop
+        End If
+
+        ' rect
+
+        Dim iPen As New Pen(Color.Black)
+        If Selected Then
+            iPen = New Pen(Color.Red, 1)
+            iPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
+        Else
+            iPen = New Pen(Color.DarkGray, 1)
+            iPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
+        End If
+        pG.DrawRectangle(iPen, iX, iY, Width, Height)
+
+        ' string
+
+        pG.DrawString(Text, New Font("MS PGothic", FontSize), Brushes.DarkGray, iX + iNmgs, iY + iNmgs)
+
+        ' Drawn after the box and text, and skipped with them when the label or node is not shown.
+        _Pp.Paint(pG, TrCheck)
+
+    End Sub
+
+    ''' <summary>
+    ''' A disabled label is never hit. The base test also rejects it when the node is detached.
+    ''' </summary>
+    Public Overrides Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean
+        If Enabled <> True Then Return False
+        Return MyBase.HitTest(pt)
+    End Function
+
+    Private _XCogPerDef As Single
+    Private _YCogPerDef As Single
+    Private _BbSeiz As Boolean
+    Private _BbVisible As Boolean
+    Private _BbEnable As Boolean
+    Private AsNs As ImageObject
+    Private _Pp As ConnectorLine
+
+    ''' <summary>
+    ''' Gap in pixels between the text and the dashed border on every side, shared by all labels.
+    ''' </summary>
+    Private Shared iNmgs As Integer = 2
+
+End Class
+End Namespace
+
+
+Namespace App.Model
+''' <summary>
+''' Common base for every diagram element: caption, selection, enablement, painting and hit testing.
+''' </summary>
+<System.Runtime.InteropServices.ComVisible(True)> _
+Public MustInherit Class Shape
+    Implements DiagramElement, System.IComparable
+
+    Public MustOverride Property Caption() As String Implements DiagramElement.Caption
+    Public MustOverride Property Selected() As Boolean
+    Public MustOverride Property Enabled() As Boolean
+    Public MustOverride Sub Paint(ByVal p0 As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+    Public MustOverride Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Returns this shape when the point hits it, otherwise Nothing.
+    ''' </summary>
+    Public Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As DiagramElement Implements DiagramElement.ShapeAt
+        Dim rs As DiagramElement = Nothing
+        If HitTest(PtMia) Then rs = Me
+        Return rs
+    End Function
+
+    ''' <summary>
+    ''' Every shape compares equal to every other, so sorting shapes imposes no order.
+    ''' </summary>
+    Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
+        Return 0
+    End Function
+End Class
+End Namespace
+
+
+Namespace App.Model
+''' <summary>
+''' Rectangle positioned by its center. Left, Top, Right and Bottom are always derived from CenterX,
+''' CenterY, Width and Height.
+''' </summary>
+<System.Runtime.InteropServices.ComVisible(True)> _
+Public MustInherit Class BoundedShape
+    Inherits Shape
+    Implements ConnectorNodeBase, DiagramElement, System.IComparable
+
+    Public MustOverride Property CenterX() As Single Implements ConnectorNodeBase.CenterX
+    Public MustOverride Property CenterY() As Single Implements ConnectorNodeBase.CenterY
+    Public MustOverride ReadOnly Property IsHidden() As Boolean Implements ConnectorNodeBase.IsHidden
+    Public MustOverride Property Active() As Boolean Implements ConnectorNodeBase.Active
+
+    Public Sub New(ByVal iWidth As Integer, ByVal iHeight As Integer)
+        _Width = iWidth
+        _Height = iHeight
+        ' A 4-pixel translucent white pen with round joins, created once per shape and returned by
+        ' DefaultPen.
+        Dim iColor As Color = Color.FromArgb(200, Color.White)
+        _PnPnt = New Pen(New SolidBrush(iColor), 4)
+        _PnPnt.LineJoin = Drawing2D.LineJoin.Round
+    End Sub
+
+    ''' <summary>
+    ''' Color follows Selected and Active. A disabled shape keeps the hue with alpha 30. A new Pen
+    ''' is built on each read.
+    ''' </summary>
+    Protected ReadOnly Property OutlinePen() As Pen
+        Get
+            Dim iPen As Pen = Nothing
+            Dim iCor As Color = Color.Transparent
+            If Selected Then
+                If Active Then
+                    iCor = Color.Red
+                Else
+                    iCor = Color.RosyBrown
+                End If
+            Else
+                If Active Then
+                    iCor = Color.FromArgb(60, 60, 60)
+                Else
+                    iCor = Color.Gray
+                End If
+            End If
+            If Enabled <> True Then
+                iCor = Color.FromArgb(30, iCor.R, iCor.G, iCor.B)
+            End If
+            iPen = New Pen(iCor)
+            iPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid
+            Return iPen
+        End Get
+    End Property
+
+    Protected ReadOnly Property DefaultPen() As Pen
+        Get
+            Return _PnPnt
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Selected and unselected give the same fill; only Active changes it. Disabled drops alpha
+    ''' from 220 to 30.
+    ''' </summary>
+    Protected ReadOnly Property FillBrush() As Brush
+        Get
+            Dim iCor As Color = Color.Transparent
+            If Selected Then
+                If Active Then
+                    iCor = Color.FromArgb(220, Color.LightGray)
+                Else
+                    iCor = Color.FromArgb(220, Color.Gainsboro)
+                End If
+            Else
+                If Active Then
+                    iCor = Color.FromArgb(220, Color.LightGray)
+                Else
+                    iCor = Color.FromArgb(220, Color.Gainsboro)
+                End If
+            End If
+            If Enabled <> True Then
+                iCor = Color.FromArgb(30, iCor.R, iCor.G, iCor.B)
+            End If
+            Return New SolidBrush(iCor)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Disabled text keeps alpha 50, more than the outline's 30.
+    ''' </summary>
+    Protected ReadOnly Property TextBrush() As Brush
+        Get
+            Dim iCor As Color = Color.Transparent
+            If Selected Then
+                If Active Then
+                    iCor = Color.Red
+                Else
+                    iCor = Color.RosyBrown
+                End If
+            Else
+                If Active Then
+                    iCor = Color.Black
+                Else
+                    iCor = Color.Gray
+                End If
+            End If
+            If Enabled <> True Then
+                iCor = Color.FromArgb(50, iCor.R, iCor.G, iCor.B)
+            End If
+            Return New SolidBrush(iCor)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Shared by all shapes and subtracted only from selected shapes' display position. Example:
+    ''' Left 100 and OffsetX 20 give DisplayLeft 80 while selected, 100 otherwise.
+    ''' </summary>
+    Public Shared Property OffsetX() As Single
+        Get
+            Return _XCogOri
+        End Get
+        Set(ByVal value As Single)
+            _XCogOri = value
+        End Set
+    End Property
+
+    Public Shared Property OffsetY() As Single
+        Get
+            Return _YCogOri
+        End Get
+        Set(ByVal value As Single)
+            _YCogOri = value
+        End Set
+    End Property
+
+    Public Property Width() As Single Implements ConnectorNodeBase.Width
+        Get
+            Return _Width
+        End Get
+        Set(ByVal value As Single)
+            _Width = value
+        End Set
+    End Property
+
+    Public Property Height() As Single Implements ConnectorNodeBase.Height
+        Get
+            Return _Height
+        End Get
+        Set(ByVal value As Single)
+            _Height = value
+        End Set
+    End Property
+
+    Public ReadOnly Property FontSize() As Single
+        Get
+            Return _FntSze
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Example: CenterX 100 and Width 40 give Left 80 and Right 120.
+    ''' </summary>
+    Public ReadOnly Property Left() As Single Implements ConnectorNodeBase.Left
+        Get
+            Return CenterX - Width / 2
+        End Get
+    End Property
+
+    Public ReadOnly Property Top() As Single Implements ConnectorNodeBase.Top
+        Get
+            Return CenterY - Height / 2
+        End Get
+    End Property
+
+    Public ReadOnly Property Right() As Single
+        Get
+            Return Left + Width
+        End Get
+    End Property
+
+    Public ReadOnly Property Bottom() As Single
+        Get
+            Return Top + Height
+        End Get
+    End Property
+
+    Public ReadOnly Property DisplayLeft() As Single Implements ConnectorNodeBase.DisplayLeft
+        Get
+            If Selected Then
+                Return Left - OffsetX
+            Else
+                Return Left
+            End If
+        End Get
+    End Property
+
+    Public ReadOnly Property DisplayTop() As Single Implements ConnectorNodeBase.DisplayTop
+        Get
+            If Selected Then
+                Return Top - OffsetY
+            Else
+                Return Top
+            End If
+        End Get
+    End Property
+
+    Public ReadOnly Property DisplayCenterX() As Single
+        Get
+            Return DisplayLeft + Width / 2
+        End Get
+    End Property
+
+
+    Public ReadOnly Property DisplayCenterY() As Single
+        Get
+            Return DisplayTop + Height / 2
+        End Get
+    End Property
+
+    Public ReadOnly Property DisplayRight() As Single
+        Get
+            Return DisplayLeft + Width
+        End Get
+    End Property
+
+
+    Public ReadOnly Property DisplayBottom() As Single
+        Get
+            Return DisplayTop + Height
+        End Get
+    End Property
+
+    Public MustOverride Sub Draw(ByVal p0 As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+
+    ''' <summary>
+    ''' Display bounds grown 5 pixels on each side, so a 40 by 20 shape yields a 50 by 30 region.
+    ''' </summary>
+    Public Overridable ReadOnly Property HitRegion() As Region
+        Get
+            Dim gp As Region
+            Dim Dlt As Integer = 5
+            gp = New Region(New RectangleF(DisplayLeft - Dlt, DisplayTop - Dlt, Width + Dlt * 2, Height + Dlt * 2))
+            Return gp
+        End Get
+    End Property
+
+    Public ReadOnly Property Bounds() As RectangleF
+        Get
+            Return New RectangleF(Left, Top, Width, Height)
+        End Get
+    End Property
+
+    Public ReadOnly Property DisplayBounds() As RectangleF
+        Get
+            Return New RectangleF(DisplayLeft, DisplayTop, Width, Height)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' X of the point at height sni on a diagonal through the center. Positive is the top-left to
+    ''' bottom-right diagonal, Negative the other. Example: Width 40, Height 20, center (100, 50),
+    ''' sni 60 gives 120 for Positive and 80 for Negative. Height 0 gives infinity or NaN, not an
+    ''' exception.
+    ''' </summary>
+    Public Function ProjectX(ByVal gS As Direction, ByVal sni As Single) As Single Implements ConnectorNodeBase.ProjectX
+        Dim hei As Single = Me.Height
+        Dim wid As Single = Me.Width
+        Dim edg As Single = wid / hei
+        Dim i As Integer = 1
+        If gS = Direction.Negative Then
+            i = -1
+        End If
+        Return i * edg * sni + Me.CenterX - i * edg * Me.CenterY
+    End Function
+
+    ''' <summary>
+    ''' Y of the point at x = sni on the same diagonals. Example: Width 40, Height 20, center (100,
+    ''' 50), sni 120 gives 60 for Positive and 40 for Negative.
+    ''' </summary>
+    Public Function ProjectY(ByVal gS As Direction, ByVal sni As Single) As Single Implements ConnectorNodeBase.ProjectY
+        Dim wid As Single = Me.Width
+        Dim hei As Single = Me.Height
+        Dim edg As Single = hei / wid
+        Dim i As Integer = 1
+        If gS = Direction.Negative Then
+            i = -1
+        End If
+        Return i * edg * sni + Me.CenterY - i * edg * Me.CenterX
+    End Function
+
+    ''' <summary>
+    ''' Containment in model coordinates with edges included, unlike HitRegion and Overlaps, which
+    ''' use display coordinates. It shadows Shape.ShapeAt, so calls through a Shape reference get
+    ''' the element-returning version.
+    ''' </summary>
+    Public Overridable Shadows Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As Boolean Implements ConnectorNodeBase.ShapeAt
+        Dim bEx As Boolean = False
+        If Left <= PtMia.X AndAlso _
+            PtMia.X <= Left + Width AndAlso _
+            Top <= PtMia.Y AndAlso _
+            PtMia.Y <= Top + Height Then
+            bEx = True
+        End If
+        Return bEx
+    End Function
+
+    Public Overrides Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean
+        If IsHidden Then Return False
+        Return ShapeAt(pt)
+    End Function
+
+    Public Overrides Sub Paint(ByVal pG As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+        If IsHidden Then Return
+        Draw(pG, TrCheck)
+    End Sub
+
+    ''' <summary>
+    ''' Uses display coordinates. A shape never overlaps itself, and rectangles that only share an
+    ''' edge do not count.
+    ''' </summary>
+    Public Function Overlaps(ByVal dr As ConnectorNodeBase) As Boolean Implements ConnectorNodeBase.Overlaps
+        Dim bEx As Boolean = False
+        If Me Is dr Then
+            bEx = False
+        Else
+            Dim r0 As RectangleF = New RectangleF(DisplayLeft, DisplayTop, Width, Height)
+            Dim r1 As RectangleF = New RectangleF(dr.DisplayLeft, dr.DisplayTop, dr.Width, dr.Height)
+            bEx = r0.IntersectsWith(r1)
+        End If
+        Return bEx
+    End Function
+
+    ''' <summary>
+    ''' Keeps the RGB and replaces alpha: 220 when active, 150 when not, 30 when disabled.
+    ''' </summary>
+    Protected Function AdjustColor(ByVal iColor As Color) As Color
+        Dim rsl As Color
+        If Active Then
+            rsl = Color.FromArgb(220, iColor.R, iColor.G, iColor.B)
+        Else
+            rsl = Color.FromArgb(150, iColor.R, iColor.G, iColor.B)
+        End If
+        If Enabled <> True Then
+            rsl = Color.FromArgb(30, rsl.R, rsl.G, rsl.B)
+        End If
+        Return rsl
+    End Function
+
+#Region "field"
+    Private Shared _XCogOri As Single
+    Private Shared _YCogOri As Single
+    Private _Width As Single
+    Private _Height As Single
+    Private _FntSze As Single = 9    ' ここの変化でキャラエリアサイズが変わる
+    Private _PnPnt As Pen
+    Private _PntSrg As New System.Collections.ArrayList
+#End Region
+
+End Class
+End Namespace
+
+
+Namespace App.Model
+''' <summary>
+''' Group frame whose position and state all live on OwnerNode. OwnerNode must be set before any of
+''' these properties is read, since the constructors leave it Nothing.
+''' </summary>
+<System.Runtime.InteropServices.ComVisible(True)> _
+Public Class ContainerShape
+    Inherits BoundedShape
+
+
+    ''' <summary>
+    ''' The default frame is 192 by 160 with a 5-pixel grab band around the border.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New(192, 160)
+        GduPrs = 5
+    End Sub
+
+    Public Sub New(ByVal iWidth As Integer, ByVal iHeight As Integer)
+        MyBase.New(iWidth, iHeight)
+        GduPrs = 5
+    End Sub
+
+    Public Property OwnerNode() As ImageObject
+        Get
+            Return AsNs
+        End Get
+        Set(ByVal value As ImageObject)
+            AsNs = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Always the owner's name; assignments are ignored.
+    ''' </summary>
+    Public Overrides Property Caption() As String
+        Get
+            Return OwnerNode.Name
+        End Get
+        Set(ByVal value As String)
+        End Set
+    End Property
+
+    Public Overrides Property CenterX() As Single
+        Get
+            Return OwnerNode.CenterX
+        End Get
+        Set(ByVal value As Single)
+            OwnerNode.CenterX = value
+        End Set
+    End Property
+
+    Public Overrides Property CenterY() As Single
+        Get
+            Return OwnerNode.CenterY
+        End Get
+        Set(ByVal value As Single)
+            OwnerNode.CenterY = value
+        End Set
+    End Property
+
+    Public Overrides Property Active() As Boolean
+        Get
+            Return OwnerNode.Highlighted
+        End Get
+        Set(ByVal value As Boolean)
+            OwnerNode.Highlighted = value
+        End Set
+    End Property
+
+    Public Overrides Property Enabled() As Boolean
+        Get
+            Return OwnerNode.Visible
+        End Get
+        Set(ByVal value As Boolean)
+            OwnerNode.Visible = value
+        End Set
+    End Property
+
+    Public Overrides Property Selected() As Boolean
+        Get
+            Return OwnerNode.Selected
+        End Get
+        Set(ByVal value As Boolean)
+            OwnerNode.Selected = value
+        End Set
+    End Property
+
+    Public Overrides ReadOnly Property IsHidden() As Boolean
+        Get
+            Return OwnerNode.IsDetached
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A new array on each call; changing it does not change the child list.
+    ''' </summary>
+    Public ReadOnly Property Children() As ImageObject()
+        Get
+            Return _ChlSrg.ToArray(GetType(ImageObject))
+        End Get
+    End Property
+
+    Public Overrides Sub Draw(ByVal pG As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+        Dim iX As Single = Left
+        Dim iY As Single = Top
+        If TrCheck Then
+            iX = DisplayLeft
+            iY = DisplayTop
+        End If
+        ' The header band is 16 + 2 * GrpPbt = 20 pixels tall, and the separator sits on its last
+        ' row, y + 19.
+        pG.FillRectangle(FillBrush, iX, iY, Width, 16 + GrpPbt * 2)
+        pG.DrawLine(OutlinePen, iX, iY + 16 + GrpPbt * 2 - 1, iX + Width, iY + 16 + GrpPbt * 2 - 1)
+
+        ' rectangle
+
+        pG.DrawRectangle(OutlinePen, iX, iY, Width, Height)
+
+
+        ' string
+
+        Dim iStr As String
+        iStr = OwnerNode.GetLabel(False)
+        Dim iGrp As New System.Drawing.Drawing2D.GraphicsPath
+        ' Style 0 is regular, size 12. The text starts FntSze pixels right of the icon position to
+        ' leave room for the icon drawn below.
+        iGrp.AddString(iStr, _
+                       New Drawing.FontFamily("MS PGothic"), _
+                       0, 12, _
+                       New PointF(iX + GrpPbt + FntSze, iY + GrpPbt), _
+                       StringFormat.GenericDefault)
+        pG.FillPath(TextBrush, iGrp)
+
+
+        OwnerNode.Data.DrawIcon(pG, iX + GrpPbt, iY + GrpPbt)
+
+    End Sub
+
+    ''' <summary>
+    ''' Hits only a 5-pixel band on each side of the border or the header tab, so clicks in the
+    ''' interior fall through to shapes inside. AndAlso binds tighter than OrElse. Example: for a
+    ''' 192 by 160 frame at (0, 0), point (100, 100) misses, (2, 100) hits the band, and (100, 10)
+    ''' hits the tab, which spans 0 to 209 by 0 to 17. Coordinates are truncated first.
+    ''' </summary>
+    Public Overrides Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As Boolean
+        Dim bEx As Boolean = False
+        Dim rX0 As RectangleF
+        Dim rX1 As RectangleF
+        Dim rA0 As RectangleF
+        rX0 = New RectangleF(Left - GduPrs, Top - GduPrs, Width + GduPrs * 2, Height + GduPrs * 2)
+        rX1 = New RectangleF(Left + GduPrs, Top + GduPrs, Width - GduPrs * 2, Height - GduPrs * 2)
+        rA0 = New RectangleF(Left, Top, Width + GrpLng, GrpLng)
+        If rX0.Contains(Fix(PtMia.X), Fix(PtMia.Y)) AndAlso _
+        rX1.Contains(Fix(PtMia.X), Fix(PtMia.Y)) = False OrElse _
+            rA0.Contains(Fix(PtMia.X), Fix(PtMia.Y)) Then
+            bEx = True
+        End If
+
+        Return bEx
+    End Function
+
+    ''' <summary>
+    ''' 子要素となるAssy(AsNs)を登録する。
+    ''' </summary>
+    ''' <param name="node">Assy(AsNs)</param>
+    Public Sub AddChild(ByVal node As ImageObject)
+        ' A node whose own group is this container is never added. Duplicates are not checked, and
+        ' RemoveChild removes only the first match.
+        If Me Is node.Members Then Exit Sub
+        _ChlSrg.Add(node)
+    End Sub
+    Public Sub RemoveChild(ByVal node As ImageObject)
+        _ChlSrg.Remove(node)
+    End Sub
+
+    ''' <summary>
+    ''' By default a direct child is not counted, and display coordinates are used.
+    ''' </summary>
+    Public Function IsInside(ByVal dr As ConnectorNodeBase) As Boolean
+        Return IsInside(dr, False, True)
+    End Function
+
+    ''' <summary>
+    ''' For an attached node whose group is this one, the result is qum alone, with no geometry.
+    ''' Otherwise dr's rectangle must lie wholly within this one, edges included. euA picks display
+    ''' coordinates over model ones.
+    ''' </summary>
+    Public Function IsInside(ByVal dr As ConnectorNodeBase, ByVal qum As Boolean, ByVal euA As Boolean) As Boolean
+        Dim bEx As Boolean = False
+        Dim gp As ContainerShape = Nothing
+        If TypeOf dr Is ImageObject Then
+            If CType(dr, ImageObject).IsAttached Then gp = CType(dr, ImageObject).Members
+        End If
+        If gp Is Me Then
+            If qum Then
+                ' 子最大の境界の場合は前も内部だと判定されてしまうため条件外す
+                bEx = True
+            Else
+                bEx = False
+            End If
+        Else
+            Dim gx1, gy1, gx2, gy2 As Single
+            If euA Then
+                gx1 = DisplayLeft
+                gy1 = DisplayTop
+                gx2 = dr.DisplayLeft
+                gy2 = dr.DisplayTop
+            Else
+                gx1 = Left
+                gy1 = Top
+                gx2 = dr.Left
+                gy2 = dr.Top
+            End If
+
+            Dim r0 As RectangleF = New RectangleF(gx1, gy1, Width, Height)
+            Dim r1 As RectangleF = New RectangleF(gx2, gy2, dr.Width, dr.Height)
+
+            bEx = r0.Contains(r1)
+        End If
+
+        Return bEx
+    End Function
+
+    ''' <summary>
+    ''' True for the owner node, any direct child, or anything under a child's group, searched
+    ''' depth-first. Every child must have a non-Nothing Members.
+    ''' </summary>
+    Public Function IsDescendant(ByVal yd As ImageObject) As Boolean
+        Dim bEx As Boolean = False
+        If OwnerNode Is yd Then
+            bEx = True
+        Else
+            For Each j0 As ImageObject In Children
+                If yd Is j0 Then
+                    bEx = True
+                    Exit For
+                End If
+                If j0.Members.IsDescendant(yd) Then
+                    bEx = True
+                    Exit For
+                End If
+            Next
+        End If
+
+        Return bEx
+    End Function
+
+    Public Overrides Function ToString() As String
+        Return OwnerNode.Name & ":" & OwnerNode.Text
+    End Function
+
+#Region "private_field"
+    Private GduPrs As Single
+    Private AsNs As ImageObject
+    Private _ChlSrg As New ArrayList
+    Private GrpPbt As Single = 2
+    Private GrpLng As Single = 17       ' Groupを示す場所の長さ
+    Private FntSze As Integer = 15
+#End Region
+
+End Class
+End Namespace
+
+
+Namespace App.Model
+''' <summary>
+''' Connection between two nodes held by reference. Equality ignores direction.
+''' </summary>
+<System.Runtime.InteropServices.ComVisible(True)> _
+Public MustInherit Class Link
+    Inherits Shape
+
+
+    Public Sub New(ByVal iN0 As ConnectorNodeBase, ByVal iN1 As ConnectorNodeBase, ByVal bm As Boolean, ByVal b0 As ConnectorEnd, ByVal b1 As ConnectorEnd)
+        Me.New(iN0, iN1, bm, b0, b1, True)
+    End Sub
+
+    ''' <summary>
+    ''' bm sets Visible and BbEnb sets Enabled. Both ends get this link as Owner, so b0 and b1 must
+    ''' not be Nothing. Arrow length is 10 and width 4, and the link starts unselected.
+    ''' </summary>
+    Public Sub New(ByVal iN0 As ConnectorNodeBase, ByVal iN1 As ConnectorNodeBase, ByVal bm As Boolean, ByVal b0 As ConnectorEnd, ByVal b1 As ConnectorEnd, ByVal BbEnb As Boolean)
+        _fromNode = iN0
+        _toNode = iN1
+        CnrWth = 10
+        _arrowWidth = 4
+        StartEnd = b0
+        EndEnd = b1
+        _BbLef = False
+        BbEnb0 = BbEnb
+        BbStgOrl = bm
+        _startEnd.Owner = Me
+        _endEnd.Owner = Me
+    End Sub
+
+    Public Overrides Sub Paint(ByVal pG As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+        ' 座標が一緒の場合は見た目的に描く必要なし
+        If _fromNode.Left = _toNode.Left AndAlso _
+            _fromNode.Top = _toNode.Top Then Exit Sub
+
+        ' Either hidden end hides the whole link; HitTest applies the same rule.
+        If FromNode.IsHidden Then Exit Sub
+        If ToNode.IsHidden Then Exit Sub
+
+        DrawLink(pG, TrCheck)
+    End Sub
+
+    Public MustOverride Sub DrawLink(ByVal p0 As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+
+    Public Overrides Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean
+        If FromNode.IsHidden Then Return False
+        If ToNode.IsHidden Then Return False
+
+        Return ShapeAt(pt)
+    End Function
+
+    Public MustOverride Shadows Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As Boolean
+
+    Public Function Connects(ByVal n0 As ConnectorNodeBase) As Boolean
+        Dim bEx As Boolean = False
+        If _fromNode Is n0 Then bEx = True
+        If _toNode Is n0 Then bEx = True
+        Return bEx
+    End Function
+
+    ''' <summary>
+    ''' Gives "from:to" from both captions. Both nodes must also be DiagramElement or the cast
+    ''' throws. Assignments are ignored.
+    ''' </summary>
+    Public Overrides Property Caption() As String
+        Get
+            Return JoinNames(CType(_fromNode, DiagramElement).Caption, CType(_toNode, DiagramElement).Caption)
+        End Get
+        Set(ByVal value As String)
+        End Set
+    End Property
+
+    Public Overrides Property Selected() As Boolean
+        Get
+            Return _BbLef
+        End Get
+        Set(ByVal Value As Boolean)
+            _BbLef = Value
+        End Set
+    End Property
+
+    Public Overrides Property Enabled() As Boolean
+        Get
+            Return BbEnb0
+        End Get
+        Set(ByVal Value As Boolean)
+            BbEnb0 = Value
+        End Set
+    End Property
+
+    Public Property Visible() As Boolean
+        Get
+            Return BbStgOrl
+        End Get
+        Set(ByVal Value As Boolean)
+            BbStgOrl = Value
+        End Set
+    End Property
+
+    Public Property StartEnd() As ConnectorEnd
+        Get
+            Return _startEnd
+        End Get
+        Set(ByVal Value As ConnectorEnd)
+            _startEnd = Value
+        End Set
+    End Property
+
+    Public Property EndEnd() As ConnectorEnd
+        Get
+            Return _endEnd
+        End Get
+        Set(ByVal Value As ConnectorEnd)
+            _endEnd = Value
+        End Set
+    End Property
+
+    Public ReadOnly Property ArrowLength() As Single
+        Get
+            Return CnrWth
+        End Get
+    End Property
+
+    Public ReadOnly Property ArrowWidth() As Single
+        Get
+            Return _arrowWidth
+        End Get
+    End Property
+
+    Public ReadOnly Property FromNode() As ConnectorNodeBase
+        Get
+            Return _fromNode
+        End Get
+    End Property
+
+    Public ReadOnly Property ToNode() As ConnectorNodeBase
+        Get
+            Return _toNode
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Same as the overload below, with the ratio discarded.
+    ''' </summary>
+    Protected Function ComputeEdgeOffset(ByVal naK As ConnectorNodeBase, ByVal nc As ConnectorNodeBase, ByVal sis As AnchorSide) As Single
+        Dim brk As Single = 0
+        Return ComputeEdgeOffset(naK, nc, sis, brk)
+    End Function
+
+    ' Nodeの境界から直線を伸ばして、ncからnisに向かったものとの境界との座標を求める
+    Protected Function ComputeEdgeOffset(ByVal naK As ConnectorNodeBase, ByVal nc As ConnectorNodeBase, ByVal sis As AnchorSide, ByRef brk As Single) As Single
+        'デフォルトは求めず
+        Dim rsl As Single
+        ' brk is where nc's center falls between naK's two diagonals, 0 on one and 1 on the other,
+        ' and is then mapped onto side sis. Example: naK 40 by 20 at (100, 50), nc at (110, 30),
+        ' Top: the diagonals cross y 30 at x 60 and 140, so brk = 50 / 80 = 0.625 and the result
+        ' is 80 + 40 * 0.625 = 105.
+        Dim ver As Single = 0
+        Dim hoz As Single = 0
+        Select Case sis
+            Case AnchorSide.Top '上辺
+                hoz = naK.ProjectX(Direction.Negative, nc.CenterY) - naK.ProjectX(Direction.Positive, nc.CenterY)
+                ver = nc.CenterX - naK.ProjectX(Direction.Positive, nc.CenterY)
+                ' hoz is 0 when the two diagonals meet at nc's coordinate, that is at naK's center
+                ' line. Then 0 is returned and brk keeps the caller's value.
+                If hoz = 0 Then
+                    '　例外処理
+                    Return 0
+                End If
+                brk = CType(ver, Single) / CType(hoz, Single)
+                rsl = naK.Left + naK.Width * brk
+            Case AnchorSide.Right '右辺
+                hoz = naK.ProjectY(Direction.Positive, nc.CenterX) - naK.ProjectY(Direction.Negative, nc.CenterX)
+                ver = nc.CenterY - naK.ProjectY(Direction.Negative, nc.CenterX)
+                If hoz = 0 Then
+                    '　例外処理
+                    Return 0
+                End If
+                brk = CType(ver, Single) / CType(hoz, Single)
+                rsl = naK.Top + naK.Height * brk
+            Case AnchorSide.Bottom '下辺
+                hoz = naK.ProjectX(Direction.Positive, nc.CenterY) - naK.ProjectX(Direction.Negative, nc.CenterY)
+                ver = nc.CenterX - naK.ProjectX(Direction.Negative, nc.CenterY)
+                If hoz = 0 Then
+                    '　例外処理
+                    Return 0
+                End If
+                brk = CType(ver, Single) / CType(hoz, Single)
+                rsl = naK.Left + naK.Width * brk
+            Case AnchorSide.Left '左辺
+                hoz = naK.ProjectY(Direction.Negative, nc.CenterX) - naK.ProjectY(Direction.Positive, nc.CenterX)
+                ver = nc.CenterY - naK.ProjectY(Direction.Positive, nc.CenterX)
+                If hoz = 0 Then
+                    '　例外処理
+                    Return 0
+                End If
+                brk = CType(ver, Single) / CType(hoz, Single)
+                rsl = naK.Top + naK.Height * brk
+        End Select
+
+        ' Any other side, including None, leaves rsl at 0.
+        Return rsl
+    End Function
+
+    ''' <summary>
+    ''' The same two nodes in either order are equal.
+    ''' </summary>
+    Public Overrides Function Equals(ByVal obj As Object) As Boolean
+        Dim msd As Link = TryCast(obj, Link)
+        If msd Is Nothing Then Return False
+
+        If FromNode Is msd.FromNode AndAlso _
+            ToNode Is msd.ToNode OrElse _
+            FromNode Is msd.ToNode AndAlso _
+            ToNode Is msd.FromNode Then
+            Return True
+        End If
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Symmetric in the two ends to match Equals, but it changes whenever either node moves. A link
+    ''' must not stay in a hash-keyed collection across a move.
+    ''' </summary>
+    Public Overrides Function GetHashCode() As Integer
+        Return CInt(Math.Truncate(FromNode.Left + FromNode.Top + ToNode.Left + ToNode.Top))
+    End Function
+
+    ''' <summary>
+    ''' lstとhsuを通る直線に対して、prjがどちら側にあるかを判定するメソッドです。
+    ''' </summary>
+    Public Shared Function IsBelowLine(ByVal prj As PointF, ByVal lst As PointF, ByVal hsu As PointF) As Boolean
+        ' Points exactly on the line give False. Example: for the line through (0, 0) and (10,
+        ' 10), prj (5, 2) lies above it since 2 < 5, so the result is True.
+        Dim rsl As Boolean = False
+
+        Dim bkx As Single = hsu.X - lst.X
+        Dim bky As Single = hsu.Y - lst.Y
+        If bkx = 0.0F Then
+            ' hsuのx座標からlstのx座標を引いたらゼロだった場合、lst hsuは縦軸に沿って重なっている
+            ' その場合、prjがlstよりも左にあればtrue
+            If prj.X < lst.X Then
+                rsl = True
+            Else
+                rsl = False
+            End If
+
+            Return rsl
+        End If
+
+        Dim slp As Double = bky / bkx
+        ' bkx bkyからなるベクトルに対して
+        ' prjがどちら側にあるかで判定する
+        ' lstを通る傾きslpの直線を考える
+        ' この座標系においてy軸は下向きがプラス（画面の特徴）だから
+        ' prjがこの直線より上にあればtrue
+        If prj.Y < slp * prj.X + lst.Y - slp * lst.X Then
+            rsl = True
+        End If
+
+        Return rsl
+    End Function
+
+    ''' <summary>
+    ''' 境界の上下左右どの位置にあるかを返す
+    ''' </summary>
+    Public Shared Function GetSide(ByVal naK As ConnectorNodeBase, ByVal nc As ConnectorNodeBase) As AnchorSide
+        ' Compares nc's center with naK's two diagonals at nc.CenterX. Above both is Top and below
+        ' both is Bottom; between them gives Right or Left. A center exactly on a diagonal goes to
+        ' the earlier branch. None remains only when every comparison fails, as with NaN from a
+        ' zero width.
+        Dim rsl As AnchorSide = AnchorSide.None
+        ' 基本的に失敗のデフォルト
+        If nc.CenterY <= naK.ProjectY(Direction.Positive, nc.CenterX) _
+            AndAlso nc.CenterY <= naK.ProjectY(Direction.Negative, nc.CenterX) Then
+            rsl = AnchorSide.Top
+        ElseIf nc.CenterY <= naK.ProjectY(Direction.Positive, nc.CenterX) _
+            AndAlso nc.CenterY >= naK.ProjectY(Direction.Negative, nc.CenterX) Then
+            rsl = AnchorSide.Right
+        ElseIf nc.CenterY >= naK.ProjectY(Direction.Positive, nc.CenterX) _
+            AndAlso nc.CenterY >= naK.ProjectY(Direction.Negative, nc.CenterX) Then
+            rsl = AnchorSide.Bottom
+        ElseIf nc.CenterY >= naK.ProjectY(Direction.Positive, nc.CenterX) _
+            AndAlso nc.CenterY <= naK.ProjectY(Direction.Negative, nc.CenterX) Then
+            rsl = AnchorSide.Left
+        End If
+        Return rsl
+    End Function
+
+    Public Shared Function JoinNames(ByVal na As String, ByVal nb As String) As String
+        Return na & ":" & nb
+    End Function
+
+#Region "private_field"
+    Private _BbLef As Boolean
+    Private BbEnb0 As Boolean
+    Private BbStgOrl As Boolean
+    Protected _fromNode As ConnectorNodeBase
+    Protected _toNode As ConnectorNodeBase
+    Protected _startOffset As Single
+    Protected _endOffset As Single
+    Protected _sourceGap As Single
+    Protected _targetGap As Single
+    Protected CnrWth As Single
+    Protected _arrowWidth As Single
+    Protected _startSide As AnchorSide
+    Protected _endSide As AnchorSide
+    Protected _startEnd As ConnectorEnd
+    Protected _endEnd As ConnectorEnd
+#End Region
+
+End Class
+End Namespace
