@@ -24,9 +24,15 @@ Public Class TabSwitcher
 				item._isActive = False
 			End If
 		Next
-		Me._tabControl.TabPages.Clear()
+		' The new pages go in and are shown before the old ones come out: Mono's TabControl throws
+		' when the page holding the focus is removed while no page is left.
+		Dim oldPages As New List(Of TabPage)(Me._tabControl.TabPages.Cast(Of TabPage)())
 		For Each page As TabPage In group._pages
 			Me._tabControl.TabPages.Add(page)
+		Next
+		Me._tabControl.SelectedTab = group._pages(0)
+		For Each page As TabPage In oldPages
+			If Array.IndexOf(group._pages, page) < 0 Then Me._tabControl.TabPages.Remove(page)
 		Next
 		Me._current = group
 	End Sub

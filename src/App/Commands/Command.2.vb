@@ -32,7 +32,7 @@ Namespace App.Commands
             Me.m_kind = ObjectRegistry.GetObjectCategory(fileName)
 
         End Sub
-        Public Sub Apply() Implements UndoableCommand.Apply
+        Public Sub Apply() Implements UndoableCommand.Execute
             Dim iitem As ImageObject = Nothing
 
             Select Case Me.m_kind
@@ -58,13 +58,13 @@ Namespace App.Commands
 
             End If
         End Sub
-        Public Sub Revert() Implements UndoableCommand.Revert
+        Public Sub Revert() Implements UndoableCommand.Undo
             Dim imgItem As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_addedimgName)
 
             MainForm.Instance.CurrentView.RemoveNode(imgItem)
             ' Detaches the node from its group as well, so the group does not keep a member that
             ' has left the view.
-            If Not imgItem.Group Is Nothing Then imgItem.Group.UnCommand(imgItem)
+            If Not imgItem.Group Is Nothing Then imgItem.Group.RemoveChild(imgItem)
 
             TreeHelper.RemoveNode(MainForm.Instance.CurrentView.RootNode, imgItem.Name)
             MainForm.Instance.CurrentView.MarkLinksDirty()
@@ -97,7 +97,7 @@ Namespace App.Commands
             Me.m_result = result
             Me.m_firsttime = True
         End Sub
-        Public Sub Apply() Implements UndoableCommand.Apply
+        Public Sub Apply() Implements UndoableCommand.Execute
             Dim f As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_fromStr)
             Dim t As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_toStr)
 
@@ -111,7 +111,7 @@ Namespace App.Commands
                 Me.m_firsttime = False
             End If
         End Sub
-        Public Sub Revert() Implements UndoableCommand.Revert
+        Public Sub Revert() Implements UndoableCommand.Undo
             ' Looks the link up by the stored names, so it still finds a link that a redo
             ' re-created.
             Dim item As Connector = MainForm.Instance.CurrentView.FindLink(Me.m_fromStr, Me.m_toStr)
@@ -134,12 +134,12 @@ Namespace App.Commands
             ' The lookup result is used without a check, so the name must already be registered.
             Me.m_data = item.Clone()
         End Sub
-        Public Sub Apply() Implements UndoableCommand.Apply
+        Public Sub Apply() Implements UndoableCommand.Execute
             ' The registry entry is removed only when no view still holds a node with this name;
             ' otherwise Apply changes nothing.
             If ViewCollection.Current.CountNodesNamed(Me.m_name) = 0 Then ObjectRegistry.Current.RemoveObject(Me.m_name)
         End Sub
-        Public Sub Revert() Implements UndoableCommand.Revert
+        Public Sub Revert() Implements UndoableCommand.Undo
             ' Adds a fresh clone each time, so repeated undo and redo never share one instance.
             ObjectRegistry.Current.AddObject(Me.m_data.Clone())
         End Sub
@@ -162,14 +162,14 @@ Namespace App.Commands
             Me.m_data = item.Data.Clone()
             Me.m_item = item.Clone(Me.m_data)
         End Sub
-        Public Sub Apply() Implements UndoableCommand.Apply
+        Public Sub Apply() Implements UndoableCommand.Execute
             Dim item As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_name)
             MainForm.Instance.CurrentView.RemoveNode(item)
-            If Not item.Group Is Nothing Then item.Group.UnCommand(item)
+            If Not item.Group Is Nothing Then item.Group.RemoveChild(item)
             TreeHelper.RemoveNode(MainForm.Instance.CurrentView.RootNode, item.Name)
             MainForm.Instance.CurrentView.MarkLinksDirty()
         End Sub
-        Public Sub Revert() Implements UndoableCommand.Revert
+        Public Sub Revert() Implements UndoableCommand.Undo
             ' The restored node is bound to the registry's current object with that caption, not
             ' to the snapshot m_data.
             Dim data As LabelNode = ObjectRegistry.Current.FindObject(DirectCast(Me.m_data, Shape).Caption)
@@ -190,7 +190,7 @@ Namespace App.Commands
             Me.m_fromStr = s
             Me.m_toStr = d
         End Sub
-        Public Sub Apply() Implements UndoableCommand.Apply
+        Public Sub Apply() Implements UndoableCommand.Execute
             Dim item As Connector = Nothing
             ' Direction matters: a connector running from m_toStr to m_fromStr is not matched.
             For Each c As Connector In MainForm.Instance.CurrentView.Links
@@ -204,7 +204,7 @@ Namespace App.Commands
             MainForm.Instance.CurrentView.Links.Remove(item)
             MainForm.Instance.CurrentView.MarkLinksDirty()
         End Sub
-        Public Sub Revert() Implements UndoableCommand.Revert
+        Public Sub Revert() Implements UndoableCommand.Undo
             Dim f As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_fromStr)
             Dim t As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_toStr)
             LinkTool.FindOrCreateLink(f, t, MainForm.Instance.CurrentView.Links)

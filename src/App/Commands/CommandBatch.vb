@@ -24,7 +24,7 @@ Public Class CommandBatch
 		Dim item As DiagramElement = Nothing
 
 		If 0 < MyBase.SelectedNames.Count Then
-			item = MainForm.Instance.CurrentView.gb(MyBase.SelectedNames(0))
+			item = MainForm.Instance.CurrentView.FindItemByName(MyBase.SelectedNames(0))
 		End If
 
 		Return item

@@ -47,9 +47,9 @@ Public Class DiagramLoader
 		Set(ByVal value As Boolean)
 			DiagramLoader._isSelecting = value
 			If DiagramLoader._isSelecting Then
-				MainForm.Instance.qg(False)
+				MainForm.Instance.SetZoomEnabled(False)
 			Else
-				MainForm.Instance.qg(True)
+				MainForm.Instance.SetZoomEnabled(True)
 			End If
 		End Set
 	End Property
@@ -139,7 +139,7 @@ Public Class DiagramLoader
 				missingCount += 1
 				DiagramLoader._missingFiles.Add(name)
 			Else
-				If Not MainForm.Instance.CurrentView.gf(node) Then
+				If Not MainForm.Instance.CurrentView.ContainsItem(node) Then
 					If firstMissing Then
 						isConsistent = False
 						firstMissing = False
@@ -158,7 +158,7 @@ Public Class DiagramLoader
 
 		For Each item As LinePair In DiagramLoader._pairs
 			'有線の整合性チェック
-			If MainForm.Instance.CurrentView.gk(item.First, item.Second) Is Nothing Then
+			If MainForm.Instance.CurrentView.FindLinkByTitle(item.First, item.Second) Is Nothing Then
 				isConsistent = False
 			End If
 		Next
@@ -234,8 +234,8 @@ Public Class DiagramLoader
 			fromNode = ObjectRegistry.Current.FindObjectByName(pair.First)
 			toNode = ObjectRegistry.Current.FindObjectByName(pair.Second)
 
-			fromImage = MainForm.Instance.CurrentView.ga(fromNode)
-			toImage = MainForm.Instance.CurrentView.ga(toNode)
+			fromImage = MainForm.Instance.CurrentView.FindNodeByItem(fromNode)
+			toImage = MainForm.Instance.CurrentView.FindNodeByItem(toNode)
 
 			linkBatch.AddConnection(fromImage.Name, toImage.Name)
 		Next

@@ -42,7 +42,7 @@ Partial Public Class ExpandConfirmDialog
         EditorEnabled = True
         ' Must be set before Close, or FormClosing cancels the close.
         _closeAllowed = True
-        For Each p0 As App.Model.ImageObject In MainForm.Instance.CurrentView.Objects.Values
+        For Each p0 As App.Model.ImageObject In MainForm.Instance.CurrentView.Nodes.Values
             p0.Selected = False
         Next
         ExpandTarget.Highlighted = True
@@ -72,13 +72,13 @@ Partial Public Class ExpandConfirmDialog
         Dim qki As Boolean = False
         ' 親の判定
         Dim it As App.Model.ContainerShape = g.Members
-        If MainForm.Instance.CurrentView.Area.Contains(it.Bounds) = False Then
+        If MainForm.Instance.CurrentView.Bounds.Contains(it.Bounds) = False Then
             qki = True
         End If
 
         ' 子や孫に重なっていたら問題なし
         ' 他の親ノードと重なっていたら問題あり
-        For Each g0 As App.Model.ImageObject In MainForm.Instance.CurrentView.Objects.Values
+        For Each g0 As App.Model.ImageObject In MainForm.Instance.CurrentView.Nodes.Values
             If g0 Is g Then Continue For
 
             If it.IsDescendant(g0) Then

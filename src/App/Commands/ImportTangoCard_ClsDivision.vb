@@ -25,9 +25,9 @@ Namespace App.Commands
         Protected Overrides Sub BuildTransform()
             Dim flg As App.Model.Connector = MainForm.Instance.CurrentView.FindLink(Me._objectName, Me._title)
             If Me._isOutput Then
-                flg.StartEnd.ber = Me._flagValue
+                flg.StartEnd.IsFilled = Me._flagValue
             Else
-                flg.EndEnd.ber = Me._flagValue
+                flg.EndEnd.IsFilled = Me._flagValue
 
             End If
 
@@ -38,9 +38,9 @@ Namespace App.Commands
         Protected Overrides Sub BuildPreviewTransform()
             Dim flg As App.Model.Connector = MainForm.Instance.CurrentView.FindLink(Me._objectName, Me._title)
             If Me._isOutput Then
-                flg.StartEnd.ber = Not Me._flagValue
+                flg.StartEnd.IsFilled = Not Me._flagValue
             Else
-                flg.EndEnd.ber = Not Me._flagValue
+                flg.EndEnd.IsFilled = Not Me._flagValue
 
             End If
             MainForm.Instance.CurrentView.MarkLinksDirty()
@@ -344,7 +344,7 @@ Namespace App.Commands
     End Class
 
     ''' <summary>
-    ''' The forward direction sets only jim.Frame.bbj. The reverse also puts the frame centre back
+    ''' The forward direction sets only jim.Frame.Text. The reverse also puts the frame centre back
     ''' to the X and Y given at construction.
     ''' </summary>
     Public Class ObjectPositionCommand
@@ -370,7 +370,7 @@ Namespace App.Commands
 
             Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
 
-            jim.Frame.bbj = Me._newTitle
+            jim.Frame.Text = Me._newTitle
 
         End Sub
 
@@ -378,7 +378,7 @@ Namespace App.Commands
 
             Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
 
-            jim.Frame.bbj = Me._oldTitle
+            jim.Frame.Text = Me._oldTitle
             jim.Frame.CenterX = Me._oldX
             jim.Frame.CenterY = Me._oldY
 

@@ -29,7 +29,7 @@ Public Class LinkTool
 			Dim batch As New CommandBatch
 			batch.AddConnection(LinkTool._source.Name, (CType(target, ImageObject)).Name)
 			batch.Apply()
-			MainForm.Instance.pd(batch.GetFirstItem(), False)
+			MainForm.Instance.SelectItem(batch.GetFirstItem(), False)
 			UndoManager.Execute(batch)
 		End If
 
@@ -69,13 +69,13 @@ Public Class LinkTool
 				End If
 			End If
 		End If
-		MainForm.Instance.CurrentView.fx()
+		MainForm.Instance.CurrentView.MarkLinksDirty()
 		Return created
 	End Function
 	''' <summary>
 	''' Compares by reference, and direction matters, unlike FindOrCreateLink.
 	''' </summary>
-	Public Shared Function HasLink(ByVal fromNode As Entity, ByVal toNode As Entity, ByVal links As ArrayList) As Boolean
+	Public Shared Function HasLink(ByVal fromNode As ConnectorNodeBase, ByVal toNode As ConnectorNodeBase, ByVal links As ArrayList) As Boolean
 		Dim found As Boolean = False
 		For Each item As Link In links
 			If item.FromNode IsNot fromNode Then Continue For

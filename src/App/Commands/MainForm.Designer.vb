@@ -652,6 +652,7 @@ Partial Class MainForm
     Private WithEvents tsmiCopyDisplayName1 As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents tsmiCopyDisplayName2 As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents toolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Private WithEvents toolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
     Private WithEvents miAddConnector As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents miExpand As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents miCollapse As System.Windows.Forms.ToolStripMenuItem

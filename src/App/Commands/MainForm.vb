@@ -66,6 +66,7 @@ Partial Public Class MainForm
     Private m_tabConnector As TabGroup
 
     Private m_updatingViewCombo As Boolean
+    Private m_zoomEnabled As Boolean = True
     ''' <summary>
     ''' This is captured on CellEnter. CellLeave compares it by reference and passes it as the old
     ''' value to undo commands.
@@ -209,8 +210,8 @@ Partial Public Class MainForm
             ElseIf TypeOf m_selectedItem Is Connector Then
 
                 Dim conn As Connector = TryCast(m_selectedItem, Connector)
-                Me.dgvConnector.Item(1, 0).Value = conn.StartEnd.HasArrow
-                Me.dgvConnector.Item(1, 1).Value = conn.EndEnd.HasArrow
+                Me.dgvConnector.Item(1, 0).Value = conn.StartEnd.IsFilled
+                Me.dgvConnector.Item(1, 1).Value = conn.EndEnd.IsFilled
 
                 If DirectCast(conn, Link).Visible Then
                     Me.dgvConnector.Item(1, 0).Style.BackColor = Color.White
@@ -386,7 +387,7 @@ Partial Public Class MainForm
         Dim createView As UndoableCommand = New CreateViewCommand("新規ビュー1", 2560, 2048)
         ' The first view is created through a command, and the stacks are then cleared. That view
         ' is not undoable and HasChanges starts False.
-        createView.Apply()
+        createView.Execute()
         UndoManager.Clear()
 
         m_currentTool = m_resizeTool
@@ -394,7 +395,7 @@ Partial Public Class MainForm
         Me.pb.AllowDrop = True
 
         '終始、このアイコンを保持し続ける。
-        Dim nodeIcon As Image = Image.FromFile(Application.StartupPath + "\Resources\Brilenex-Icon_16.png")
+        Dim nodeIcon As Image = ControllerIcons.AppIcon16
 
         Me.tvNodes.ImageList = ObjectRegistry.BuildImageList(IconSize.Small)
         Me.tvNodes.ImageList.Images.Add(nodeIcon)
@@ -416,6 +417,8 @@ Partial Public Class MainForm
         Me.AddOwnedForm(SymbolListForm.Instance)
 
         'データグリッドビューをセッティング
+        ' The rows are built by code, so grid events stay off (Mono begins an edit as rows are added).
+        m_gridEventsEnabled = False
         Me.dgvBasic.RowHeadersVisible = False
         Me.dgvBasic.AllowUserToAddRows = False
         Me.dgvBasic.EditMode = DataGridViewEditMode.EditOnEnter
@@ -552,6 +555,8 @@ Partial Public Class MainForm
         Me.dgvConnector.Rows(1).Cells(1) = c5
         Me.dgvConnector.Rows(1).Resizable = DataGridViewTriState.[False]
 
+        m_gridEventsEnabled = True
+
         ' This is cleared only after all grid rows exist. RefreshViewCombo and the SelectedItem
         ' setter do nothing before it.
         m_initializing = False
@@ -646,7 +651,7 @@ Partial Public Class MainForm
             Else
                 ' An element that is already selected is selected again with append set, so an
                 ' existing multi-selection survives a drag started on it.
-                If hit.IsSelected Then
+                If hit.Selected Then
                     SelectItem(hit, True)
                 Else
                     SelectItem(hit, False)
@@ -863,12 +868,12 @@ Partial Public Class MainForm
             Select Case conn.HitSegment
                 Case ConnectorArrowKind.StartPoint
                     If DirectCast(conn, Link).Visible Then
-                        changeArrowOfConnector(conn, True, Not conn.StartEnd.HasArrow)
+                        changeArrowOfConnector(conn, True, Not conn.StartEnd.IsFilled)
                     End If
 
                 Case ConnectorArrowKind.EndPoint
                     If DirectCast(conn, Link).Visible Then
-                        changeArrowOfConnector(conn, False, Not conn.EndEnd.HasArrow)
+                        changeArrowOfConnector(conn, False, Not conn.EndEnd.IsFilled)
                     End If
 
             End Select
@@ -881,10 +886,17 @@ Partial Public Class MainForm
 
     End Sub
 
+    ''' <summary>
+    ''' ホイールによるズームの可否を切り替える。
+    ''' </summary>
+    Public Sub SetZoomEnabled(ByVal isEnabled As Boolean)
+        m_zoomEnabled = isEnabled
+    End Sub
+
     Private Sub pb_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pb.MouseWheel
 
-        ' Zooming works only while idle, not in the middle of a drag.
-        If m_currentTool IsNot m_resizeTool Then
+        ' Zooming works only while idle and enabled, not in the middle of a drag.
+        If m_currentTool IsNot m_resizeTool OrElse Not m_zoomEnabled Then
             Exit Sub
         End If
 
@@ -1253,7 +1265,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        obj.IsSelected = True
+        obj.Selected = True
         SelectedItem = obj
         UpdateMultipleSelection()
 
@@ -1274,8 +1286,8 @@ Partial Public Class MainForm
         Dim found As Boolean = False
 
         For Each port As ConnectorNodeBase In CurrentView.Ports
-            If DirectCast(port, DiagramElement).IsSelectable AndAlso rect.Contains(port.Position) Then
-                DirectCast(port, DiagramElement).IsSelected = True
+            If DirectCast(port, DiagramElement).Enabled AndAlso rect.Contains(port.Bounds) Then
+                DirectCast(port, DiagramElement).Selected = True
                 found = True
             End If
         Next
@@ -1301,7 +1313,7 @@ Partial Public Class MainForm
         Dim count As Integer = 0
 
         For Each port As ConnectorNodeBase In CurrentView.Ports
-            If TypeOf port Is ImageObject AndAlso DirectCast(port, DiagramElement).IsSelected Then
+            If TypeOf port Is ImageObject AndAlso DirectCast(port, DiagramElement).Selected Then
                 count += 1
                 If 2 <= count Then
                     MultipleNodesSelected = True
@@ -1316,7 +1328,7 @@ Partial Public Class MainForm
 
     Public Sub SetItemsHighlight(ByVal highlight As Boolean)
         For Each port As ConnectorNodeBase In CurrentView.ConnectablePorts
-            port.IsHighlighted = highlight
+            port.Active = highlight
         Next
     End Sub
 
@@ -1430,7 +1442,7 @@ Partial Public Class MainForm
                     accepted = False
                 Else
                     For Each leaf As ImageObject In CurrentView.LeafNodes
-                        If leaf.Members.Intersects(node) AndAlso Not leaf.Members.Contains(node) Then
+                        If leaf.Members.Overlaps(node) AndAlso Not leaf.Members.IsInside(node) Then
                             CurrentView.RemoveNode(node)
                             TreeHelper.RemoveNode(CurrentView.RootNode, node.Name)
                             ObjectRegistry.Current.RemoveObject(node.Name)
@@ -1551,7 +1563,7 @@ Partial Public Class MainForm
 
             Case 1
                 um = New ObjectActivationCommand(n.Name, DirectCast(i, Boolean))
-                um.Apply()
+                um.Execute()
                 UndoManager.Execute(um)
 
                 Me.dgvBasic.Item(1, 2).Value = n.Label
@@ -1572,12 +1584,12 @@ Partial Public Class MainForm
 
             Case 4
                 um = New ObjectLockCommand(n.Name, DirectCast(i, Boolean))
-                um.Apply()
+                um.Execute()
                 UndoManager.Execute(um)
 
             Case 5
                 um = New ObjectBoolPropertyCommand(n.Name, DirectCast(i, Boolean))
-                um.Apply()
+                um.Execute()
                 UndoManager.Execute(um)
 
             Case 6
@@ -1635,7 +1647,7 @@ Partial Public Class MainForm
                     ' n.Text already holds the new value from CellValueChanged. The command
                     ' carries both the new and the old name so that undo can restore the old one.
                     command = New ObjectFullNameCommand(n.Name, DirectCast(iss, String), DirectCast(m_cellValueBefore, String))
-                    command.Apply()
+                    command.Execute()
                     UndoManager.Execute(command)
                 End If
 
@@ -1649,20 +1661,20 @@ Partial Public Class MainForm
                     Me.pb.Update()
                 Else
                     command = New ObjectDisplayName1Command(n.Name, DirectCast(iss, String), DirectCast(m_cellValueBefore, String))
-                    command.Apply()
+                    command.Execute()
                     UndoManager.Execute(command)
                 End If
 
             Case 3
                 command = New ObjectDisplayName2Command(n.Name, DirectCast(iss, String), DirectCast(m_cellValueBefore, String))
-                command.Apply()
+                command.Execute()
                 UndoManager.Execute(command)
 
             Case 6
                 ' The frame center was captured on CellEnter, before the comment text could change
                 ' the frame.
                 command = New ObjectPositionCommand(n.Name, DirectCast(iss, String), DirectCast(m_cellValueBefore, String), m_frameCenterX, m_frameCenterY)
-                command.Apply()
+                command.Execute()
                 UndoManager.Execute(command)
 
         End Select
@@ -1743,7 +1755,7 @@ Partial Public Class MainForm
                 ' The combo cell holds a DisplayMode value because ValueMember is "Value" on the
                 ' KeyValuePair list.
                 Dim changeMode As UndoableCommand = New ViewModeCommand(DirectCast(h, DisplayMode))
-                changeMode.Apply()
+                changeMode.Execute()
                 UndoManager.Execute(changeMode)
 
         End Select
@@ -2373,7 +2385,7 @@ Partial Public Class MainForm
 
         'ビューを作成
         Dim createView As UndoableCommand = New CreateViewCommand("新規ビュー1", 2560, 2048)
-        createView.Apply()
+        createView.Execute()
         UndoManager.Clear()
 
         ObjectRegistry.RefreshAllTypes()

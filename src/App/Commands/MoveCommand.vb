@@ -9,7 +9,7 @@ Namespace App.Commands
         Inherits CommandStack
 
         Public Sub AddMove(ByVal name As String, ByVal isLabel As Boolean, ByVal moveX As Single, ByVal moveY As Single)
-            MainForm.Instance.CurrentView.FindObject(name)
+            MainForm.Instance.CurrentView.FindNodeByName(name)
             _selectedNames.Add(name)
             Push(New ObjectMoveCommand(name, isLabel, moveX, moveY))
         End Sub
@@ -18,16 +18,16 @@ Namespace App.Commands
             ' The base replays or undoes every move first, so the refresh sees final positions.
             MyBase.BuildTransform()
             For Each name As String In _selectedNames
-                Dim item As ImageObject = MainForm.Instance.CurrentView.FindObject(name)
-                MainForm.Instance.CurrentView.RefreshObject(item)
+                Dim item As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(name)
+                MainForm.Instance.CurrentView.AddToTree(item)
             Next
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
             MyBase.BuildPreviewTransform()
             For Each name As String In _selectedNames
-                Dim item As ImageObject = MainForm.Instance.CurrentView.FindObject(name)
-                MainForm.Instance.CurrentView.RefreshObject(item)
+                Dim item As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(name)
+                MainForm.Instance.CurrentView.AddToTree(item)
             Next
         End Sub
     End Class

@@ -6,7 +6,7 @@ Namespace App.Commands
     ''' transform only on MouseUp.
     ''' </summary>
     Public Class PanTool
-        Inherits Tool
+        Implements Tool
 
         Private baseX, baseY As Single
         Private deltaX, deltaY As Single
@@ -39,10 +39,10 @@ Namespace App.Commands
         Public Sub ApplyTransform(ByVal n As ConnectorNodeBase)
             MainForm.Instance.CurrentView.Transform.Reset()
 
-            Dim centerX As Single = -1 * (n.CenterX - MainForm.Instance.CanvasWidth / MainForm.Instance.CurrentView.Scale / 2)
-            Dim centerY As Single = -1 * (n.CenterY - MainForm.Instance.CanvasHeight / MainForm.Instance.CurrentView.Scale / 2)
+            Dim centerX As Single = -1 * (n.CenterX - MainForm.Instance.CanvasWidth / MainForm.Instance.CurrentView.Zoom / 2)
+            Dim centerY As Single = -1 * (n.CenterY - MainForm.Instance.CanvasHeight / MainForm.Instance.CurrentView.Zoom / 2)
 
-            MainForm.Instance.CurrentView.Transform.Scale(MainForm.Instance.CurrentView.Scale, MainForm.Instance.CurrentView.Scale)
+            MainForm.Instance.CurrentView.Transform.Scale(MainForm.Instance.CurrentView.Zoom, MainForm.Instance.CurrentView.Zoom)
             MainForm.Instance.CurrentView.Transform.Translate(Fix(centerX), Fix(centerY))
 
             ' Both buffers get the same transform, so the back buffer and overlay stay aligned.
@@ -51,14 +51,14 @@ Namespace App.Commands
 
         End Sub
 
-        Public Sub MouseDown(ByVal x As Integer, ByVal y As Integer)
+        Public Sub MouseDown(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseDown
             baseX = x
             baseY = y
             deltaX = 0
             deltaY = 0
         End Sub
 
-        Public Sub MouseMove(ByVal x As Integer, ByVal y As Integer)
+        Public Sub MouseMove(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseMove
             Dim scrollX As Single = x - baseX
             Dim scrollY As Single = y - baseY
 
@@ -66,8 +66,8 @@ Namespace App.Commands
             Dim halfHeight As Single = MainForm.Instance.CanvasHalfHeight
             Dim offsetX As Single = MainForm.Instance.CurrentView.Transform.OffsetX
             Dim offsetY As Single = MainForm.Instance.CurrentView.Transform.OffsetY
-            Dim scaledWidth As Single = MainForm.Instance.ToPixels(MainForm.Instance.CurrentView.DiagramWidth)
-            Dim scaledHeight As Single = MainForm.Instance.ToPixels(MainForm.Instance.CurrentView.DiagramHeight)
+            Dim scaledWidth As Single = MainForm.Instance.ToPixels(MainForm.Instance.CurrentView.Width)
+            Dim scaledHeight As Single = MainForm.Instance.ToPixels(MainForm.Instance.CurrentView.Height)
 
             ' Keeps offset+scroll within halfWidth on one side and scaledWidth-halfWidth on the
             ' other. Example: halfWidth 400, offset 350, drag 100 gives scroll 50.
@@ -101,13 +101,13 @@ Namespace App.Commands
 
         End Sub
 
-        Public Sub MouseUp()
+        Public Sub MouseUp() Implements Tool.MouseUp
             If deltaX = 0 AndAlso deltaY = 0 Then
                 Return
             End If
             ' The delta is in pixels and is divided by Scale. Example: scale 2, drag 60 translates
             ' by 30.
-            MainForm.Instance.CurrentView.Transform.Translate(deltaX / MainForm.Instance.CurrentView.Scale, deltaY / MainForm.Instance.CurrentView.Scale)
+            MainForm.Instance.CurrentView.Transform.Translate(deltaX / MainForm.Instance.CurrentView.Zoom, deltaY / MainForm.Instance.CurrentView.Zoom)
             MainForm.Instance.BackBufferGraphicsProperty.Transform = MainForm.Instance.CurrentView.Transform
             MainForm.Instance.OverlayGraphicsProperty.Transform = MainForm.Instance.CurrentView.Transform
 
@@ -115,7 +115,7 @@ Namespace App.Commands
             deltaY = 0
         End Sub
 
-        Public Sub Draw(ByVal g As Graphics)
+        Public Sub Draw(ByVal g As Graphics) Implements Tool.Draw
             ResizeTool.Instance.DrawGrid(g)
             g.DrawImage(MainForm.Instance.BackBufferProperty, 0.0F, 0.0F, MainForm.Instance.ViewBounds, GraphicsUnit.Pixel)
         End Sub

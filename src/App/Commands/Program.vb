@@ -1,7 +1,7 @@
 Namespace App.Commands
     Friend Module Program
         <System.STAThreadAttribute()> _
-        Private Sub run()
+        Public Sub Main()
             Application.EnableVisualStyles()
             Application.SetCompatibleTextRenderingDefault(False)
             Dim mainWindow As New MainForm()

@@ -19,7 +19,7 @@ Public Class ResizeCommand
 	''' are read from the live object, so call Setup before Apply.
 	''' </summary>
 	Public Sub Setup(ByVal strKeyId As String, ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single)
-		Dim o As ImageObject = MainForm.Instance.CurrentView.ga(strKeyId)
+		Dim o As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(strKeyId)
 
 		If width < ResizeTool.MinWidth OrElse height < ResizeTool.MinHeight Then
 			Throw New Exception("Error ResizeCommand id:" & strKeyId.ToString() & " width:" & width.ToString() & " height:" & height.ToString() & " x:" & x.ToString() & " y:" & y.ToString())
@@ -44,7 +44,7 @@ Public Class ResizeCommand
 	''' CurrentView.ge.
 	''' </summary>
 	Protected Overrides Sub BuildTransform()
-		Dim o As ImageObject = MainForm.Instance.CurrentView.ga(Me._key)
+		Dim o As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._key)
 		o.CenterX = Me._newX
 		o.CenterY = Me._newY
 		o.Width = Me._newWidth
@@ -52,11 +52,11 @@ Public Class ResizeCommand
 
 		' 連動する
 		For Each f As ImageObject In o.Members.Children
-			MainForm.Instance.CurrentView.ge(f)
+			MainForm.Instance.CurrentView.AddToTree(f)
 		Next
 
-		For Each w As ImageObject In MainForm.Instance.CurrentView.aws.Values
-			If o.Members.IsInside(w) AndAlso (Not w.IsDetached) Then MainForm.Instance.CurrentView.ge(w)
+		For Each w As ImageObject In MainForm.Instance.CurrentView.Nodes.Values
+			If o.Members.IsInside(w) AndAlso (Not w.IsDetached) Then MainForm.Instance.CurrentView.AddToTree(w)
 		Next
 	End Sub
 
@@ -64,7 +64,7 @@ Public Class ResizeCommand
 	''' Same as BuildTransform, but with the values captured in Setup.
 	''' </summary>
 	Protected Overrides Sub BuildPreviewTransform()
-		Dim o As ImageObject = MainForm.Instance.CurrentView.ga(Me._key)
+		Dim o As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._key)
 		o.CenterX = Me._oldX
 		o.CenterY = Me._oldY
 		o.Width = Me._oldWidth
@@ -72,11 +72,11 @@ Public Class ResizeCommand
 
 		' 連動する
 		For Each f As ImageObject In o.Members.Children
-			MainForm.Instance.CurrentView.ge(f)
+			MainForm.Instance.CurrentView.AddToTree(f)
 		Next
 
-		For Each w As ImageObject In MainForm.Instance.CurrentView.aws.Values
-			If o.Members.IsInside(w) AndAlso (Not w.IsDetached) Then MainForm.Instance.CurrentView.ge(w)
+		For Each w As ImageObject In MainForm.Instance.CurrentView.Nodes.Values
+			If o.Members.IsInside(w) AndAlso (Not w.IsDetached) Then MainForm.Instance.CurrentView.AddToTree(w)
 		Next
 	End Sub
 End Class

@@ -6,7 +6,7 @@ Namespace App.Commands
     ''' BoundedShape.OffsetX/OffsetY. On MouseUp the move is recorded as an undoable MoveCommand.
     ''' </summary>
     Public Class SelectionTool
-        Inherits Tool
+        Implements Tool
 
         Private baseX, baseY As Integer
         Private deltaX, deltaY As Single
@@ -35,10 +35,10 @@ Namespace App.Commands
         End Sub
 
         'ドラッグ開始
-        Public Sub MouseDown(ByVal x As Integer, ByVal y As Integer)
+        Public Sub MouseDown(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseDown
             ' Records the grab point in canvas space and the selected element's offset from it.
             ' For example, center 120 grabbed at 100 gives deltaX 20.
-            Dim v As Point = MainForm.Instance.ScreenToCanvas(x, y)
+            Dim v As Point = MainForm.Instance.CoordinateChangeFromFormToSpace(x, y)
 
             baseX = v.X
             baseY = v.Y
@@ -55,14 +55,14 @@ Namespace App.Commands
         End Sub
 
         'ドラッグ中
-        Public Sub MouseMove(ByVal x As Integer, ByVal y As Integer)
-            Dim v As PointF = MainForm.Instance.ScreenToCanvas(x, y)
+        Public Sub MouseMove(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseMove
+            Dim v As PointF = MainForm.Instance.CoordinateChangeFromFormToSpace(x, y)
 
             ' Identity-transform example: grab at 100, deltaX 20, mouse at 150. Then dotX is 170,
             ' scrollX is 70, and OffsetX is -70+20 = -50, the negative of the distance moved.
             Dim dotX As Single = v.X + deltaX
             Dim dotY As Single = v.Y + deltaY
-            Dim raw As Point = MainForm.Instance.CanvasToScreen(dotX, dotY)
+            Dim raw As Point = MainForm.Instance.PointConvertDgit(dotX, dotY)
 
             Dim scrollX As Single = raw.X - baseX
             Dim scrollY As Single = raw.Y - baseY
@@ -79,8 +79,8 @@ Namespace App.Commands
             ' "previous" region for the next call.
             viewRegion.MakeEmpty()
             For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.Nodes
-                If CType(n, DiagramElement).IsSelected Then
-                    restoreRegion.Union(n.Region)
+                If CType(n, DiagramElement).Selected Then
+                    restoreRegion.Union(n.HitRegion)
                 End If
             Next
 
@@ -93,7 +93,7 @@ Namespace App.Commands
         End Sub
 
         'ドラッグ終了
-        Public Sub MouseUp()
+        Public Sub MouseUp() Implements Tool.MouseUp
             ' A zero offset means no movement, so nothing is recorded.
             If BoundedShape.OffsetX = 0 AndAlso BoundedShape.OffsetY = 0 Then Return
 
@@ -129,7 +129,7 @@ Namespace App.Commands
 
         End Sub
 
-        Public Sub Draw(ByVal g As Graphics)
+        Public Sub Draw(ByVal g As Graphics) Implements Tool.Draw
             ResizeTool.Instance.DrawGrid(g)
             ' The first frame paints hit links and nodes into the back buffer at model positions.
             ' Later frames redraw only the overlay at display positions and composite it over the
@@ -180,7 +180,7 @@ Namespace App.Commands
                         If Not valid Then
                             Exit For
                         End If
-                        For Each other As ImageObject In MainForm.Instance.CurrentView.Objects.Values
+                        For Each other As ImageObject In MainForm.Instance.CurrentView.Nodes.Values
                             If Not other.IsDetached AndAlso Not other.Selected Then
                                 Dim otherMembers As ContainerShape
                                 If other.IsAttached Then
@@ -201,7 +201,7 @@ Namespace App.Commands
                             End If
                         Next
                     Else
-                        For Each other As ImageObject In MainForm.Instance.CurrentView.Objects.Values
+                        For Each other As ImageObject In MainForm.Instance.CurrentView.Nodes.Values
                             If item IsNot other AndAlso other.IsAttached AndAlso Not other.IsDetached Then
                                 Dim otherMembers As ContainerShape = other.Members
                                 If otherMembers.Overlaps(item) AndAlso Not otherMembers.IsInside(item) Then
@@ -212,7 +212,7 @@ Namespace App.Commands
                         Next
                     End If
 
-                    If MainForm.Instance.CurrentView.CanvasArea.Contains(item.ClipBounds) Then
+                    If MainForm.Instance.CurrentView.Bounds.Contains(item.ClipBounds) Then
                         Continue For
                     End If
                     valid = False
@@ -222,7 +222,7 @@ Namespace App.Commands
                 If TypeOf (n) Is LabelShape Then
                     Dim labelItem As LabelShape = CType(n, LabelShape)
                     If labelItem.Enabled Then
-                        If Not MainForm.Instance.CurrentView.CanvasArea.Contains(labelItem.DisplayBounds) Then
+                        If Not MainForm.Instance.CurrentView.Bounds.Contains(labelItem.DisplayBounds) Then
                             valid = False
                             Exit For
                         End If
@@ -241,13 +241,13 @@ Namespace App.Commands
             Dim host As MainForm = MainForm.Instance
             host.ClearHitLists()
 
-            For Each n As ConnectorNodeBase In host.CurrentView.AllNodes
-                If Not n.IsDeleted AndAlso CType(n, DiagramElement).IsVisible Then
+            For Each n As ConnectorNodeBase In host.CurrentView.Ports
+                If Not n.IsHidden AndAlso CType(n, DiagramElement).Enabled Then
                     host.HitNodes.Add(n)
                 End If
             Next
 
-            For Each connector As Link In host.CurrentView.AllLinks
+            For Each connector As Link In host.CurrentView.MergedLinks
                 For Each n As ConnectorNodeBase In host.HitNodes
                     If connector.Connects(n) Then
                         host.HitConnectors.Add(connector)

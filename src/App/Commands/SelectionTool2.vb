@@ -6,7 +6,7 @@ Namespace App.Commands
 ''' EndSelection, in that order; Draw paints the band in between.
 ''' </summary>
 Public Class SelectionTool2
-	Inherits Tool
+	Implements Tool
 
 	Public Shared ReadOnly Property Instance() As SelectionTool2
 		Get
@@ -29,16 +29,16 @@ Public Class SelectionTool2
 	''' Both corners are stored after passing through ow, so they share one coordinate space. Draw
 	''' converts them back with ox.
 	''' </summary>
-	Public Sub BeginSelection(ByVal x As Integer, ByVal y As Integer)
-		Dim pt As Point = MainForm.Instance.ow(x, y)
+	Public Sub BeginSelection(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseDown
+		Dim pt As Point = MainForm.Instance.CoordinateChangeFromFormToSpace(x, y)
 		Me._start = New Point(pt.X, pt.Y)
 		Me._end = New Point(pt.X, pt.Y)
 
 		Me._invalid = False
 	End Sub
 
-	Public Sub UpdateSelection(ByVal x As Integer, ByVal y As Integer)
-		Dim pt As Point = MainForm.Instance.ow(x, y)
+	Public Sub UpdateSelection(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseMove
+		Dim pt As Point = MainForm.Instance.CoordinateChangeFromFormToSpace(x, y)
 		Me._end = New Point(pt.X, pt.Y)
 
 		' While selecting, the band is invalid if it leaves axa, or if it touches any attached
@@ -46,13 +46,13 @@ Public Class SelectionTool2
 		If DiagramLoader.IsSelecting Then
 			Me._invalid = False
 			Me._rect = Geometry.NormalizeRect(Me._start.X, Me._start.Y, Me._end.X, Me._end.Y)
-			If Not MainForm.Instance.CurrentView.axa.Contains(Me._rect) Then
+			If Not MainForm.Instance.CurrentView.Bounds.Contains(Me._rect) Then
 				Me._invalid = True
 				' The object loop is skipped here, so _invalid stays True.
 				Return
 			End If
 
-			For Each obj As ImageObject In MainForm.Instance.CurrentView.aws.Values
+			For Each obj As ImageObject In MainForm.Instance.CurrentView.Nodes.Values
 				If obj.IsAttached Then
 					If Me._rect.IntersectsWith(obj.Bounds) AndAlso Not obj.Bounds.Contains(Me._rect) Then
 						Me._invalid = True
@@ -61,7 +61,7 @@ Public Class SelectionTool2
 			Next
 		End If
 	End Sub
-	Public Sub EndSelection()
+	Public Sub EndSelection() Implements Tool.MouseUp
 		' Only a valid selection sets Bounds, truncated toward zero. An invalid band, or any drag
 		' while not selecting, goes to pd instead.
 		If DiagramLoader.IsSelecting AndAlso Not Me._invalid Then
@@ -69,16 +69,16 @@ Public Class SelectionTool2
 			Return
 		End If
 
-		MainForm.Instance.pd(Me._start, Me._end, False)
+		MainForm.Instance.SelectInRect(Me._start, Me._end, False)
 	End Sub
 
-	Public Sub Draw(ByVal g As Graphics)
+	Public Sub Draw(ByVal g As Graphics) Implements Tool.Draw
 		ResizeTool.Instance.DrawGrid(g) 'background
 
 		g.DrawImage(MainForm.Instance.BackBufferProperty, 0.0F, 0.0F, MainForm.Instance.ViewBounds, GraphicsUnit.Pixel)
 
-		Dim startPt As Point = MainForm.Instance.ox(Me._start)
-		Dim endPt As Point = MainForm.Instance.ox(Me._end)
+		Dim startPt As Point = MainForm.Instance.CoordinateChangeFromSpaceToForm(Me._start)
+		Dim endPt As Point = MainForm.Instance.CoordinateChangeFromSpaceToForm(Me._end)
 
 		Dim left As Single = startPt.X
 		Dim top As Single = startPt.Y

@@ -209,7 +209,7 @@ Namespace App.Commands
             Next
 
 
-            _importBatch.Execute()
+            _importBatch.Apply()
 
 
             Me.DialogResult = Windows.Forms.DialogResult.OK

@@ -48,7 +48,7 @@ Public Class SymbolListForm
     End Sub
     Private Sub SymbolList_Load(ByVal sender As Object, ByVal e As EventArgs)
         ' FromFile throws if the icon file is missing from Resources under the startup path.
-        Dim img As Image = Image.FromFile(Application.StartupPath + "\Resources\Brilenex-Icon_16.png")
+        Dim img As Image = ControllerIcons.AppIcon16
         Me.tvSymbols.ItemHeight = 18
         Me.tvSymbols.ImageList = ObjectRegistry.BuildImageList(IconSize.eSmallIcon)
         ' Appended after the type icons, so this icon lands at index ObjectTypes.Count, the index

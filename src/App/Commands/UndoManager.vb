@@ -35,7 +35,7 @@ Namespace App.Commands
                 _Views = Brilenex.Container.ViewCollection.Current.CloneFor(_Registry)
 
                 _CurrentViewName = MainForm.Instance.CurrentView.Name
-                _CurrentNodeName = If((MainForm.Instance.SelectedItem Is Nothing), Nothing, MainForm.Instance.SelectedItem.Id)
+                _CurrentNodeName = If((MainForm.Instance.SelectedItem Is Nothing), Nothing, MainForm.Instance.SelectedItem.Caption)
             Else
                 _Registry = Nothing
                 _Views = Nothing
@@ -67,7 +67,7 @@ Namespace App.Commands
 
             SymbolListForm.Instance.RefreshSymbols()
 
-            item.ApplyPreview()
+            item.Undo()
         End Sub
 
         Public Shared Sub Redo()

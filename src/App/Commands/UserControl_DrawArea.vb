@@ -7,7 +7,7 @@ Namespace App.Commands
 ''' as a ResizeCommand on release.
 ''' </summary>
 Public Class ResizeTool
-	Inherits Tool
+	Implements Tool
 
 	' オブジェクト
 	Public Shared _instance As New ResizeTool()
@@ -108,7 +108,7 @@ Public Class ResizeTool
 	''' Snapshots the object's bounds as the working rectangle and starts a fresh command. Setup on
 	''' it waits for EndResize.
 	''' </summary>
-	Public Sub BeginResize(ByVal x As Integer, ByVal y As Integer)
+	Public Sub BeginResize(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseDown
 
 		'図形が選択されているか
 		Dim obj As ImageObject = MainForm.Instance.SelectedNode
@@ -130,7 +130,7 @@ Public Class ResizeTool
 
 	End Sub
 
-	Public Sub ResizeTo(ByVal x As Integer, ByVal y As Integer)
+	Public Sub ResizeTo(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseMove
 
 		'図形が選択されているか
 		Dim obj As ImageObject = MainForm.Instance.SelectedNode
@@ -150,8 +150,8 @@ Public Class ResizeTool
 		' anything.
 		If Not selected Then Exit Sub
 
-		Dim ptMouseMove As Point = MainForm.Instance.ow(x, y)
-		ptMouseMove = MainForm.Instance.pa(CSng(ptMouseMove.X), CSng(ptMouseMove.Y), Me._startX, Me._startY)
+		Dim ptMouseMove As Point = MainForm.Instance.CoordinateChangeFromFormToSpace(x, y)
+		ptMouseMove = MainForm.Instance.PointConvertDgit(CSng(ptMouseMove.X), CSng(ptMouseMove.Y), Me._startX, Me._startY)
 
 		' The corner opposite the dragged one stays fixed, and each axis is accepted on its own.
 		' With left 100 and width 200 the right edge is 300: a mouse X of 120 gives width 180 and
@@ -203,17 +203,17 @@ Public Class ResizeTool
 	End Sub
 
 	''' <summary>
-	''' Commits the working rectangle only if it lies within CurrentView.axa and passes CanPlace.
+	''' Commits the working rectangle only if it lies within CurrentView.Bounds and passes CanPlace.
 	''' _isResizing is cleared on every path.
 	''' </summary>
-	Public Sub EndResize()
+	Public Sub EndResize() Implements Tool.MouseUp
 
 		'図形が選択されているか
 		Dim obj As ImageObject = MainForm.Instance.SelectedNode
 		If obj IsNot Nothing AndAlso obj.IsAttached AndAlso obj.Selected AndAlso Not obj.IsDetached Then
 
 			Dim area As New RectangleF(Me._left, Me._top, Me._width, Me._height)
-			If Not MainForm.Instance.CurrentView.axa.Contains(area) Then
+			If Not MainForm.Instance.CurrentView.Bounds.Contains(area) Then
 				Me._isResizing = False
 				Exit Sub
 			End If
@@ -228,13 +228,13 @@ Public Class ResizeTool
 			Me._command.Setup(obj.Name, Me._left + Me._width / 2, Me._top + Me._height / 2, Me._width, Me._height)
 			Me._command.Apply()
 			UndoManager.Execute(Me._command)
-			MainForm.Instance.pd(obj, True)
+			MainForm.Instance.SelectItem(obj, True)
 		End If
 
 		Me._isResizing = False
 	End Sub
 
-	Public Sub Draw(ByVal g As Graphics)
+	Public Sub Draw(ByVal g As Graphics) Implements Tool.Draw
 
 		' Rebuilds HitNodes and HitConnectors first, since every loop below draws from them.
 		Me.RefreshVisibleObjects()
@@ -243,18 +243,18 @@ Public Class ResizeTool
 		For i As Integer = MainForm.Instance.HitNodes.Count - 1 To 0 Step -1
 			If TypeOf MainForm.Instance.HitNodes.Item(i) Is LabelShape Then
 				Dim win As LabelShape = CType(MainForm.Instance.HitNodes.Item(i), LabelShape)
-				CType(MainForm.Instance.HitNodes.Item(i), DiagramElement).io(MainForm.Instance.BackBufferGraphicsProperty, False)
+				CType(MainForm.Instance.HitNodes.Item(i), DiagramElement).Paint(MainForm.Instance.BackBufferGraphicsProperty, False)
 				If win.Enabled Then
 					' Enabled labels that stray outside the area are pulled back with a 10 unit
 					' margin. With awz 600 and height 40, a label past the bottom gets CenterY
 					' 570.
 					Dim diff As Single = 10
-					If Not MainForm.Instance.CurrentView.axa.Contains(win.Bounds) Then
-						If MainForm.Instance.CurrentView.awz < win.Bottom Then
-							win.CenterY = MainForm.Instance.CurrentView.awz - win.Height / 2 - diff
+					If Not MainForm.Instance.CurrentView.Bounds.Contains(win.Bounds) Then
+						If MainForm.Instance.CurrentView.Height < win.Bottom Then
+							win.CenterY = MainForm.Instance.CurrentView.Height - win.Height / 2 - diff
 						End If
-						If MainForm.Instance.CurrentView.awy < win.Right Then
-							win.CenterX = MainForm.Instance.CurrentView.awy - win.Width / 2 - diff
+						If MainForm.Instance.CurrentView.Width < win.Right Then
+							win.CenterX = MainForm.Instance.CurrentView.Width - win.Width / 2 - diff
 						End If
 						If win.Top < 0 Then
 							win.CenterY = win.Height / 2 + diff
@@ -273,8 +273,8 @@ Public Class ResizeTool
 
 		' 背景を塗りつぶす
 		MainForm.Instance.BackBufferGraphicsProperty.Clear(Color.Transparent)
-		Dim wid As Single = MainForm.Instance.CurrentView.awy
-		Dim hei As Single = MainForm.Instance.CurrentView.awz
+		Dim wid As Single = MainForm.Instance.CurrentView.Width
+		Dim hei As Single = MainForm.Instance.CurrentView.Height
 
 		' 白
 		MainForm.Instance.BackBufferGraphicsProperty.FillRectangle(Brushes.White, 0.0F, 0.0F, wid, hei)
@@ -287,7 +287,7 @@ Public Class ResizeTool
 
 		' オブジェクト
 		For i As Integer = MainForm.Instance.HitNodes.Count - 1 To 0 Step -1
-			CType(MainForm.Instance.HitNodes.Item(i), DiagramElement).io(MainForm.Instance.BackBufferGraphicsProperty, False)
+			CType(MainForm.Instance.HitNodes.Item(i), DiagramElement).Paint(MainForm.Instance.BackBufferGraphicsProperty, False)
 		Next
 
 		MainForm.Instance.OverlayGraphicsProperty.Clear(Color.Transparent)
@@ -322,8 +322,8 @@ Public Class ResizeTool
 
 		If Me._isResizing Then
 			' リサイズ予定のオブジェクトの外側を点線(黒色)で囲う
-			Dim left As PointF = MainForm.Instance.ox(_topLeft.X, _topLeft.Y)
-			Dim right As PointF = MainForm.Instance.ox(_bottomRight.X, _bottomRight.Y)
+			Dim left As PointF = MainForm.Instance.CoordinateChangeFromSpaceToForm(_topLeft.X, _topLeft.Y)
+			Dim right As PointF = MainForm.Instance.CoordinateChangeFromSpaceToForm(_bottomRight.X, _bottomRight.Y)
 
 			Dim dashPen As Pen
 			' Black when the last ResizeTo found the area placeable, light gray otherwise.
@@ -369,10 +369,10 @@ Public Class ResizeTool
 	''' </summary>
 	Public Sub SetZoomMode(ByVal zoomSetFlag As ZoomDirection)
 		If zoomSetFlag = ZoomDirection.ZoomOut Then
-			If Not (MainForm.Instance.CurrentView.aww > 0.3) Then Return
-			Me.ApplyZoom(MainForm.Instance.CurrentView.aww - 0.1F)
-		ElseIf MainForm.Instance.CurrentView.aww < 1 Then
-			Me.ApplyZoom(MainForm.Instance.CurrentView.aww + 0.1F)
+			If Not (MainForm.Instance.CurrentView.Zoom > 0.3) Then Return
+			Me.ApplyZoom(MainForm.Instance.CurrentView.Zoom - 0.1F)
+		ElseIf MainForm.Instance.CurrentView.Zoom < 1 Then
+			Me.ApplyZoom(MainForm.Instance.CurrentView.Zoom + 0.1F)
 		End If
 	End Sub
 
@@ -381,24 +381,24 @@ Public Class ResizeTool
 	''' where the canvas center lands.
 	''' </summary>
 	Public Sub ApplyZoom(ByVal nextRate As Single)
-		Dim beforeObj As Matrix = CType(MainForm.Instance.CurrentView.awv.Clone(), Matrix)
-		MainForm.Instance.CurrentView.awv.Reset()
-		MainForm.Instance.CurrentView.awv.Translate(beforeObj.OffsetX, beforeObj.OffsetY)
-		MainForm.Instance.CurrentView.awv.Scale(nextRate, nextRate)
+		Dim beforeObj As Matrix = CType(MainForm.Instance.CurrentView.Transform.Clone(), Matrix)
+		MainForm.Instance.CurrentView.Transform.Reset()
+		MainForm.Instance.CurrentView.Transform.Translate(beforeObj.OffsetX, beforeObj.OffsetY)
+		MainForm.Instance.CurrentView.Transform.Scale(nextRate, nextRate)
 
-		Dim center As PointF = MainForm.Instance.ow(MainForm.Instance.CanvasCenterX, MainForm.Instance.CanvasCenterY)
-		MainForm.Instance.BackBufferGraphicsProperty.Transform = MainForm.Instance.CurrentView.awv
-		MainForm.Instance.OverlayGraphicsProperty.Transform = MainForm.Instance.CurrentView.awv
+		Dim center As PointF = MainForm.Instance.CoordinateChangeFromFormToSpace(MainForm.Instance.CanvasCenterX, MainForm.Instance.CanvasCenterY)
+		MainForm.Instance.BackBufferGraphicsProperty.Transform = MainForm.Instance.CurrentView.Transform
+		MainForm.Instance.OverlayGraphicsProperty.Transform = MainForm.Instance.CurrentView.Transform
 
-		Dim xy As PointF = MainForm.Instance.ox(center)
+		Dim xy As PointF = MainForm.Instance.CoordinateChangeFromSpaceToForm(center)
 
 		' Matrix.Translate prepends by default, so the shift is applied before scaling and must be
 		' divided by the rate; a 30 pixel shift at rate 0.5 becomes 60.
-		MainForm.Instance.CurrentView.awv.Translate((MainForm.Instance.CanvasCenterX - xy.X) / nextRate, (MainForm.Instance.CanvasCenterY - xy.Y) / nextRate)
-		MainForm.Instance.BackBufferGraphicsProperty.Transform = MainForm.Instance.CurrentView.awv
-		MainForm.Instance.OverlayGraphicsProperty.Transform = MainForm.Instance.CurrentView.awv
+		MainForm.Instance.CurrentView.Transform.Translate((MainForm.Instance.CanvasCenterX - xy.X) / nextRate, (MainForm.Instance.CanvasCenterY - xy.Y) / nextRate)
+		MainForm.Instance.BackBufferGraphicsProperty.Transform = MainForm.Instance.CurrentView.Transform
+		MainForm.Instance.OverlayGraphicsProperty.Transform = MainForm.Instance.CurrentView.Transform
 
-		MainForm.Instance.CurrentView.aww = nextRate
+		MainForm.Instance.CurrentView.Zoom = nextRate
 
 		MainForm.Instance.CenterViewIfSmall()
 	End Sub
@@ -411,23 +411,23 @@ Public Class ResizeTool
 
 		Dim main As MainForm = MainForm.Instance
 		main.ClearHitLists()
-		Dim l As Point = main.ow(0, 0)
-		Dim r As Point = main.ow(main.CanvasWidth, main.CanvasHeight)
+		Dim l As Point = main.CoordinateChangeFromFormToSpace(0, 0)
+		Dim r As Point = main.CoordinateChangeFromFormToSpace(main.CanvasWidth, main.CanvasHeight)
 		Dim rc As New RectangleF(l.X, l.Y, r.X - l.X, r.Y - l.Y)
-		For Each node As ConnectorNodeBase In main.CurrentView.axh
-			If Not node.ayg Then
-				If CType(node, DiagramElement).ayo Then
+		For Each node As ConnectorNodeBase In main.CurrentView.Ports
+			If Not node.IsHidden Then
+				If CType(node, DiagramElement).Selected Then
 					main.HitNodes.Add(node)
 					Continue For
 				End If
-				If rc.IntersectsWith(New RectangleF(node.axt, node.axu, node.axr, node.axs)) Then
+				If rc.IntersectsWith(New RectangleF(node.Left, node.Top, node.Width, node.Height)) Then
 					main.HitNodes.Add(node)
 					Continue For
 				End If
 			End If
 		Next
 
-		For Each txt As Link In main.CurrentView.axn
+		For Each txt As Link In main.CurrentView.MergedLinks
 			For Each node As ConnectorNodeBase In main.HitNodes
 				If txt.Connects(node) Then
 					main.HitConnectors.Add(txt)
@@ -447,7 +447,7 @@ Public Class ResizeTool
 		Dim isCalcel As Boolean = True
 
 		' 移動先に図形していれば移動できない
-		For Each o2 As ImageObject In MainForm.Instance.CurrentView.aws.Values
+		For Each o2 As ImageObject In MainForm.Instance.CurrentView.Nodes.Values
 
 			' 自分自身はスキップ
 			If o2.IsDetached Then Continue For
@@ -502,7 +502,7 @@ Public Class ResizeHandle
 	End Sub
 
 	Public Sub Draw(ByVal g As Graphics)
-		Dim xy As PointF = MainForm.Instance.ox(Me._x, Me._y)
+		Dim xy As PointF = MainForm.Instance.CoordinateChangeFromSpaceToForm(Me._x, Me._y)
 
 		' 白で塗りつぶす
 		g.FillEllipse(Brushes.White, xy.X - Me._size / 2, xy.Y - Me._size / 2, Me._size, Me._size)
@@ -511,7 +511,7 @@ Public Class ResizeHandle
 	End Sub
 
 	Public Sub UpdateHover(ByVal location As Point)
-		Dim xy As PointF = MainForm.Instance.ox(Me._x, Me._y)
+		Dim xy As PointF = MainForm.Instance.CoordinateChangeFromSpaceToForm(Me._x, Me._y)
 
 		' The hit box is a square with inclusive edges, so a point 4 units off center on both axes
 		' still counts as hovering.

@@ -68,7 +68,7 @@ Namespace App.Commands
             ' UndoManager.Execute only records the command, so it is applied here first.
             If _DialogType = ViewEditMode.Create Then
                 Dim addView As UndoableCommand = New CreateViewCommand(txtViewName.Text, Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text))
-                addView.Apply()
+                addView.Execute()
 
                 UndoManager.Execute(addView)
             Else
@@ -82,8 +82,8 @@ Namespace App.Commands
                 _EditView.Height = Integer.Parse(txtHeight.Text)
 
                 For Each node As ConnectorNodeBase In _EditView.Ports
-                    If CType(node, DiagramElement).IsExpanded AndAlso Not node.IsLink Then
-                        alertBool = _EditView.Bounds.Contains(node.Location)
+                    If CType(node, DiagramElement).Enabled AndAlso Not TypeOf node Is LabelShape Then
+                        alertBool = _EditView.Bounds.Contains(node.Bounds)
                         If Not alertBool Then
                             Exit For
                         End If

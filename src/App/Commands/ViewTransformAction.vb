@@ -7,7 +7,7 @@ Namespace App.Commands
 ''' construction is kept as initial, and the state after the first Apply as current.
 ''' </summary>
 Public MustInherit Class ViewTransformAction
-    Inherits UndoableCommand
+    Implements UndoableCommand
 
     Protected _initialMatrixElements As Single()
     Protected _currentMatrixElements As Single()
@@ -40,7 +40,7 @@ Public MustInherit Class ViewTransformAction
         End If
     End Sub
 
-    Public Sub Apply()
+    Public Sub Apply() Implements UndoableCommand.Execute
         Apply(False)
     End Sub
 
@@ -73,17 +73,17 @@ Public MustInherit Class ViewTransformAction
             If 0 < SelectedNames.Count Then
                 ' The first name becomes the primary selection. Any name not found in the view
                 ' clears it.
-                MainForm.Instance.pd(MainForm.Instance.CurrentView.FindItemByName(SelectedNames(0)), False)
+                MainForm.Instance.SelectItem(MainForm.Instance.CurrentView.FindItemByName(SelectedNames(0)), False)
                 For Each name As String In SelectedNames
                     Dim element As DiagramElement = MainForm.Instance.CurrentView.FindItemByName(name)
                     If element IsNot Nothing Then
-                        element.ayo = True
+                        element.Selected = True
                     Else
-                        MainForm.Instance.pd(Nothing, False)
+                        MainForm.Instance.SelectItem(Nothing, False)
                     End If
                 Next
             Else
-                MainForm.Instance.pd(Nothing, False)
+                MainForm.Instance.SelectItem(Nothing, False)
             End If
         End If
 
@@ -96,7 +96,7 @@ Public MustInherit Class ViewTransformAction
         Next
     End Sub
 
-    Public Sub ApplyPreview()
+    Public Sub ApplyPreview() Implements UndoableCommand.Undo
         Dim targetView As Brilenex.Container.View
         ' For ReloadProjectCommand the current view is left as it is.
         If Not TypeOf Me Is ReloadProjectCommand Then
@@ -114,17 +114,17 @@ Public MustInherit Class ViewTransformAction
         MainForm.Instance.BackBufferGraphicsProperty.Transform = mx
         MainForm.Instance.OverlayGraphicsProperty.Transform = mx
         If 0 < SelectedNames.Count Then
-            MainForm.Instance.pd(MainForm.Instance.CurrentView.FindItemByName(SelectedNames(0)), False)
+            MainForm.Instance.SelectItem(MainForm.Instance.CurrentView.FindItemByName(SelectedNames(0)), False)
             For Each name As String In SelectedNames
                 Dim element As DiagramElement = MainForm.Instance.CurrentView.FindItemByName(name)
                 If element IsNot Nothing Then
-                    element.ayo = True
+                    element.Selected = True
                 Else
-                    MainForm.Instance.pd(Nothing, False)
+                    MainForm.Instance.SelectItem(Nothing, False)
                 End If
             Next
         Else
-            MainForm.Instance.pd(Nothing, False)
+            MainForm.Instance.SelectItem(Nothing, False)
         End If
     End Sub
 End Class

@@ -1,6 +1,6 @@
 Namespace App.Encoding
 ''' <summary> Determine text encode.</summary>
-Module EncodingDetector
+Public Class EncodingTable
     ''' <summary>
     ''' Ascii must stay 0, because ScoreJis starts in this mode through the default value of its
     ''' charset variable.
@@ -811,5 +811,5 @@ Module EncodingDetector
 
         Return score * 100 / ((maxIndex + 1) * 2)
     End Function
-End Module
+End Class
 End Namespace

@@ -17,7 +17,7 @@ Namespace App.Files
             br.Read(data, 0, data.Length)
 
             '文字コード判定
-            Dim enc As String = _encodingTable.awc(data, False)
+            Dim enc As String = _encodingTable.DetectEncoding(data, False)
 
             Select Case enc
 

@@ -105,32 +105,32 @@ Public Class Connector
 		End Select
 
 
-		' One coordinate comes from ComputeEdgeOffset and the other from a node member. The limit
+		' x and y are the edge of that side and the point ComputeEdgeOffset finds on it. The limit
 		' moves ArrowSize along the edge: Left subtracts it from y, Top adds it to x, Right adds
 		' it to y, Bottom subtracts it from x. For example, a Top start at x=100 gives
 		' _startLimitX=120.
 		Select Case MyBase._startSide
 			Case AnchorSide.Left
-				MyBase._startOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Left)
-				MyBase._endOffset = MyBase._fromNode.axu
+				MyBase._startOffset = MyBase._fromNode.Left
+				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Left)
 
 				Me._startLimitX = MyBase._startOffset
 				Me._startLimitY = MyBase._endOffset - Me.ArrowSize
 			Case AnchorSide.Top
-				MyBase._startOffset = MyBase._fromNode.axy
-				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Top)
+				MyBase._startOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Top)
+				MyBase._endOffset = MyBase._fromNode.Top
 
 				Me._startLimitX = MyBase._startOffset + Me.ArrowSize
 				Me._startLimitY = MyBase._endOffset
 			Case AnchorSide.Right
-				MyBase._startOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Right)
-				MyBase._endOffset = MyBase._fromNode.axz
+				MyBase._startOffset = MyBase._fromNode.Right
+				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Right)
 
 				Me._startLimitX = MyBase._startOffset
 				Me._startLimitY = MyBase._endOffset + Me.ArrowSize
 			Case AnchorSide.Bottom
-				MyBase._startOffset = MyBase._fromNode.axt
-				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Bottom)
+				MyBase._startOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Bottom)
+				MyBase._endOffset = MyBase._fromNode.Bottom
 
 				Me._startLimitX = MyBase._startOffset - Me.ArrowSize
 				Me._startLimitY = MyBase._endOffset
@@ -139,26 +139,26 @@ Public Class Connector
 		' The end point follows the same rules, using the target's side.
 		Select Case MyBase._endSide
 			Case AnchorSide.Left
-				MyBase._sourceGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Left)
-				MyBase._targetGap = MyBase._toNode.axu
+				MyBase._sourceGap = MyBase._toNode.Left
+				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Left)
 
 				Me._endLimitX = MyBase._sourceGap
 				Me._endLimitY = MyBase._targetGap - Me.ArrowSize
 			Case AnchorSide.Top
-				MyBase._sourceGap = MyBase._toNode.axy
-				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Top)
+				MyBase._sourceGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Top)
+				MyBase._targetGap = MyBase._toNode.Top
 
 				Me._endLimitX = MyBase._sourceGap + Me.ArrowSize
 				Me._endLimitY = MyBase._targetGap
 			Case AnchorSide.Right
-				MyBase._sourceGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Right)
-				MyBase._targetGap = MyBase._toNode.axz
+				MyBase._sourceGap = MyBase._toNode.Right
+				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Right)
 
 				Me._endLimitX = MyBase._sourceGap
 				Me._endLimitY = MyBase._targetGap + Me.ArrowSize
 			Case AnchorSide.Bottom
-				MyBase._sourceGap = MyBase._toNode.axt
-				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Bottom)
+				MyBase._sourceGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Bottom)
+				MyBase._targetGap = MyBase._toNode.Bottom
 
 				Me._endLimitX = MyBase._sourceGap - Me.ArrowSize
 				Me._endLimitY = MyBase._targetGap

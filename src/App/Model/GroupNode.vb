@@ -188,10 +188,10 @@ Public MustInherit Class Shape
     Implements DiagramElement, System.IComparable
 
     Public MustOverride Property Caption() As String Implements DiagramElement.Caption
-    Public MustOverride Property Selected() As Boolean
-    Public MustOverride Property Enabled() As Boolean
-    Public MustOverride Sub Paint(ByVal p0 As System.Drawing.Graphics, ByVal TrCheck As Boolean)
-    Public MustOverride Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean
+    Public MustOverride Property Selected() As Boolean Implements DiagramElement.Selected
+    Public MustOverride Property Enabled() As Boolean Implements DiagramElement.Enabled
+    Public MustOverride Sub Paint(ByVal p0 As System.Drawing.Graphics, ByVal TrCheck As Boolean) Implements DiagramElement.Paint
+    Public MustOverride Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean Implements DiagramElement.HitTest
     Public Sub New()
     End Sub
 
@@ -389,13 +389,13 @@ Public MustInherit Class BoundedShape
         End Get
     End Property
 
-    Public ReadOnly Property Right() As Single
+    Public ReadOnly Property Right() As Single Implements ConnectorNodeBase.Right
         Get
             Return Left + Width
         End Get
     End Property
 
-    Public ReadOnly Property Bottom() As Single
+    Public ReadOnly Property Bottom() As Single Implements ConnectorNodeBase.Bottom
         Get
             Return Top + Height
         End Get
@@ -452,7 +452,7 @@ Public MustInherit Class BoundedShape
     ''' <summary>
     ''' Display bounds grown 5 pixels on each side, so a 40 by 20 shape yields a 50 by 30 region.
     ''' </summary>
-    Public Overridable ReadOnly Property HitRegion() As Region
+    Public Overridable ReadOnly Property HitRegion() As Region Implements ConnectorNodeBase.HitRegion
         Get
             Dim gp As Region
             Dim Dlt As Integer = 5
@@ -461,13 +461,13 @@ Public MustInherit Class BoundedShape
         End Get
     End Property
 
-    Public ReadOnly Property Bounds() As RectangleF
+    Public ReadOnly Property Bounds() As RectangleF Implements ConnectorNodeBase.Bounds
         Get
             Return New RectangleF(Left, Top, Width, Height)
         End Get
     End Property
 
-    Public ReadOnly Property DisplayBounds() As RectangleF
+    Public ReadOnly Property DisplayBounds() As RectangleF Implements ConnectorNodeBase.DisplayBounds
         Get
             Return New RectangleF(DisplayLeft, DisplayTop, Width, Height)
         End Get
@@ -510,7 +510,7 @@ Public MustInherit Class BoundedShape
     ''' use display coordinates. It shadows Shape.ShapeAt, so calls through a Shape reference get
     ''' the element-returning version.
     ''' </summary>
-    Public Overridable Shadows Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As Boolean Implements ConnectorNodeBase.ShapeAt
+    Public Overridable Shadows Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As Boolean
         Dim bEx As Boolean = False
         If Left <= PtMia.X AndAlso _
             PtMia.X <= Left + Width AndAlso _

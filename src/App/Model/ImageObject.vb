@@ -40,7 +40,7 @@ Public Class ImageObject
 
 	' シンボルに付属する属性 {
 	' オリジナル名
-	Public Property Name() As String
+	Public Property Name() As String Implements DiagramElement.Caption
 		Get
 			Return CType(_data, Shape).Caption
 		End Get
@@ -90,7 +90,7 @@ Public Class ImageObject
 	' } シンボルに付属する属性
 
 	' 範囲選択
-	Public Property Selected() As Boolean
+	Public Property Selected() As Boolean Implements DiagramElement.Selected
 		Get
 			Return _selected
 		End Get
@@ -109,7 +109,7 @@ Public Class ImageObject
 	End Property
 
 	' 移動可否
-	Public Property Visible() As Boolean
+	Public Property Visible() As Boolean Implements DiagramElement.Enabled
 		Get
 			Return _visible
 		End Get
@@ -123,7 +123,7 @@ Public Class ImageObject
 	End Property
 
 	' 線表示
-	Public Property Highlighted() As Boolean
+	Public Property Highlighted() As Boolean Implements ConnectorNodeBase.Active
 		Get
 			Return _highlighted
 		End Get
@@ -140,17 +140,17 @@ Public Class ImageObject
 		End Set
 	End Property
 
-	Public ReadOnly Property Region() As System.Drawing.Region Implements ConnectorNodeBase.bae
+	Public ReadOnly Property Region() As System.Drawing.Region Implements ConnectorNodeBase.HitRegion
 		Get
-			Return _target.ayi
+			Return _target.HitRegion
 		End Get
 	End Property
 
-	Public Function HitTarget(ByVal pt As System.Drawing.PointF) As DiagramElement Implements ConnectorNodeBase.jr
+	Public Function HitTarget(ByVal pt As System.Drawing.PointF) As DiagramElement Implements DiagramElement.ShapeAt
 		Dim ret As DiagramElement = Nothing
 
 		' Any hit inside _target reports this object rather than the inner element.
-		ret = CType(_target, ConnectorNodeBase).jr(pt)
+		ret = CType(_target, ConnectorNodeBase).ShapeAt(pt)
 		If ret IsNot Nothing Then
 			ret = Me
 		End If
@@ -168,27 +168,27 @@ Public Class ImageObject
 	End Property
 
 	' サイズ
-	Public Property Width() As Single Implements ConnectorNodeBase.bag
+	Public Property Width() As Single Implements ConnectorNodeBase.Width
 		Get
-			Return _target.axr
+			Return _target.Width
 		End Get
 		Set(ByVal value As Single)
-			_target.axr = value
+			_target.Width = value
 		End Set
 	End Property
 
-	Public Property Height() As Single Implements ConnectorNodeBase.bah
+	Public Property Height() As Single Implements ConnectorNodeBase.Height
 		Get
-			Return Me._target.axs
+			Return Me._target.Height
 		End Get
 		Set(ByVal value As Single)
-			_target.axs = value
+			_target.Height = value
 		End Set
 	End Property
 
 	' サイズ。実際の画像の範囲
 	' Left
-	Public ReadOnly Property Left() As Single
+	Public ReadOnly Property Left() As Single Implements ConnectorNodeBase.Left
 		Get
 			' Left and Top come from the stored center, while Right and Bottom come from _target,
 			' so they need not agree.
@@ -197,7 +197,7 @@ Public Class ImageObject
 	End Property
 
 	' Top
-	Public ReadOnly Property Top() As Single Implements ConnectorNodeBase.baj
+	Public ReadOnly Property Top() As Single Implements ConnectorNodeBase.Top
 		Get
 			Return Me.CenterY - Me.Height / 2
 		End Get
@@ -205,13 +205,13 @@ Public Class ImageObject
 
 	Public ReadOnly Property Baseline() As Single
 		Get
-			Return CType(Me._target, ConnectorNodeBase).axv
+			Return CType(Me._target, ConnectorNodeBase).Bottom
 		End Get
 	End Property
 
 	' 位置。座標と、一致するとは限らない
 	' X座標
-	Public Property CenterX() As Single
+	Public Property CenterX() As Single Implements ConnectorNodeBase.CenterX
 		Get
 			Return Me._x
 		End Get
@@ -233,7 +233,7 @@ Public Class ImageObject
 	End Property
 
 	' Y座標
-	Public Property CenterY() As Single
+	Public Property CenterY() As Single Implements ConnectorNodeBase.CenterY
 		Get
 			Return Me._y
 		End Get
@@ -253,63 +253,63 @@ Public Class ImageObject
 	End Property
 
 	' 実画像の範囲。右端
-	Public ReadOnly Property Right() As Single
+	Public ReadOnly Property Right() As Single Implements ConnectorNodeBase.Right
 		Get
-			Return Me._target.axt + Me._target.axr
+			Return Me._target.Left + Me._target.Width
 		End Get
 	End Property
 
 	' 実画像の範囲。下端
-	Public ReadOnly Property Bottom() As Single
+	Public ReadOnly Property Bottom() As Single Implements ConnectorNodeBase.Bottom
 		Get
-			Return Me._target.axu + Me._target.axs
+			Return Me._target.Top + Me._target.Height
 		End Get
 	End Property
 
 	' 文字座標用
-	Public ReadOnly Property OriginX() As Single
+	Public ReadOnly Property OriginX() As Single Implements ConnectorNodeBase.DisplayLeft
 		Get
-			Return Me._target.aya
+			Return Me._target.DisplayLeft
 		End Get
 	End Property
-	Public ReadOnly Property OriginY() As Single
+	Public ReadOnly Property OriginY() As Single Implements ConnectorNodeBase.DisplayTop
 		Get
-			Return Me._target.ayb
+			Return Me._target.DisplayTop
 		End Get
 	End Property
 
 	Public ReadOnly Property MidX() As Single
 		Get
-			Return Me._target.aya + Me._target.axr / 2
+			Return Me._target.DisplayLeft + Me._target.Width / 2
 		End Get
 	End Property
 	Public ReadOnly Property MidY() As Single
 		Get
-			Return Me._target.ayb + Me._target.axs / 2
+			Return Me._target.DisplayTop + Me._target.Height / 2
 		End Get
 	End Property
 
 	Public ReadOnly Property EndX() As Single
 		Get
-			Return Me._target.aya + Me._target.axr
+			Return Me._target.DisplayLeft + Me._target.Width
 		End Get
 	End Property
 	Public ReadOnly Property EndY() As Single
 		Get
-			Return Me._target.ayb + Me._target.axs
+			Return Me._target.DisplayTop + Me._target.Height
 		End Get
 	End Property
 
 	' オブジェクト系の場所指定変数。座標
-	Public ReadOnly Property Bounds() As RectangleF
+	Public ReadOnly Property Bounds() As RectangleF Implements ConnectorNodeBase.Bounds
 		Get
-			Return Me._target.ayj
+			Return Me._target.Bounds
 		End Get
 	End Property
 	' オブジェクト系の場所指定変数。画像
-	Public ReadOnly Property ClipBounds() As RectangleF
+	Public ReadOnly Property ClipBounds() As RectangleF Implements ConnectorNodeBase.DisplayBounds
 		Get
-			Return Me._target.ayk
+			Return Me._target.DisplayBounds
 		End Get
 	End Property
 
@@ -333,7 +333,7 @@ Public Class ImageObject
 		End Get
 	End Property
 
-	Public Property IsDetached() As Boolean
+	Public Property IsDetached() As Boolean Implements ConnectorNodeBase.IsHidden
 		Get
 			Return _isDetached
 		End Get
@@ -426,24 +426,24 @@ Public Class ImageObject
 		Return CType(Me._target, ConnectorNodeBase).CompareTo(obj)
 	End Function
 
-	Public Sub Draw(ByVal g As Graphics, ByVal diffWork As Boolean) Implements DiagramElement.io
-		CType(Me._target, DiagramElement).io(g, diffWork)
+	Public Sub Draw(ByVal g As Graphics, ByVal diffWork As Boolean) Implements DiagramElement.Paint
+		CType(Me._target, DiagramElement).Paint(g, diffWork)
 	End Sub
 
-	Public Function Contains(ByVal pt As System.Drawing.PointF) As Boolean Implements DiagramElement.jq
-		Return CType(Me._target, DiagramElement).jq(pt)
+	Public Function Contains(ByVal pt As System.Drawing.PointF) As Boolean Implements DiagramElement.HitTest
+		Return CType(Me._target, DiagramElement).HitTest(pt)
 	End Function
 
-	Public Function ScaleX(ByVal RotateCenter As Direction, ByVal Theta As Single) As Single Implements ConnectorNodeBase.he
-		Return Me._target.he(RotateCenter, Theta)
+	Public Function ScaleX(ByVal RotateCenter As Direction, ByVal Theta As Single) As Single Implements ConnectorNodeBase.ProjectX
+		Return Me._target.ProjectX(RotateCenter, Theta)
 	End Function
 
-	Public Function ScaleY(ByVal RotateCenter As Direction, ByVal Theta As Single) As Single Implements ConnectorNodeBase.hf
-		Return Me._target.hf(RotateCenter, Theta)
+	Public Function ScaleY(ByVal RotateCenter As Direction, ByVal Theta As Single) As Single Implements ConnectorNodeBase.ProjectY
+		Return Me._target.ProjectY(RotateCenter, Theta)
 	End Function
 
-	Public Function Intersects(ByVal targetDraw As ConnectorNodeBase) As Boolean Implements ConnectorNodeBase.ic
-		Return Me._target.ic(targetDraw)
+	Public Function Intersects(ByVal targetDraw As ConnectorNodeBase) As Boolean Implements ConnectorNodeBase.Overlaps
+		Return Me._target.Overlaps(targetDraw)
 	End Function
 
 	''' <summary>

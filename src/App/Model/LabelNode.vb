@@ -93,7 +93,7 @@ Namespace App.Model
             End Set
         End Property
 
-        Public Property Tag As String
+        Public Property LabelText As String
             Get
                 Return m_Tag
             End Get
@@ -251,7 +251,7 @@ Namespace App.Model
             g.DrawImage(m_SymbolData._hoverGrayImage, x, y, CSng(m_SymbolData._hoverImage.Width), CSng(m_SymbolData._hoverImage.Height))
         End Sub
 
-        Public Sub DrawIconBottom(ByVal g As Graphics, ByVal x As Single, ByVal y As Single)
+        Public Sub DrawIcon(ByVal g As Graphics, ByVal x As Single, ByVal y As Single)
             If Enabled AndAlso Active Then
                 g.DrawImage(m_SymbolData._pressedImage, x, y, CSng(m_SymbolData._pressedImage.Width), CSng(m_SymbolData._pressedImage.Height))
                 Return
@@ -373,7 +373,7 @@ Namespace App.Model
         Public Function Clone() As LabelNode
             ' The copy shares m_SymbolData. Item, Prefix, Suffix and the caption cache are not
             ' copied.
-            Dim copy As New LabelNode(m_SymbolData, Me.Caption, Label, DisplayLabel, Subtitle, Tag)
+            Dim copy As New LabelNode(m_SymbolData, Me.Caption, Label, DisplayLabel, Subtitle, LabelText)
             copy.UseLabel = UseLabel
             Return copy
         End Function

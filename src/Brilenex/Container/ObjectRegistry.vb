@@ -371,7 +371,7 @@ Public Class ObjectRegistry
                 writer.Write(doc.DisplayLabel)
                 writer.Write(doc.Subtitle)
                 writer.Write(doc.UseLabel)
-                writer.Write(doc.Tag)
+                writer.Write(doc.LabelText)
             Next
         Next
 

@@ -253,7 +253,7 @@ Namespace Brilenex.Container
                 ' Every item here, frames included, must be both a ConnectorNodeBase and a
                 ' DiagramElement, or the casts in this loop throw.
                 For Each item As ConnectorNodeBase In Ports
-                    If CType(item, DiagramElement).IsActive Then cols.Add(item)
+                    If CType(item, DiagramElement).Selected Then cols.Add(item)
                 Next item
 
                 cols = System.Collections.ArrayList.ReadOnly(cols)
@@ -286,7 +286,7 @@ Namespace Brilenex.Container
                 Dim cols As New System.Collections.ArrayList
 
                 For Each item As ConnectorNodeBase In VisibleItems
-                    If Not item.IsLink Then cols.Add(item)
+                    If Not TypeOf item Is LabelShape Then cols.Add(item)
                 Next item
 
                 cols = System.Collections.ArrayList.ReadOnly(cols)
@@ -340,8 +340,8 @@ Namespace Brilenex.Container
                     Dim tempLinks As New System.Collections.Hashtable
                     For Each conn As Connector In Links
                         ''一旦更新フラグをなしにする
-                        conn.StartEnd.Style = LinkageState.NoUpdate
-                        conn.EndEnd.Style = LinkageState.NoUpdate
+                        conn.StartEnd.Style = LineStyle.Used
+                        conn.EndEnd.Style = LineStyle.Used
 
                         ''↓新しいリンクを作る
                         Dim tempNode1 As ImageObject = GetOriginal(conn.Source)
@@ -436,19 +436,19 @@ Namespace Brilenex.Container
                                         ' the inner link are both filled, or when it is not filled
                                         ' at all.
                                         If targetLink.StartEnd.IsFilled AndAlso tempEdge1.IsFilled Then
-                                            targetLink.StartEnd.Style = LinkageState.Children
+                                            targetLink.StartEnd.Style = LineStyle.Nuki
                                         End If
 
                                         If targetLink.EndEnd.IsFilled AndAlso tempEdge2.IsFilled Then
-                                            targetLink.EndEnd.Style = LinkageState.Children
+                                            targetLink.EndEnd.Style = LineStyle.Nuki
                                         End If
 
                                         If Not targetLink.StartEnd.IsFilled Then
-                                            targetLink.StartEnd.Style = LinkageState.Children
+                                            targetLink.StartEnd.Style = LineStyle.Nuki
                                         End If
 
                                         If Not targetLink.EndEnd.IsFilled Then
-                                            targetLink.EndEnd.Style = LinkageState.Children
+                                            targetLink.EndEnd.Style = LineStyle.Nuki
                                         End If
                                     End If
                                 End If
@@ -490,19 +490,19 @@ Namespace Brilenex.Container
                                             End If
 
                                             If targetLink.StartEnd.IsFilled AndAlso targetChildEdge.IsFilled Then
-                                                targetLink.StartEnd.Style = LinkageState.Children
+                                                targetLink.StartEnd.Style = LineStyle.Nuki
                                             End If
 
                                             If targetLink.EndEnd.IsFilled AndAlso targetParentEdge.IsFilled Then
-                                                targetLink.EndEnd.Style = LinkageState.Children
+                                                targetLink.EndEnd.Style = LineStyle.Nuki
                                             End If
 
                                             If Not targetLink.StartEnd.IsFilled Then
-                                                targetLink.StartEnd.Style = LinkageState.Children
+                                                targetLink.StartEnd.Style = LineStyle.Nuki
                                             End If
 
                                             If Not targetLink.EndEnd.IsFilled Then
-                                                targetLink.EndEnd.Style = LinkageState.Children
+                                                targetLink.EndEnd.Style = LineStyle.Nuki
                                             End If
                                         End If
                                     End If
@@ -729,7 +729,7 @@ Namespace Brilenex.Container
             Dim result As DiagramElement = Nothing
 
             For Each item As DiagramElement In AllItems
-                If item.Id = itemName Then
+                If item.Caption = itemName Then
                     result = item
                     Exit For
                 End If
@@ -742,7 +742,7 @@ Namespace Brilenex.Container
             Dim result As ConnectorNodeBase = Nothing
 
             For Each item As ConnectorNodeBase In Ports
-                If CType(item, DiagramElement).Id = portName Then
+                If CType(item, DiagramElement).Caption = portName Then
                     result = item
                     Exit For
                 End If
@@ -995,7 +995,7 @@ Namespace Brilenex.Container
         Public Sub ClearSelection()
             ' Reads AllItems, so merged links are cleared too and may be rebuilt first.
             For Each item As DiagramElement In Me.AllItems
-                item.IsActive = False
+                item.Selected = False
             Next item
         End Sub
     End Class
