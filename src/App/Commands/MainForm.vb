@@ -1069,6 +1069,18 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
+    ''' The inverse of the back buffer's transform. Mono's Graphics.TransformPoints leaves points
+    ''' unchanged, so the conversions go through the matrix itself.
+    ''' </summary>
+    Private ReadOnly Property ToSpace() As Drawing2D.Matrix
+        Get
+            Dim m As Drawing2D.Matrix = BackBufferGraphicsProperty.Transform
+            m.Invert()
+            Return m
+        End Get
+    End Property
+
+    ''' <summary>
     ''' フォーム座標をスペース座標に変換する。
     ''' </summary>
     Public Function CoordinateChangeFromFormToSpace(ByVal x As Integer, ByVal y As Integer) As Point
@@ -1079,7 +1091,7 @@ Partial Public Class MainForm
         Dim po As Point() = New Point(0) {}
         po(0) = New Point(x, y)
 
-        BackBufferGraphicsProperty.TransformPoints(Drawing2D.CoordinateSpace.World, Drawing2D.CoordinateSpace.Page, po)
+        ToSpace.TransformPoints(po)
 
         Return po(0)
     End Function
@@ -1092,7 +1104,7 @@ Partial Public Class MainForm
         Dim po As Point() = New Point(0) {}
         po(0) = New Point(x, y)
 
-        BackBufferGraphicsProperty.TransformPoints(Drawing2D.CoordinateSpace.Page, Drawing2D.CoordinateSpace.World, po)
+        BackBufferGraphicsProperty.Transform.TransformPoints(po)
 
         Return po(0)
     End Function
@@ -1102,7 +1114,7 @@ Partial Public Class MainForm
         Dim po As PointF() = New PointF(0) {}
         po(0) = New PointF(x, y)
 
-        BackBufferGraphicsProperty.TransformPoints(Drawing2D.CoordinateSpace.World, Drawing2D.CoordinateSpace.Page, po)
+        ToSpace.TransformPoints(po)
 
         Return po(0)
     End Function
@@ -1112,7 +1124,7 @@ Partial Public Class MainForm
         Dim po As PointF() = New PointF(0) {}
         po(0) = New PointF(x, y)
 
-        BackBufferGraphicsProperty.TransformPoints(Drawing2D.CoordinateSpace.Page, Drawing2D.CoordinateSpace.World, po)
+        BackBufferGraphicsProperty.Transform.TransformPoints(po)
 
         Return po(0)
     End Function

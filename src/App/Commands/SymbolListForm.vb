@@ -47,7 +47,6 @@ Public Class SymbolListForm
         DoDragDrop(node.Tag.ToString(), DragDropEffects.Copy)
     End Sub
     Private Sub SymbolList_Load(ByVal sender As Object, ByVal e As EventArgs)
-        ' FromFile throws if the icon file is missing from Resources under the startup path.
         Dim img As Image = ControllerIcons.AppIcon16
         Me.tvSymbols.ItemHeight = 18
         Me.tvSymbols.ImageList = ObjectRegistry.BuildImageList(IconSize.eSmallIcon)
