@@ -105,32 +105,32 @@ Public Class Connector
 		End Select
 
 
-		' x and y are the edge of that side and the point ComputeEdgeOffset finds on it. The limit
-		' moves ArrowSize along the edge: Left subtracts it from y, Top adds it to x, Right adds
-		' it to y, Bottom subtracts it from x. For example, a Top start at x=100 gives
+		' One coordinate comes from ComputeEdgeOffset and the other from a node member. The limit
+		' moves ArrowSize away from the node: Top subtracts it from y, Right adds it to x, Bottom
+		' adds it to y, Left subtracts it from x. For example, a Right start at x=100 gives
 		' _startLimitX=120.
 		Select Case MyBase._startSide
-			Case AnchorSide.Left
-				MyBase._startOffset = MyBase._fromNode.Left
-				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Left)
-
-				Me._startLimitX = MyBase._startOffset
-				Me._startLimitY = MyBase._endOffset - Me.ArrowSize
 			Case AnchorSide.Top
 				MyBase._startOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Top)
 				MyBase._endOffset = MyBase._fromNode.Top
 
-				Me._startLimitX = MyBase._startOffset + Me.ArrowSize
-				Me._startLimitY = MyBase._endOffset
+				Me._startLimitX = MyBase._startOffset
+				Me._startLimitY = MyBase._endOffset - Me.ArrowSize
 			Case AnchorSide.Right
 				MyBase._startOffset = MyBase._fromNode.Right
 				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Right)
 
-				Me._startLimitX = MyBase._startOffset
-				Me._startLimitY = MyBase._endOffset + Me.ArrowSize
+				Me._startLimitX = MyBase._startOffset + Me.ArrowSize
+				Me._startLimitY = MyBase._endOffset
 			Case AnchorSide.Bottom
 				MyBase._startOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Bottom)
 				MyBase._endOffset = MyBase._fromNode.Bottom
+
+				Me._startLimitX = MyBase._startOffset
+				Me._startLimitY = MyBase._endOffset + Me.ArrowSize
+			Case AnchorSide.Left
+				MyBase._startOffset = MyBase._fromNode.Left
+				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Left)
 
 				Me._startLimitX = MyBase._startOffset - Me.ArrowSize
 				Me._startLimitY = MyBase._endOffset
@@ -138,27 +138,27 @@ Public Class Connector
 
 		' The end point follows the same rules, using the target's side.
 		Select Case MyBase._endSide
-			Case AnchorSide.Left
-				MyBase._sourceGap = MyBase._toNode.Left
-				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Left)
-
-				Me._endLimitX = MyBase._sourceGap
-				Me._endLimitY = MyBase._targetGap - Me.ArrowSize
 			Case AnchorSide.Top
 				MyBase._sourceGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Top)
 				MyBase._targetGap = MyBase._toNode.Top
 
-				Me._endLimitX = MyBase._sourceGap + Me.ArrowSize
-				Me._endLimitY = MyBase._targetGap
+				Me._endLimitX = MyBase._sourceGap
+				Me._endLimitY = MyBase._targetGap - Me.ArrowSize
 			Case AnchorSide.Right
 				MyBase._sourceGap = MyBase._toNode.Right
 				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Right)
 
-				Me._endLimitX = MyBase._sourceGap
-				Me._endLimitY = MyBase._targetGap + Me.ArrowSize
+				Me._endLimitX = MyBase._sourceGap + Me.ArrowSize
+				Me._endLimitY = MyBase._targetGap
 			Case AnchorSide.Bottom
 				MyBase._sourceGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Bottom)
 				MyBase._targetGap = MyBase._toNode.Bottom
+
+				Me._endLimitX = MyBase._sourceGap
+				Me._endLimitY = MyBase._targetGap + Me.ArrowSize
+			Case AnchorSide.Left
+				MyBase._sourceGap = MyBase._toNode.Left
+				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Left)
 
 				Me._endLimitX = MyBase._sourceGap - Me.ArrowSize
 				Me._endLimitY = MyBase._targetGap
@@ -224,19 +224,19 @@ Public Class Connector
 			limitY = Me._endLimitY
 		End If
 		Select Case side
-			Case AnchorSide.Left
+			Case AnchorSide.Top
 				If y > pt.Y AndAlso pt.X < x + Me.ArrowLength AndAlso x - Me.ArrowLength < pt.X AndAlso pt.Y >= limitY Then
 					hit = True
 				End If
-			Case AnchorSide.Top
+			Case AnchorSide.Right
 				If x < pt.X AndAlso pt.Y < y + Me.ArrowLength AndAlso y - Me.ArrowLength < pt.Y AndAlso pt.X <= limitX Then
 					hit = True
 				End If
-			Case AnchorSide.Right
+			Case AnchorSide.Bottom
 				If y < pt.Y AndAlso pt.X < x + Me.ArrowLength AndAlso x - Me.ArrowLength < pt.X AndAlso pt.Y <= limitY Then
 					hit = True
 				End If
-			Case AnchorSide.Bottom
+			Case AnchorSide.Left
 				If x > pt.X AndAlso pt.Y < y + Me.ArrowLength AndAlso y - Me.ArrowLength < pt.Y AndAlso pt.X >= limitX Then
 					hit = True
 				End If
@@ -277,16 +277,16 @@ Public Class Connector
 			If Link.IsBelowLine(pt, New PointF(p1.X + offsetX, p1.Y - offsetY), New PointF(p2.X + offsetX, p2.Y - offsetY)) Then Return False
 		End If
 
-		' Left and Right compare only Y, Top and Bottom only X. This assumes p1 and p2 are ordered
-		' for _startSide; for Left, p1.Y must be at least p2.Y.
+		' Top and Bottom compare only Y, Left and Right only X. This assumes p1 and p2 are ordered
+		' for _startSide; for Top, p1.Y must be at least p2.Y.
 		Select Case MyBase._startSide
-			Case AnchorSide.Left
-				If pt.Y < p2.Y OrElse p1.Y < pt.Y Then Return False
-			Case AnchorSide.Right
-				If p2.Y < pt.Y OrElse pt.Y < p1.Y Then Return False
-			Case AnchorSide.Bottom
-				If pt.X < p2.X OrElse p1.X < pt.X Then Return False
 			Case AnchorSide.Top
+				If pt.Y < p2.Y OrElse p1.Y < pt.Y Then Return False
+			Case AnchorSide.Bottom
+				If p2.Y < pt.Y OrElse pt.Y < p1.Y Then Return False
+			Case AnchorSide.Left
+				If pt.X < p2.X OrElse p1.X < pt.X Then Return False
+			Case AnchorSide.Right
 				If p2.X < pt.X OrElse pt.X < p1.X Then Return False
 		End Select
 
@@ -320,13 +320,13 @@ Public Class Connector
 		End If
 
 		Select Case MyBase._startSide
-			Case AnchorSide.Left
-				If pt.Y < p2.Y OrElse p1.Y < pt.Y Then Return False
-			Case AnchorSide.Right
-				If p2.Y < pt.Y OrElse pt.Y < p1.Y Then Return False
-			Case AnchorSide.Bottom
-				If pt.X < p2.X OrElse p1.X < pt.X Then Return False
 			Case AnchorSide.Top
+				If pt.Y < p2.Y OrElse p1.Y < pt.Y Then Return False
+			Case AnchorSide.Bottom
+				If p2.Y < pt.Y OrElse pt.Y < p1.Y Then Return False
+			Case AnchorSide.Left
+				If pt.X < p2.X OrElse p1.X < pt.X Then Return False
+			Case AnchorSide.Right
 				If p2.X < pt.X OrElse pt.X < p1.X Then Return False
 		End Select
 
