@@ -1825,6 +1825,24 @@ Partial Public Class MainForm
 
     End Sub
 
+    ''' <summary>
+    ''' Mono's combo editing control never marks the cell dirty, so the chosen mode is written to
+    ''' the cell here, which raises dgvView_CellValueChanged as the commit would.
+    ''' </summary>
+    Private Sub dgvView_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles dgvView.EditingControlShowing
+        Dim combo As ComboBox = TryCast(e.Control, ComboBox)
+        If combo Is Nothing Then Return
+        RemoveHandler combo.SelectedIndexChanged, AddressOf dgvView_ModeChosen
+        AddHandler combo.SelectedIndexChanged, AddressOf dgvView_ModeChosen
+    End Sub
+
+    Private Sub dgvView_ModeChosen(ByVal sender As Object, ByVal e As EventArgs)
+        Dim combo As ComboBox = CType(sender, ComboBox)
+        If combo.SelectedValue IsNot Nothing AndAlso Not combo.SelectedValue.Equals(dgvView.CurrentCell.Value) Then
+            dgvView.CurrentCell.Value = combo.SelectedValue
+        End If
+    End Sub
+
     Private Sub dgvView_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvView.Leave
 
         If Not m_gridEventsEnabled Then
