@@ -78,7 +78,7 @@ Namespace App.Commands
             ' The old and new positions are united, so both get repainted. The clone becomes the
             ' "previous" region for the next call.
             viewRegion.MakeEmpty()
-            For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.Nodes
+            For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.VisibleItems
                 If CType(n, DiagramElement).Selected Then
                     restoreRegion.Union(n.HitRegion)
                 End If
@@ -100,7 +100,7 @@ Namespace App.Commands
             ' On an invalid placement no command runs. Offsets are still reset below, so the items
             ' return to their original place.
             If IsValidPlacement() Then
-                For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.Nodes
+                For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.VisibleItems
                     If TypeOf (n) Is ImageObject Then
                         cc.AddMove(TryCast(n, ImageObject).Name, False, BoundedShape.OffsetX, BoundedShape.OffsetY)
                     ElseIf TypeOf (n) Is LabelShape Then
@@ -151,8 +151,8 @@ Namespace App.Commands
                     CType(MainForm.Instance.CurrentView.Links(i), Link).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
                 Next
 
-                For i As Integer = MainForm.Instance.CurrentView.Nodes.Count - 1 To 0 Step -1
-                    CType(CType(MainForm.Instance.CurrentView.Nodes(i), ConnectorNodeBase), DiagramElement).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
+                For i As Integer = MainForm.Instance.CurrentView.VisibleItems.Count - 1 To 0 Step -1
+                    CType(CType(MainForm.Instance.CurrentView.VisibleItems(i), ConnectorNodeBase), DiagramElement).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
                 Next
 
                 g.DrawImage(MainForm.Instance.BackBufferProperty, 0.0F, 0.0F, MainForm.Instance.ViewBounds, GraphicsUnit.Pixel)
@@ -167,7 +167,7 @@ Namespace App.Commands
         ''' </summary>
         Private Function IsValidPlacement() As Boolean
             Dim valid As Boolean = True
-            For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.Nodes
+            For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.VisibleItems
                 If TypeOf (n) Is ImageObject Then
                     Dim item As ImageObject = TryCast(n, ImageObject)
 
