@@ -35,3 +35,62 @@ Module MainWindow
         Return CType(GetType(MainForm).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(_form), T)
     End Function
 End Module
+
+''' <summary>
+''' Canvas gestures as the user makes them, given in view coordinates.
+''' </summary>
+Module Canvas
+    ''' <summary>
+    ''' Drops a palette type or a symbol-list object at a view point, as pb_DragDrop receives it.
+    ''' </summary>
+    Function Drop(ByVal key As String, ByVal x As Single, ByVal y As Single) As ImageObject
+        Dim form As MainForm = MainForm.Instance
+        Dim before As New List(Of String)(form.CurrentView.Nodes.Keys.Cast(Of String)())
+        Dim screen As Point = MainWindow.Control(Of PictureBox)("pb").PointToScreen(Point.Round(form.CoordinateChangeFromSpaceToForm(x, y)))
+        Dim data As New DataObject(DataFormats.Text, key)
+        MainWindow.Press("pb_DragDrop", Nothing, New DragEventArgs(data, 0, screen.X, screen.Y, DragDropEffects.Copy, DragDropEffects.Copy))
+        For Each name As String In form.CurrentView.Nodes.Keys
+            If Not before.Contains(name) Then Return form.CurrentView.FindNodeByName(name)
+        Next
+        Return Nothing
+    End Function
+
+    Function ToForm(ByVal node As ImageObject) As Point
+        Return Point.Round(MainForm.Instance.CoordinateChangeFromSpaceToForm(node.CenterX, node.CenterY))
+    End Function
+
+    ''' <summary>
+    ''' Presses, drags and releases the left button on the canvas (form coordinates).
+    ''' </summary>
+    Sub Drag(ByVal from As Point, ByVal [to] As Point)
+        Dim pb As PictureBox = MainWindow.Control(Of PictureBox)("pb")
+        Paint()
+        MainWindow.Press("pb_MouseDown", pb, New MouseEventArgs(MouseButtons.Left, 1, from.X, from.Y, 0))
+        MainWindow.Press("pb_MouseMove", pb, New MouseEventArgs(MouseButtons.Left, 0, [to].X, [to].Y, 0))
+        MainWindow.Press("pb_MouseUp", pb, New MouseEventArgs(MouseButtons.Left, 1, [to].X, [to].Y, 0))
+    End Sub
+
+    ''' <summary>
+    ''' Double-clicks at a form point; the handler reads the cursor position.
+    ''' </summary>
+    Sub DoubleClick(ByVal at As Point)
+        Dim pb As PictureBox = MainWindow.Control(Of PictureBox)("pb")
+        Paint()
+        Cursor.Position = pb.PointToScreen(at)
+        MainWindow.Press("pb_MouseDoubleClick", pb, New MouseEventArgs(MouseButtons.Left, 2, at.X, at.Y, 0))
+    End Sub
+
+    ''' <summary>
+    ''' Paints the canvas as pb_Paint does with the idle tool, which fills the hit lists.
+    ''' </summary>
+    Sub Paint()
+        Dim pb As PictureBox = MainWindow.Control(Of PictureBox)("pb")
+        Using bmp As New Bitmap(pb.Width, pb.Height), g As Graphics = Graphics.FromImage(bmp)
+            ResizeTool.Instance.Draw(g)
+        End Using
+    End Sub
+
+    Sub Key(ByVal keyData As Keys)
+        MainWindow.Press("pb_PreviewKeyDown", Nothing, New PreviewKeyDownEventArgs(keyData))
+    End Sub
+End Module

@@ -2421,9 +2421,8 @@ Partial Public Class MainForm
         ObjectRegistry.RefreshAllTypes()
         PaletteForm.Instance.RefreshItems()
 
-        ' The buffers are rebuilt before CenterView runs against the new view.
+        ' The buffers are rebuilt for the new view, which CreateViewCommand has already centred.
         ImageCreate()
-        CenterView()
 
         SymbolListForm.Instance.RefreshSymbols()
 
