@@ -147,4 +147,64 @@ Public Class CanvasJobTests
         UndoManager.Undo()
         Assert.NotNull(form.CurrentView.FindLink(a.Name, b.Name))
     End Sub
+    <Fact>
+    Public Sub DeleteFromViewKeepsTheObjectFullDeleteRemovesIt()
+        Dim form As MainForm = MainWindow.Open()
+        Dim a As ImageObject = Canvas.Drop("Square", 1200, 1000)
+        Dim b As ImageObject = Canvas.Drop("Circle", 1400, 1000)
+        form.SelectItem(a, False)
+        Canvas.Key(Keys.Delete)
+        Assert.Null(form.CurrentView.FindNodeByName(a.Name))
+        Assert.NotNull(ObjectRegistry.Current.FindObject(a.Name))
+        form.SelectItem(b, False)
+        Canvas.Key(Keys.Shift Or Keys.Delete)
+        Assert.Null(form.CurrentView.FindNodeByName(b.Name))
+        Assert.Equal(0, ObjectRegistry.Current.CountOf("Circle"))
+        UndoManager.Undo()
+        Assert.NotNull(ObjectRegistry.Current.FindObject(b.Name))
+        Assert.NotNull(form.CurrentView.FindNodeByName(b.Name))
+    End Sub
+
+    <Fact>
+    Public Sub FullDeleteIsOfferedOnlyForANodeNoOtherViewHolds()
+        Dim form As MainForm = MainWindow.Open()
+        Dim a As ImageObject = Canvas.Drop("Square", 1200, 1000)
+        Dim first As View = form.CurrentView
+        form.CurrentView = ViewCollection.Current.CreateView("other", 2000, 2000)
+        Canvas.Drop(a.Name, 500, 500)
+        form.CurrentView = first
+        form.SelectItem(a, False)
+        Canvas.Paint()
+        MainWindow.SetField("m_contextMenuPoint", Canvas.ToForm(a))
+        Dim opening As New System.ComponentModel.CancelEventArgs()
+        MainWindow.Press("contextMenuStrip1_Opening", Nothing, opening)
+        Assert.False(opening.Cancel)
+        Assert.True(MainWindow.Control(Of ToolStripMenuItem)("tsmiDeletePartial").Enabled)
+        Assert.False(MainWindow.Control(Of ToolStripMenuItem)("tsmiDeletePerfect").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub CopyPutsDisplayNamesOnTheClipboard()
+        Dim form As MainForm = MainWindow.Open()
+        Dim a As ImageObject = Canvas.Drop("Square", 1200, 1000)
+        form.SelectItem(a, False)
+        Canvas.Key(Keys.Control Or Keys.C)
+        Assert.Equal("Square1", Clipboard.GetText())
+        Canvas.Key(Keys.Control Or Keys.Shift Or Keys.C)
+        Assert.Equal("四角1", Clipboard.GetText())
+    End Sub
+
+    <Fact>
+    Public Sub NodeTreeDoubleClickSelectsAndCentresTheNode()
+        Dim form As MainForm = MainWindow.Open()
+        Dim a As ImageObject = Canvas.Drop("Square", 400, 400)
+        Dim tree As TreeView = MainWindow.Control(Of TreeView)("tvNodes")
+        tree.ExpandAll()
+        Dim row As Rectangle = tree.Nodes(0).Nodes(0).Bounds
+        MainWindow.Press("tvNodes_MouseDoubleClick", tree, New MouseEventArgs(MouseButtons.Left, 2, row.X + 2, row.Y + 2, 0))
+        Assert.Same(a, form.SelectedItem)
+        Dim centre As PointF = form.CoordinateChangeFromSpaceToForm(a.CenterX, a.CenterY)
+        Assert.InRange(centre.X, form.CanvasWidth / 2 - 1, form.CanvasWidth / 2 + 1)
+        Assert.InRange(centre.Y, form.CanvasHeight / 2 - 1, form.CanvasHeight / 2 + 1)
+    End Sub
 End Class
