@@ -94,3 +94,39 @@ Module Canvas
         MainWindow.Press("pb_PreviewKeyDown", Nothing, New PreviewKeyDownEventArgs(keyData))
     End Sub
 End Module
+
+''' <summary>
+''' Answers the next modal box (message box or dialog) the program shows while an action runs.
+''' </summary>
+Module Dialogs
+    Function Answer(ByVal result As DialogResult, ByVal action As Action) As String
+        Dim caption As String = Nothing
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.Modal Then
+                                           caption = f.Text
+                                           Dim button As Button = FindButton(f, result.ToString())
+                                           If button Is Nothing Then f.DialogResult = result Else button.PerformClick()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Stop()
+        End Try
+        Return caption
+    End Function
+
+    Private Function FindButton(ByVal parent As Control, ByVal text As String) As Button
+        For Each c As Control In parent.Controls
+            If TypeOf c Is Button AndAlso c.Text = text Then Return CType(c, Button)
+            Dim inner As Button = FindButton(c, text)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
+    End Function
+End Module
