@@ -12,6 +12,9 @@ Module MainWindow
     ''' </summary>
     Function Open() As MainForm
         If _form Is Nothing Then
+            ' A fresh start: the model tests may have left their own views and objects.
+            ObjectRegistry.ResetCurrent()
+            ViewCollection.Reset()
             _form = New MainForm()
             _form.Show()
         Else
@@ -101,13 +104,24 @@ End Module
 Module Dialogs
     Function Answer(ByVal result As DialogResult, ByVal action As Action) As String
         Dim caption As String = Nothing
+        WhileShown(action, Sub(f)
+                               caption = f.Text
+                               Dim button As Button = FindButton(f, result.ToString())
+                               If button Is Nothing Then f.DialogResult = result Else button.PerformClick()
+                           End Sub)
+        Return caption
+    End Function
+
+    ''' <summary>
+    ''' Hands the first modal form shown while the action runs to onShown, once.
+    ''' </summary>
+    Sub WhileShown(ByVal action As Action, ByVal onShown As Action(Of Form))
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
                                        If f.Modal Then
-                                           caption = f.Text
-                                           Dim button As Button = FindButton(f, result.ToString())
-                                           If button Is Nothing Then f.DialogResult = result Else button.PerformClick()
+                                           timer.Stop()
+                                           onShown(f)
                                            Exit For
                                        End If
                                    Next
@@ -118,8 +132,7 @@ Module Dialogs
         Finally
             timer.Stop()
         End Try
-        Return caption
-    End Function
+    End Sub
 
     Private Function FindButton(ByVal parent As Control, ByVal text As String) As Button
         For Each c As Control In parent.Controls
@@ -129,4 +142,20 @@ Module Dialogs
         Next
         Return Nothing
     End Function
+End Module
+
+''' <summary>
+''' Reaches a form's private controls and handlers, as its designer wires them.
+''' </summary>
+Module Parts
+    Function Field(Of T)(ByVal owner As Object, ByVal name As String) As T
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+        Dim f As Reflection.FieldInfo = owner.GetType().GetField(name, flags)
+        If f IsNot Nothing Then Return CType(f.GetValue(owner), T)
+        Return CType(owner.GetType().GetProperty(name, flags).GetValue(owner), T)
+    End Function
+
+    Sub Click(ByVal owner As Object, ByVal handler As String)
+        owner.GetType().GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(owner, {Nothing, EventArgs.Empty})
+    End Sub
 End Module
