@@ -18,7 +18,7 @@ Public Class CommandBatch
 
 	''' <summary>
 	''' Returns Nothing when no names are selected. Otherwise the first selected name is looked up
-	''' with gb.
+	''' with FindItemByName.
 	''' </summary>
 	Public Function GetFirstItem() As DiagramElement
 		Dim item As DiagramElement = Nothing

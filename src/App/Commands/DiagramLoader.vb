@@ -38,7 +38,7 @@ Public Class DiagramLoader
 	End Class
 
 	''' <summary>
-	''' Setting the property calls qg with the opposite value.
+	''' Setting the property calls SetZoomEnabled with the opposite value.
 	''' </summary>
 	Public Shared Property IsSelecting() As Boolean
 		Get
@@ -77,8 +77,8 @@ Public Class DiagramLoader
 
 	''' <summary>
 	''' Names are counted once each, because of the HashSet. unknownCount counts names absent from
-	''' the registry. missingCount adds registered names that gf rejects. isConsistent turns False
-	''' on any missing name or on any pair that gk cannot find.
+	''' the registry. missingCount adds registered names that ContainsItem rejects. isConsistent turns False
+	''' on any missing name or on any pair that FindLinkByTitle cannot find.
 	''' </summary>
 	Public Shared Sub LoadFile(ByVal fileName As String, ByRef hasUnknown As Boolean, ByRef isConsistent As Boolean, ByRef unknownCount As Integer, ByRef missingCount As Integer)
 		'Default
@@ -222,7 +222,7 @@ Public Class DiagramLoader
 			y += 50
 		Next
 
-		' Applied before the link loop, which looks up each pair's images with ga.
+		' Applied before the link loop, which looks up each pair's images with FindNodeByItem.
 		placeBatch.Apply()
 
 		Dim linkBatch As New CommandBatch

@@ -38,7 +38,7 @@ Public Class LinkTool
 	''' <summary>
 	''' A match is by name, in either direction. A match fills the head at second's end: EndEnd when
 	''' the link runs first to second, StartEnd when reversed. Returns the new connector, or Nothing
-	''' when an existing one is reused. fx runs in both cases.
+	''' when an existing one is reused. MarkLinksDirty runs in both cases.
 	''' </summary>
 	Public Shared Function FindOrCreateLink(ByVal first As ImageObject, ByVal second As ImageObject, ByVal links As ArrayList) As Connector
 		Dim created As Connector = Nothing

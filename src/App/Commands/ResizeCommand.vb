@@ -41,7 +41,7 @@ Public Class ResizeCommand
 
 	''' <summary>
 	''' After resizing, each child and every non-detached object inside Members is passed to
-	''' CurrentView.ge.
+	''' CurrentView.AddToTree.
 	''' </summary>
 	Protected Overrides Sub BuildTransform()
 		Dim o As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._key)

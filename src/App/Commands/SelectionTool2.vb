@@ -26,8 +26,8 @@ Public Class SelectionTool2
 	End Sub
 
 	''' <summary>
-	''' Both corners are stored after passing through ow, so they share one coordinate space. Draw
-	''' converts them back with ox.
+	''' Both corners are stored after passing through CoordinateChangeFromFormToSpace, so they share one coordinate space. Draw
+	''' converts them back with CoordinateChangeFromSpaceToForm.
 	''' </summary>
 	Public Sub BeginSelection(ByVal x As Integer, ByVal y As Integer) Implements Tool.MouseDown
 		Dim pt As Point = MainForm.Instance.CoordinateChangeFromFormToSpace(x, y)
@@ -41,7 +41,7 @@ Public Class SelectionTool2
 		Dim pt As Point = MainForm.Instance.CoordinateChangeFromFormToSpace(x, y)
 		Me._end = New Point(pt.X, pt.Y)
 
-		' While selecting, the band is invalid if it leaves axa, or if it touches any attached
+		' While selecting, the band is invalid if it leaves the view bounds, or if it touches any attached
 		' object without lying wholly inside that object's bounds.
 		If DiagramLoader.IsSelecting Then
 			Me._invalid = False
@@ -63,7 +63,7 @@ Public Class SelectionTool2
 	End Sub
 	Public Sub EndSelection() Implements Tool.MouseUp
 		' Only a valid selection sets Bounds, truncated toward zero. An invalid band, or any drag
-		' while not selecting, goes to pd instead.
+		' while not selecting, goes to SelectInRect instead.
 		If DiagramLoader.IsSelecting AndAlso Not Me._invalid Then
 			DiagramLoader.Bounds = New Rectangle(CInt(Fix(Me._rect.X)), CInt(Fix(Me._rect.Y)), CInt(Fix(Me._rect.Width)), CInt(Fix(Me._rect.Height)))
 			Return

@@ -246,7 +246,7 @@ Public Class ResizeTool
 				CType(MainForm.Instance.HitNodes.Item(i), DiagramElement).Paint(MainForm.Instance.BackBufferGraphicsProperty, False)
 				If win.Enabled Then
 					' Enabled labels that stray outside the area are pulled back with a 10 unit
-					' margin. With awz 600 and height 40, a label past the bottom gets CenterY
+					' margin. With view height 600 and height 40, a label past the bottom gets CenterY
 					' 570.
 					Dim diff As Single = 10
 					If Not MainForm.Instance.CurrentView.Bounds.Contains(win.Bounds) Then
@@ -404,7 +404,7 @@ Public Class ResizeTool
 	End Sub
 
 	''' <summary>
-	''' Keeps nodes whose ayg is false and that either have ayo set or intersect the visible
+	''' Keeps nodes that are not hidden and that either are selected or intersect the visible
 	''' rectangle. A link is kept if it connects any kept node.
 	''' </summary>
 	Public Sub RefreshVisibleObjects()
