@@ -254,7 +254,6 @@ Partial Class MainForm
         '
         Me.cmbView.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmbView.FormattingEnabled = True
-        Me.cmbView.ItemHeight = 12
         Me.cmbView.Location = New System.Drawing.Point(4, 5)
         Me.cmbView.Name = "cmbView"
         Me.cmbView.Size = New System.Drawing.Size(199, 20)
