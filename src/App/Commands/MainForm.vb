@@ -417,7 +417,8 @@ Partial Public Class MainForm
         Me.AddOwnedForm(SymbolListForm.Instance)
 
         'データグリッドビューをセッティング
-        ' The rows are built by code, so grid events stay off (Mono begins an edit as rows are added).
+        ' The rows are built by code, so grid events stay off; Mono begins an edit as rows are added,
+        ' which leaving the current cell ends.
         m_gridEventsEnabled = False
         Me.dgvBasic.RowHeadersVisible = False
         Me.dgvBasic.AllowUserToAddRows = False
@@ -433,6 +434,7 @@ Partial Public Class MainForm
         ' the comment (Frame.Enabled) and 6 is the comment text. Reordering these rows means
         ' updating every Select Case on e.RowIndex.
         Me.dgvBasic.Rows.Add(7)
+        Me.dgvBasic.CurrentCell = Nothing
 
         Me.dgvBasic.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.AllCells
 
