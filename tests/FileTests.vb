@@ -35,4 +35,22 @@ Public Class FileTests
         Assert.Equal(4, ObjectRegistry.Current.CountAll())
         IO.File.Delete(path)
     End Sub
+    <Fact>
+    Public Sub NewAsksToSaveChangesAndCancelKeepsTheProject()
+        Dim form As MainForm = MainWindow.Open()
+        Canvas.Drop("Square", 1200, 1000)
+        Assert.Equal("ファイルの保存", Dialogs.Answer(DialogResult.Cancel, Sub() MainWindow.Press("tsmiNew_Click", Nothing, EventArgs.Empty)))
+        Assert.Equal(1, form.CurrentView.Nodes.Count)
+        Dialogs.Answer(DialogResult.No, Sub() MainWindow.Press("tsmiNew_Click", Nothing, EventArgs.Empty))
+        Assert.Equal(0, form.CurrentView.Nodes.Count)
+        Assert.Equal(0, ObjectRegistry.Current.CountAll())
+    End Sub
+
+    <Fact>
+    Public Sub AFileThatIsNoProjectGivesAMessage()
+        MainWindow.Open()
+        Dim path As String = IO.Path.GetTempFileName()
+        Assert.Equal("ファイルを開く", Dialogs.Answer(DialogResult.OK, Sub() MainWindow.Press("ReadFile", path)))
+        IO.File.Delete(path)
+    End Sub
 End Class
