@@ -1828,6 +1828,22 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
+    ''' Mono's combo cell shows the mode's enum name when it is not being edited, so the caption
+    ''' is looked up in the cell's own list of pairs.
+    ''' </summary>
+    Private Sub dgvView_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles dgvView.CellFormatting
+        Dim cell As DataGridViewComboBoxCell = TryCast(dgvView.Item(e.ColumnIndex, e.RowIndex), DataGridViewComboBoxCell)
+        If cell Is Nothing OrElse Not TypeOf e.Value Is DisplayMode Then Return
+        For Each pair As KeyValuePair(Of String, DisplayMode) In CType(cell.DataSource, KeyValuePair(Of String, DisplayMode)())
+            If pair.Value = CType(e.Value, DisplayMode) Then
+                e.Value = pair.Key
+                e.FormattingApplied = True
+                Exit For
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Mono's combo editing control never marks the cell dirty, so the chosen mode is written to
     ''' the cell here, which raises dgvView_CellValueChanged as the commit would.
     ''' </summary>
