@@ -155,7 +155,7 @@ Module Parts
         Return CType(owner.GetType().GetProperty(name, flags).GetValue(owner), T)
     End Function
 
-    Sub Click(ByVal owner As Object, ByVal handler As String)
-        owner.GetType().GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(owner, {Nothing, EventArgs.Empty})
+    Sub Click(ByVal owner As Object, ByVal handler As String, Optional ByVal args As EventArgs = Nothing)
+        owner.GetType().GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(owner, {Nothing, If(args, EventArgs.Empty)})
     End Sub
 End Module

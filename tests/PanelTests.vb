@@ -126,7 +126,7 @@ Public Class PanelTests
 
         Dim tooSmall As New ViewEditDialog(first)
         tooSmall.Controls.Find("txtWidth", True)(0).Text = "500"
-        Assert.Equal("ビューの編集", Dialogs.Answer(DialogResult.OK, Sub() tooSmall.GetType().GetMethod("button1_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tooSmall, {Nothing, EventArgs.Empty})))
+        Assert.Equal("ビューの編集", Dialogs.Answer(DialogResult.OK, Sub() Parts.Click(tooSmall, "button1_Click")))
         Assert.Equal(2560, first.Width)
 
         Dialogs.Answer(DialogResult.OK, Sub() MainWindow.Press("tsmiDeleteView_Click", Nothing, EventArgs.Empty))
