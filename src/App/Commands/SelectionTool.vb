@@ -151,8 +151,9 @@ Namespace App.Commands
                     CType(MainForm.Instance.CurrentView.Links(i), Link).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
                 Next
 
-                For i As Integer = MainForm.Instance.CurrentView.VisibleItems.Count - 1 To 0 Step -1
-                    CType(CType(MainForm.Instance.CurrentView.VisibleItems(i), ConnectorNodeBase), DiagramElement).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
+                Dim selected As ArrayList = MainForm.Instance.CurrentView.VisibleItems
+                For i As Integer = selected.Count - 1 To 0 Step -1
+                    CType(CType(selected(i), ConnectorNodeBase), DiagramElement).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
                 Next
 
                 g.DrawImage(MainForm.Instance.BackBufferProperty, 0.0F, 0.0F, MainForm.Instance.ViewBounds, GraphicsUnit.Pixel)
