@@ -41,6 +41,8 @@ Public Class FileTests
         Canvas.Drop("Square", 1200, 1000)
         Assert.Equal("ファイルの保存", Dialogs.Answer(DialogResult.Cancel, Sub() MainWindow.Press("tsmiNew_Click", Nothing, EventArgs.Empty)))
         Assert.Equal(1, form.CurrentView.Nodes.Count)
+        Dialogs.Answer(DialogResult.Yes, Sub() MainWindow.Press("tsmiNew_Click", Nothing, EventArgs.Empty), DialogResult.Cancel)
+        Assert.Equal(1, form.CurrentView.Nodes.Count)
         Dialogs.Answer(DialogResult.No, Sub() MainWindow.Press("tsmiNew_Click", Nothing, EventArgs.Empty))
         Assert.Equal(0, form.CurrentView.Nodes.Count)
         Assert.Equal(0, ObjectRegistry.Current.CountAll())

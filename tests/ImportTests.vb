@@ -49,6 +49,23 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub CancellingTheObjectImporterRecordsNoUndoStep()
+        MainWindow.Open()
+        Dim path As String = WriteFile("表甲,甲,", Encoding.UTF8)
+        Dialogs.WhileShown(Sub() MainWindow.Press("tsmiSymbolImporter_Click", Nothing, EventArgs.Empty),
+                           Sub(f)
+                               If TypeOf f Is SymbolImportForm Then
+                                   Parts.Click(f, "btnCancel_Click")
+                               Else
+                                   f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+                                   f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                               End If
+                           End Sub, 2)
+        Assert.Equal(0, UndoManager.UndoCount)
+        Assert.Null(ObjectRegistry.Current.FindObjectByName("表甲"))
+    End Sub
+
+    <Fact>
     Public Sub EncodingsAreToldApart()
         Dim text As String = "テーブル乙,乙表,オツ"
         For Each name As String In {"utf-8", "shift_jis", "euc-jp"}
@@ -157,6 +174,9 @@ Public Class ImportTests
             Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(".nsc")
             Assert.Equal(wanted, key IsNot Nothing)
             If wanted Then Assert.Equal("Brilenex", key.GetValue(""))
+            If Not wanted Then Continue For
+            Dim icon As String = CStr(Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("Brilenex\DefaultIcon").GetValue(""))
+            Assert.True(File.Exists(icon.Replace(Application.StartupPath, Path.GetDirectoryName(New Uri(GetType(MainForm).Assembly.CodeBase).LocalPath))))
         Next
     End Sub
 

@@ -102,25 +102,29 @@ End Module
 ''' Answers the next modal box (message box or dialog) the program shows while an action runs.
 ''' </summary>
 Module Dialogs
-    Function Answer(ByVal result As DialogResult, ByVal action As Action) As String
+    Function Answer(ByVal result As DialogResult, ByVal action As Action, Optional ByVal [then] As DialogResult = DialogResult.None) As String
         Dim caption As String = Nothing
+        Dim results As New Queue(Of DialogResult)({result, [then]}.Where(Function(r) r <> DialogResult.None))
         WhileShown(action, Sub(f)
-                               caption = f.Text
-                               Dim button As Button = FindButton(f, result.ToString())
-                               If button Is Nothing Then f.DialogResult = result Else button.PerformClick()
-                           End Sub)
+                               If caption Is Nothing Then caption = f.Text
+                               Dim r As DialogResult = results.Dequeue()
+                               Dim button As Button = FindButton(f, r.ToString())
+                               If button Is Nothing Then f.DialogResult = r Else button.PerformClick()
+                           End Sub, results.Count)
         Return caption
     End Function
 
     ''' <summary>
-    ''' Hands the first modal form shown while the action runs to onShown, once.
+    ''' Hands each of the first count modal forms shown while the action runs to onShown, once.
     ''' </summary>
-    Sub WhileShown(ByVal action As Action, ByVal onShown As Action(Of Form))
+    Sub WhileShown(ByVal action As Action, ByVal onShown As Action(Of Form), Optional ByVal count As Integer = 1)
+        Dim handled As New List(Of Form)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
-                                       If f.Modal Then
-                                           timer.Stop()
+                                       If f.Modal AndAlso Not handled.Contains(f) Then
+                                           handled.Add(f)
+                                           If handled.Count = count Then timer.Stop()
                                            onShown(f)
                                            Exit For
                                        End If

@@ -53,6 +53,10 @@ Public Class PanelTests
         Grid("dgvBasic").Item(1, 1).Value = True
         Assert.Equal("Square1", a.Label)
         Assert.True(Grid("dgvBasic").Item(1, 2).ReadOnly)
+        UndoManager.Undo()
+        Assert.Equal("Own name", a.Label)
+        UndoManager.Redo()
+        Assert.Equal("Square1", a.Label)
     End Sub
 
     <Fact>
@@ -132,6 +136,7 @@ Public Class PanelTests
         Dialogs.Answer(DialogResult.OK, Sub() MainWindow.Press("tsmiDeleteView_Click", Nothing, EventArgs.Empty))
         Assert.Equal(1, ViewCollection.Current.Count)
         Assert.Same(second, form.CurrentView)
+        Assert.Null(form.SelectedItem)
         Assert.Equal("ビューの削除", Dialogs.Answer(DialogResult.OK, Sub() MainWindow.Press("tsmiDeleteView_Click", Nothing, EventArgs.Empty)))
         Assert.Equal(1, ViewCollection.Current.Count)
         UndoManager.Undo()

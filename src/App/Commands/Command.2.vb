@@ -91,6 +91,7 @@ Namespace App.Commands
         Private m_toStr As String
         Private m_result As System.Collections.Generic.List(Of String)
         Private m_firsttime As Boolean
+        Private m_arrowsBefore As Boolean()
         Public Sub New(ByVal s As String, ByVal d As String, ByVal result As System.Collections.Generic.List(Of String))
             Me.m_fromStr = s
             Me.m_toStr = d
@@ -101,6 +102,9 @@ Namespace App.Commands
             Dim f As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_fromStr)
             Dim t As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_toStr)
 
+            ' A link that already exists only gets an arrow; its arrows are kept for Revert.
+            Dim existing As Connector = MainForm.Instance.CurrentView.FindLink(Me.m_fromStr, Me.m_toStr)
+            Me.m_arrowsBefore = If(existing Is Nothing, Nothing, New Boolean() {existing.StartEnd.IsFilled, existing.EndEnd.IsFilled})
             LinkTool.FindOrCreateLink(f, t, MainForm.Instance.CurrentView.Links)
 
             '初回ならリストに追加
@@ -113,10 +117,15 @@ Namespace App.Commands
         End Sub
         Public Sub Revert() Implements UndoableCommand.Undo
             ' Looks the link up by the stored names, so it still finds a link that a redo
-            ' re-created.
+            ' re-created. A link that existed before gets its arrows back instead.
             Dim item As Connector = MainForm.Instance.CurrentView.FindLink(Me.m_fromStr, Me.m_toStr)
 
-            MainForm.Instance.CurrentView.Links.Remove(item)
+            If Me.m_arrowsBefore Is Nothing Then
+                MainForm.Instance.CurrentView.Links.Remove(item)
+            Else
+                item.StartEnd.IsFilled = Me.m_arrowsBefore(0)
+                item.EndEnd.IsFilled = Me.m_arrowsBefore(1)
+            End If
             MainForm.Instance.CurrentView.MarkLinksDirty()
         End Sub
     End Class

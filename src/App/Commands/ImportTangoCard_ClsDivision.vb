@@ -92,9 +92,9 @@ Namespace App.Commands
         Protected Overrides Sub BuildPreviewTransform()
             Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
             jim.Flag = Not Me._state
-            ' The captured label is restored only when the flag comes back on. With the flag off,
-            ' the label is left as it is.
-            If jim.Flag Then
+            ' The captured label is restored when the flag goes back off. With the flag on, the
+            ' label follows the full name.
+            If Not jim.Flag Then
 
                 jim.Label = Me._previousLabel
 

@@ -2195,8 +2195,8 @@ Partial Public Class MainForm
     ''' </summary>
     Private Function IsSaveToFiles() As Boolean
 
-        ' It returns True only for Cancel. No discards the changes, and Yes saves to the current
-        ' file or asks for a name.
+        ' It returns True for Cancel, or for Yes when no save happened. No discards the changes,
+        ' and Yes saves to the current file or asks for a name.
         Dim rslt As Boolean = False
 
         'データ更新がある場合
@@ -2215,6 +2215,8 @@ Partial Public Class MainForm
 
             If btn = DialogResult.Yes Then
                 SaveFile(True)
+                ' A save whose dialog was cancelled leaves the changes, and cancels as Cancel does.
+                rslt = HasChanges
             ElseIf btn = DialogResult.Cancel Then
                 rslt = True
             End If
@@ -2295,8 +2297,7 @@ Partial Public Class MainForm
             "オブジェクトの最大" + 99999.ToString() + "個まで登録することができます。", "オブジェクトのインポート", _
                        MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Else
-            impt.ShowDialog()
-            UndoManager.Execute(batch)
+            If impt.ShowDialog() = DialogResult.OK Then UndoManager.Execute(batch)
         End If
 
         pb.Invalidate()
@@ -2511,6 +2512,7 @@ Partial Public Class MainForm
         command.Apply()
         UndoManager.Execute(command)
 
+        SelectItem(Nothing, False)
         pb.Invalidate()
 
     End Sub
