@@ -59,6 +59,59 @@ Public Class PanelTests
         Assert.Equal("Square1", a.Label)
     End Sub
 
+    ''' <summary>
+    ''' Raises a grid event through the grid's own On method, as Mono's grid raises it.
+    ''' </summary>
+    Private Shared Sub Raise(ByVal gridName As String, ByVal onMethod As String, ByVal args As EventArgs)
+        GetType(DataGridView).GetMethod(onMethod, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Grid(gridName), {args})
+    End Sub
+
+    <Fact>
+    Public Sub LeavingAGridFinishesItsEditAndFreesUndo()
+        Dim form As MainForm = MainWindow.Open()
+        Dim a As ImageObject = Canvas.Drop("Square", 1200, 1000)
+        Dim b As ImageObject = Canvas.Drop("Circle", 1400, 1000)
+        form.SelectItem(a, False)
+        Dim basic As DataGridView = Grid("dgvBasic")
+        basic.Focus()
+        basic.CurrentCell = basic.Item(1, 3)
+        basic.EditingControl.Text = "M1"
+        Raise("dgvBasic", "OnLeave", EventArgs.Empty)
+        Assert.Equal("Square1[M1]", App.Files.TreeHelper.FindNode(form.CurrentView.RootNode, a.Name).Text)
+        MainWindow.Press("tsmiUndo_Click", Nothing, EventArgs.Empty)
+        Assert.Equal("四角1", a.Kind)
+
+        ' A checkbox click reaches the connector at once and is recorded once.
+        LinkTool.FindOrCreateLink(a, b, form.CurrentView.Links)
+        Dim link As Connector = form.CurrentView.FindLink(a.Name, b.Name)
+        form.SelectItem(link, False)
+        Dim steps As Integer = UndoManager.UndoCount
+        Grid("dgvConnector").Focus()
+        Grid("dgvConnector").CurrentCell = Grid("dgvConnector").Item(1, 0)
+        Raise("dgvConnector", "OnCellContentClick", New DataGridViewCellEventArgs(1, 0))
+        Assert.True(link.StartEnd.IsFilled)
+        Raise("dgvConnector", "OnLeave", EventArgs.Empty)
+        Assert.Equal(steps + 1, UndoManager.UndoCount)
+        MainWindow.Press("tsmiUndo_Click", Nothing, EventArgs.Empty)
+        Assert.False(link.StartEnd.IsFilled)
+    End Sub
+
+    <Fact>
+    Public Sub ViewGridShowsTheModeOfTheViewSwitchedTo()
+        Dim form As MainForm = MainWindow.Open()
+        Dialogs.Answer(DialogResult.OK, Sub() MainWindow.Press("tsmiAddView_Click", Nothing, EventArgs.Empty))
+        Dim combo As ComboBox = MainWindow.Control(Of ComboBox)("cmbView")
+        combo.SelectedIndex = 0
+        Dim viewGrid As DataGridView = Grid("dgvView")
+        viewGrid.Focus()
+        viewGrid.CurrentCell = viewGrid.Item(1, 1)
+        CType(viewGrid.EditingControl, ComboBox).SelectedIndex = 1
+        Assert.Equal(DisplayMode.Name2, form.CurrentView.Background)
+        combo.SelectedIndex = 1
+        Assert.False(viewGrid.IsCurrentCellInEditMode)
+        Assert.Equal("表示名１", viewGrid.Item(1, 1).FormattedValue)
+    End Sub
+
     <Fact>
     Public Sub EmptyOrDuplicateNamesAreRefusedAndTheOldValueComesBack()
         Dim form As MainForm = MainWindow.Open()

@@ -231,6 +231,10 @@ Partial Public Class MainForm
 
             Else
 
+                ' Ending the edit first drops Mono's editing control, which would keep showing the
+                ' previous view's mode. With no current cell, the next click raises CellEnter again.
+                Me.dgvView.CancelEdit()
+                Me.dgvView.CurrentCell = Nothing
                 Me.dgvView.Item(1, 0).Value = Instance.CurrentView.Title
                 Me.dgvView.Item(1, 1).Value = Instance.CurrentView.Background
                 m_tabSwitcher.ActivateGroup(m_tabView)
@@ -590,8 +594,9 @@ Partial Public Class MainForm
 
     Private Sub pb_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pb.MouseDown
 
-        ' The canvas takes focus so that PreviewKeyDown receives the shortcut keys.
-        Me.pb.Focus()
+        ' The canvas takes focus so that PreviewKeyDown receives the shortcut keys. On Mono the
+        ' first call leaves nothing focused when it ends a grid edit, so it is made again.
+        If Not Me.pb.Focus() Then Me.pb.Focus()
         m_mouseMoved = False
 
         m_selectX = e.X
@@ -1693,6 +1698,8 @@ Partial Public Class MainForm
 
         End Select
 
+        ' A second call for the same edit, from dgvBasic_Leave, finds nothing new.
+        m_cellValueBefore = Me.dgvBasic.Item(e.ColumnIndex, e.RowIndex).Value
         Me.pb.Invalidate()
 
     End Sub
@@ -1720,6 +1727,8 @@ Partial Public Class MainForm
             Return
         End If
 
+        ' Mono raises no CellLeave when the focus leaves the grid, so the edit is finished here.
+        If dgvBasic.CurrentCell IsNot Nothing Then dgvBasic_CellLeave(sender, New DataGridViewCellEventArgs(dgvBasic.CurrentCell.ColumnIndex, dgvBasic.CurrentCell.RowIndex))
         m_isEditingGrid = False
         SetEditingEnabled(True)
         Me.pb.Invalidate()
@@ -1810,6 +1819,7 @@ Partial Public Class MainForm
 
         End Select
 
+        m_cellValueBefore = Me.dgvView.Item(e.ColumnIndex, e.RowIndex).Value
         Me.pb.Invalidate()
 
     End Sub
@@ -1867,6 +1877,7 @@ Partial Public Class MainForm
             Return
         End If
 
+        If dgvView.CurrentCell IsNot Nothing Then dgvView_CellLeave(sender, New DataGridViewCellEventArgs(dgvView.CurrentCell.ColumnIndex, dgvView.CurrentCell.RowIndex))
         m_isEditingGrid = False
         SetEditingEnabled(True)
 
@@ -1879,7 +1890,7 @@ Partial Public Class MainForm
         End If
 
         ' Unlike the other grids, this one does not disable other controls during an edit.
-        ' CellLeave clears the flag again.
+        ' Leaving the cell or the grid clears the flag again.
         m_isEditingGrid = True
 
     End Sub
@@ -1909,7 +1920,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub dgvConnector_CellLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvConnector.CellLeave
+    Private Sub dgvConnector_CellLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvConnector.CellLeave, dgvConnector.Leave
 
         If Not m_gridEventsEnabled Then
             Return
@@ -1917,6 +1928,19 @@ Partial Public Class MainForm
 
         m_isEditingGrid = False
 
+    End Sub
+
+    ''' <summary>
+    ''' Mono's checkbox cell never marks itself dirty, so a click's new value is committed here, as
+    ''' the dirty-state handlers do on .NET, and the edit ends so that leaving does not commit again.
+    ''' </summary>
+    Private Sub Grid_CellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgvBasic.CellContentClick, dgvConnector.CellContentClick
+        Dim grid As DataGridView = CType(sender, DataGridView)
+        Dim cell As DataGridViewCell = grid.Item(e.ColumnIndex, e.RowIndex)
+        If TypeOf cell Is DataGridViewCheckBoxCell AndAlso Not Equals(cell.Value, cell.EditedFormattedValue) Then
+            grid.CommitEdit(DataGridViewDataErrorContexts.Commit)
+            grid.CancelEdit()
+        End If
     End Sub
 
     Private Sub dgvConnector_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvConnector.CurrentCellDirtyStateChanged

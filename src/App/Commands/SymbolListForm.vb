@@ -145,8 +145,9 @@ Public Class SymbolListForm
         Me.Close()
     End Sub
     Private Sub SymbolList_Activated(ByVal sender As Object, ByVal e As EventArgs)
-        ' Each activation starts with no selection in the tree.
-        Me.tvSymbols.SelectedNode = Nothing
+        ' Each activation starts with no selection in the tree, unless a press on the tree brought
+        ' it, since Mono's tree then already holds the pressed node for a drag.
+        If Control.MouseButtons = MouseButtons.None Then Me.tvSymbols.SelectedNode = Nothing
     End Sub
     Private Sub tsmiDelete_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim str As String
