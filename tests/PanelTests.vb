@@ -73,7 +73,11 @@ Public Class PanelTests
         Dim b As ImageObject = Canvas.Drop("Circle", 1400, 1000)
         form.SelectItem(a, False)
         Dim basic As DataGridView = Grid("dgvBasic")
+        Dim steps As Integer = UndoManager.UndoCount
         basic.Focus()
+        basic.CurrentCell = basic.Item(1, 0)
+        Raise("dgvBasic", "OnLeave", EventArgs.Empty)
+        Assert.Equal(steps, UndoManager.UndoCount)
         basic.CurrentCell = basic.Item(1, 3)
         basic.EditingControl.Text = "M1"
         Raise("dgvBasic", "OnLeave", EventArgs.Empty)
@@ -85,7 +89,7 @@ Public Class PanelTests
         LinkTool.FindOrCreateLink(a, b, form.CurrentView.Links)
         Dim link As Connector = form.CurrentView.FindLink(a.Name, b.Name)
         form.SelectItem(link, False)
-        Dim steps As Integer = UndoManager.UndoCount
+        steps = UndoManager.UndoCount
         Grid("dgvConnector").Focus()
         Grid("dgvConnector").CurrentCell = Grid("dgvConnector").Item(1, 0)
         Raise("dgvConnector", "OnCellContentClick", New DataGridViewCellEventArgs(1, 0))

@@ -1627,10 +1627,10 @@ Partial Public Class MainForm
             Return
         End If
 
-        ' The values are compared by reference. An unchanged cell keeps the same object, while an
-        ' edited text cell holds a new string. Checkbox rows 1, 4 and 5 have no case below because
-        ' they were already recorded on change.
-        If m_cellValueBefore Is Me.dgvBasic.Item(e.ColumnIndex, e.RowIndex).Value Then
+        ' The values are compared by value: Mono commits a new but equal string when an unchanged
+        ' cell is left. Checkbox rows 1, 4 and 5 have no case below because they were already
+        ' recorded on change.
+        If Equals(m_cellValueBefore, Me.dgvBasic.Item(e.ColumnIndex, e.RowIndex).Value) Then
             Return
         End If
 
@@ -1793,7 +1793,7 @@ Partial Public Class MainForm
             Return
         End If
 
-        If m_cellValueBefore Is Me.dgvView.Item(e.ColumnIndex, e.RowIndex).Value Then
+        If Equals(m_cellValueBefore, Me.dgvView.Item(e.ColumnIndex, e.RowIndex).Value) Then
             Return
         End If
 
