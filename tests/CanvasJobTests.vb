@@ -25,6 +25,11 @@ Public Class CanvasJobTests
         Assert.Equal(0, form.CurrentView.Nodes.Count)
         Assert.Equal(0, ObjectRegistry.Current.CountAll())
         Assert.Equal(0, UndoManager.UndoCount)
+        ' An object from the symbol list that is refused stays registered.
+        Dim node As ImageObject = Canvas.Drop("Circle", 1000, 1000)
+        form.CurrentView.RemoveNode(node)
+        Assert.Null(Canvas.Drop(node.Name, -200, 300))
+        Assert.NotNull(ObjectRegistry.Current.FindObject(node.Name))
     End Sub
 
     <Fact>

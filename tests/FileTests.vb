@@ -49,10 +49,15 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub AFileThatIsNoProjectGivesAMessage()
-        MainWindow.Open()
+    Public Sub AFileThatIsNoProjectGivesAMessageAndKeepsTheOpenProject()
+        Dim form As MainForm = MainWindow.Open()
+        Canvas.Drop("Square", 1200, 1000)
+        Dim title As String = form.Text
         Dim path As String = IO.Path.GetTempFileName()
         Assert.Equal("ファイルを開く", Dialogs.Answer(DialogResult.OK, Sub() MainWindow.Press("ReadFile", path)))
+        Assert.Equal(title, form.Text)
+        Assert.Equal(1, ObjectRegistry.Current.CountAll())
+        Assert.Same(form.CurrentView, ViewCollection.Current.FindView(form.CurrentView.Name))
         IO.File.Delete(path)
     End Sub
 End Class

@@ -178,6 +178,13 @@ Public Class ImportTests
             Dim icon As String = CStr(Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("Brilenex\DefaultIcon").GetValue(""))
             Assert.True(File.Exists(icon.Replace(Application.StartupPath, Path.GetDirectoryName(New Uri(GetType(MainForm).Assembly.CodeBase).LocalPath))))
         Next
+        ' The extension key alone also counts as associated, and unticking removes it.
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(".nsc").Close()
+        Dim oneKey As New FileAssociationDialog()
+        oneKey.Show()
+        Parts.Field(Of CheckBox)(oneKey, "chkAssociate").Checked = False
+        Dialogs.Answer(DialogResult.OK, Sub() Parts.Click(oneKey, "btnOk_Click"))
+        Assert.Null(Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(".nsc"))
     End Sub
 
     <Fact>

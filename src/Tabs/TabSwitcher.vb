@@ -42,6 +42,7 @@ Public Class TabSwitcher
 			item._isActive = False
 		Next
 		Me._tabControl.TabPages.Clear()
+		Me._current = Nothing
 	End Sub
 End Class
 

@@ -59,6 +59,8 @@ Namespace App.Commands
             End If
         End Sub
         Public Sub Revert() Implements UndoableCommand.Undo
+            ' An Apply that created no node leaves nothing to take back.
+            If Me.m_addedimgName Is Nothing Then Return
             Dim imgItem As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_addedimgName)
 
             MainForm.Instance.CurrentView.RemoveNode(imgItem)

@@ -96,7 +96,7 @@ Public Class DiagramLoader
 		Dim pair As LinePair
 		' FileMode.Open throws if the file does not exist. The encoding is detected before the
 		' reader is built.
-		Using stream As New FileStream(fileName, FileMode.Open)
+		Using stream As New FileStream(fileName, FileMode.Open, FileAccess.Read)
 			fileEncoding = EncodingDetector.DetectEncoding(stream)
 			Using reader As New StreamReader(stream, fileEncoding)
 				line = ""
@@ -187,7 +187,9 @@ Public Class DiagramLoader
 		Dim y As Integer = DiagramLoader.Bounds.Y
 		Dim isFirst As Boolean = True
 		Dim column As Integer = 1
-		Dim columnWidth As Integer = 80
+		' Steps of 80 across and 50 down, widened to the largest node so that none overlap.
+		Dim columnWidth As Integer = Math.Max(80, CInt(Math.Ceiling(maxWidth)))
+		Dim rowHeight As Integer = Math.Max(50, CInt(Math.Ceiling(maxHeight)))
 
 		Dim placeBatch As CommandBatch = New CommandBatch
 		Dim item As LabelNode
@@ -219,7 +221,7 @@ Public Class DiagramLoader
 			End If
 
 			placeBatch.AddNodeAt(item.Caption, x, y)
-			y += 50
+			y += rowHeight
 		Next
 
 		' Applied before the link loop, which looks up each pair's images with FindNodeByItem.

@@ -25,6 +25,8 @@ Public Partial Class FileAssociationDialog
 			Me.chkAssociate.Checked = False
 			Me._isAssociated = False
 		End If
+		If extKey IsNot Nothing Then extKey.Close()
+		If progKey IsNot Nothing Then progKey.Close()
 	End Sub
 
 	Private Sub btnOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOk.Click
@@ -66,8 +68,9 @@ Public Partial Class FileAssociationDialog
 				Return
 			End If
 			'関連付け削除
-			Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(Me._extension)
-			Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(Me._progId)
+			' Either key may be missing, since one alone already counts as associated.
+			Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(Me._extension, False)
+			Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree(Me._progId, False)
 
 			System.Windows.Forms.MessageBox.Show("関連付けを削除しました。", "ファイルの関連付け", MessageBoxButtons.OK, MessageBoxIcon.Information)
 		End If

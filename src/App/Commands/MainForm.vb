@@ -543,9 +543,9 @@ Partial Public Class MainForm
         Me.dgvConnector.Rows.Add(2)
 
         Me.dgvConnector.Columns.Item(0).ReadOnly = True
-        Me.dgvConnector.Columns.Item(0).Width = CInt(Fix(Me.dgvView.ClientSize.Width * LabelColumnRatio))
+        Me.dgvConnector.Columns.Item(0).Width = CInt(Fix(Me.dgvConnector.ClientSize.Width * LabelColumnRatio))
         Me.dgvConnector.Columns.Item(0).SortMode = DataGridViewColumnSortMode.NotSortable
-        Me.dgvConnector.Columns.Item(1).Width = Me.dgvView.ClientSize.Width - Me.dgvView.Columns.Item(0).Width
+        Me.dgvConnector.Columns.Item(1).Width = Me.dgvConnector.ClientSize.Width - Me.dgvConnector.Columns.Item(0).Width
         Me.dgvConnector.Columns.Item(1).Resizable = DataGridViewTriState.[False]
         Me.dgvConnector.Columns.Item(1).SortMode = DataGridViewColumnSortMode.NotSortable
 
@@ -1010,7 +1010,14 @@ Partial Public Class MainForm
 
         ' Both buffers and their Graphics are rebuilt at the canvas size on every call, so holders
         ' of BackBufferGraphicsProperty or OverlayGraphicsProperty must fetch them again. A new
-        ' Graphics starts with no transform, which is why the view transform is copied back.
+        ' Graphics starts with no transform, which is why the view transform is copied back. The
+        ' old buffers are disposed first.
+        If Me.m_graph IsNot Nothing Then
+            Me.m_graph.Dispose()
+            Me.m_graph2.Dispose()
+            Me.m_bmp.Dispose()
+            Me.m_bmp2.Dispose()
+        End If
         Me.m_bmp = New Bitmap(CanvasWidth, CanvasHeight, Imaging.PixelFormat.Format32bppPArgb)
         Me.m_bmp2 = New Bitmap(CanvasWidth, CanvasHeight, Imaging.PixelFormat.Format32bppPArgb)
         Me.m_graph = Graphics.FromImage(BackBufferProperty)
@@ -1435,7 +1442,8 @@ Partial Public Class MainForm
             Dim snapped As Point = PointConvertDgit(CSng(p.X), CSng(p.Y))
 
             ' The node is added before the checks below run. When it is rejected, it is removed
-            ' from the view, the tree and the registry, and the batch is never recorded.
+            ' from the view and the tree, and from the registry when this drop created it there,
+            ' and the batch is never recorded.
             Dim batch As CommandBatch = New CommandBatch()
             batch.AddNodeAt(e.Data.GetData(DataFormats.Text).ToString, snapped.X, snapped.Y)
             batch.Apply()
@@ -1457,14 +1465,14 @@ Partial Public Class MainForm
                 If Not CurrentView.Bounds.Contains(node.ClipBounds) Then
                     CurrentView.RemoveNode(node)
                     TreeHelper.RemoveNode(CurrentView.RootNode, node.Name)
-                    ObjectRegistry.Current.RemoveObject(node.Name)
+                    If category = ItemKind.BuildIn Then ObjectRegistry.Current.RemoveObject(node.Name)
                     accepted = False
                 Else
                     For Each leaf As ImageObject In CurrentView.LeafNodes
                         If leaf.Members.Overlaps(node) AndAlso Not leaf.Members.IsInside(node) Then
                             CurrentView.RemoveNode(node)
                             TreeHelper.RemoveNode(CurrentView.RootNode, node.Name)
-                            ObjectRegistry.Current.RemoveObject(node.Name)
+                            If category = ItemKind.BuildIn Then ObjectRegistry.Current.RemoveObject(node.Name)
                             accepted = False
                             Exit For
                         End If
@@ -2561,12 +2569,12 @@ Partial Public Class MainForm
 
     Private Sub ReadFile(ByVal filePath As String)
 
-        m_currentFilename = filePath
-        Me.Text = "Brilenex " + m_currentFilename
-
         ' Only IOException is caught here. Other failures while reading propagate to the caller.
+        ' On that failure the project that was open stays, with its file name and title.
+        Dim oldRegistry As ObjectRegistry = ObjectRegistry.Current
+        Dim oldViews As ViewCollection = ViewCollection.Current
         Try
-            Using fs As New FileStream(m_currentFilename, FileMode.Open)
+            Using fs As New FileStream(filePath, FileMode.Open)
                 Using wr As BinaryReader = New BinaryReader(fs)
                     ObjectRegistry.Load(wr)
                     ViewCollection.Load(wr)
@@ -2580,6 +2588,9 @@ Partial Public Class MainForm
                 End Using
                 fs.Close()
             End Using
+
+            m_currentFilename = filePath
+            Me.Text = "Brilenex " + m_currentFilename
 
             CenterView()
 
@@ -2603,6 +2614,8 @@ Partial Public Class MainForm
             SelectItem(Nothing, False)
 
         Catch ioe As IOException
+            ObjectRegistry.Current = oldRegistry
+            ViewCollection.Current = oldViews
             MessageBox.Show(ioe.Message, "ファイルを開く", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End Try

@@ -65,7 +65,7 @@ Partial Public Class PaletteForm
     ''' shown again later.
     ''' </summary>
     Private Sub Palette_FormClosing(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
-        If e.CloseReason = System.Windows.Forms.CloseReason.FormOwnerClosing Then
+        If e.CloseReason = System.Windows.Forms.CloseReason.FormOwnerClosing OrElse e.CloseReason = System.Windows.Forms.CloseReason.WindowsShutDown OrElse e.CloseReason = System.Windows.Forms.CloseReason.ApplicationExitCall Then
         Else
             e.Cancel = True
             Me.Visible = False
@@ -131,6 +131,7 @@ Partial Public Class PaletteForm
         Dim kad As App.Model.SymbolImageData = Brilenex.Container.ObjectRegistry.ObjectTypes(ti)
         Dim tkm As New SymbolImageForm(kad)
         tkm.ShowDialog()
+        tkm.Dispose()
     End Sub
 
     Public Sub RefreshItems()
@@ -157,6 +158,7 @@ Partial Public Class PaletteForm
             g.CompositingQuality = Drawing2D.CompositingQuality.HighSpeed
 
             cmp.DrawHoverImage(g)
+            g.Dispose()
             pbt.LargeImageList.Images.Add(gra)
 
 

@@ -86,6 +86,7 @@ Namespace App.Commands
 
             viewRegion.Union(restoreRegion)
             viewRegion.Union(viewRegionPre)
+            viewRegionPre.Dispose()
             viewRegionPre = restoreRegion.Clone()
 
             ' Converts to view space with the view's current transform.

@@ -108,7 +108,7 @@ Namespace App.Commands
 
                 'イベントハンドラを外す
                 If SplashForm._mainWindow IsNot Nothing Then
-                    RemoveHandler SplashForm._mainWindow.Activated, _
+                    RemoveHandler SplashForm._mainWindow.Ready, _
                                AddressOf mainWindow_Activated
                 End If
 
@@ -131,9 +131,10 @@ Namespace App.Commands
 
                 If (SplashForm._mainWindow IsNot Nothing) Then
                     ' Once the splash is closed, the main window is brought forward on its own
-                    ' thread.
+                    ' thread. BeginInvoke does not wait, since that thread may itself be waiting
+                    ' for this lock, and the window is bound now because the field is cleared below.
                     If (SplashForm._mainWindow.InvokeRequired) Then
-                        SplashForm._mainWindow.Invoke(New MethodInvoker(AddressOf CloseMainWindow))
+                        SplashForm._mainWindow.BeginInvoke(New MethodInvoker(AddressOf SplashForm._mainWindow.Activate))
                     Else
                         CloseMainWindow()
                     End If
@@ -173,7 +174,9 @@ Namespace App.Commands
         End Sub
 
         Private Shared Sub splash_Click(ByVal sender As Object, ByVal e As EventArgs)
-            SplashForm.CloseSplash()
+            ' Closed from a pool thread: CloseSplash may be running on the main thread, holding the
+            ' lock while it invokes onto this splash thread, which must stay free to answer.
+            ThreadPool.QueueUserWorkItem(Sub(state) SplashForm.CloseSplash())
         End Sub
 
         Private Shared Sub mainWindow_Activated(ByVal sender As Object, ByVal e As EventArgs)

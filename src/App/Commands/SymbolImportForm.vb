@@ -36,6 +36,8 @@ Namespace App.Commands
 
                     Using sr As New System.IO.StreamReader(fs, ec)
                         Dim l As String = sr.ReadLine()
+                        ' A title line is skipped, so it is neither checked nor imported.
+                        If hasTitle Then l = sr.ReadLine()
 
 
                         While l IsNot Nothing
@@ -360,6 +362,8 @@ Namespace App.Commands
                 roz.SymbolType.DrawPressedImage(g)
 
                 e.Graphics.DrawImage(bmp, e.Bounds.X + imgPos, e.Bounds.Y + imgPos)
+                g.Dispose()
+                bmp.Dispose()
 
                 ' Text starts _itemHeight pixels to the right, leaving a square slot for the icon.
                 Dim descArea As Rectangle = New Rectangle(e.Bounds.X + Me._itemHeight, e.Bounds.Y, e.Bounds.Width - Me._itemHeight, e.Bounds.Height)
@@ -419,6 +423,8 @@ Namespace App.Commands
                 item.SymbolType.DrawPressedImage(g)
 
                 e.Graphics.DrawImage(bmp, e.Bounds.X + imgPos, e.Bounds.Y + imgPos)
+                g.Dispose()
+                bmp.Dispose()
 
             End If
             Dim dpFont As New Font(cb.Font.FontFamily, cb.Font.Size)

@@ -87,9 +87,9 @@ Public Class SymbolListForm
         tvSymbols.Nodes.Add(ObjectRegistry.Current.RootNode)
     End Sub
     Private Sub SymbolList_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
-        ' Closing only hides the form, so the shared instance stays usable. Only owner closing
-        ' really closes it.
-        If e.CloseReason <> CloseReason.FormOwnerClosing Then
+        ' Closing only hides the form, so the shared instance stays usable. Owner closing, a
+        ' Windows shutdown and Application.Exit really close it.
+        If e.CloseReason <> CloseReason.FormOwnerClosing AndAlso e.CloseReason <> CloseReason.WindowsShutDown AndAlso e.CloseReason <> CloseReason.ApplicationExitCall Then
             e.Cancel = True
             Visible = False
             ' フォーカスを設定しないと、キャラットが残る

@@ -334,6 +334,7 @@ Public Class ResizeTool
 			End If
 			dashPen.DashStyle = DashStyle.Dash
 			g.DrawRectangle(dashPen, left.X, left.Y, right.X - left.X, right.Y - left.Y)
+			dashPen.Dispose()
 		End If
 
 		' リサイズコントロールを表示する
@@ -384,6 +385,7 @@ Public Class ResizeTool
 		Dim beforeObj As Matrix = CType(MainForm.Instance.CurrentView.Transform.Clone(), Matrix)
 		MainForm.Instance.CurrentView.Transform.Reset()
 		MainForm.Instance.CurrentView.Transform.Translate(beforeObj.OffsetX, beforeObj.OffsetY)
+		beforeObj.Dispose()
 		MainForm.Instance.CurrentView.Transform.Scale(nextRate, nextRate)
 
 		Dim center As PointF = MainForm.Instance.CoordinateChangeFromFormToSpace(MainForm.Instance.CanvasCenterX, MainForm.Instance.CanvasCenterY)

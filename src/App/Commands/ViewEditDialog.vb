@@ -44,8 +44,8 @@ Namespace App.Commands
         End Sub
 
         ''' <summary>
-        ''' Only digits and Backspace can be typed. Pasted text is not filtered, so an empty,
-        ''' non-numeric or too large value makes Integer.Parse throw on OK.
+        ''' Only digits and Backspace can be typed. Pasted text is not filtered; OK refuses an
+        ''' empty, non-numeric or too large value before anything changes.
         ''' </summary>
         Private Sub txtWidth_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs)
             If e.KeyChar < "0"c OrElse "9"c < e.KeyChar Then
@@ -64,6 +64,12 @@ Namespace App.Commands
         End Sub
 
         Private Sub button1_Click(sender As System.Object, e As System.EventArgs)
+
+            Dim size As Integer
+            If Not Integer.TryParse(txtWidth.Text, size) OrElse Not Integer.TryParse(txtHeight.Text, size) Then
+                MessageBox.Show("幅と高さには数値を入力してください。", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Return
+            End If
 
             ' UndoManager.Execute only records the command, so it is applied here first.
             If _DialogType = ViewEditMode.Create Then

@@ -200,41 +200,41 @@ Public Class EncodingTable
                     ' Each recognised escape scores 6 (2 per byte), and i += 2 plus the loop's
                     ' increment steps past the whole sequence. An unrecognised ESC scores 0, and
                     ' only the ESC itself is skipped.
-                    Dim matched As Boolean = (bytes(i + 1) = &H28 And bytes(i + 1) <= &H42)
+                    Dim matched As Boolean = (bytes(i + 1) = &H28 And bytes(i + 2) = &H42)
                     If matched Then
                         charset = JisCharset.Roman
                         score += 2 * 3
                         i += 2
                     Else
-                        matched = (bytes(i + 1) = &H28 And bytes(i + 1) <= &H4A)
+                        matched = (bytes(i + 1) = &H28 And bytes(i + 2) = &H4A)
 
                         If matched Then
                             charset = JisCharset.Hiragana
                             score += 2 * 3
                             i += 2
                         Else
-                            matched = (bytes(i + 1) = &H28 And bytes(i + 1) <= &H49)
+                            matched = (bytes(i + 1) = &H28 And bytes(i + 2) = &H49)
 
                             If matched Then
                                 charset = JisCharset.Katakana
                                 score += 2 * 3
                                 i += 2
                             Else
-                                matched = (bytes(i + 1) = &H24 And bytes(i + 1) <= &H40)
+                                matched = (bytes(i + 1) = &H24 And bytes(i + 2) = &H40)
 
                                 If matched Then
                                     charset = JisCharset.Kanji
                                     score += 2 * 3
                                     i += 2
                                 Else
-                                    matched = (bytes(i + 1) = &H24 And bytes(i + 1) <= &H42)
+                                    matched = (bytes(i + 1) = &H24 And bytes(i + 2) = &H42)
 
                                     If matched Then
                                         charset = JisCharset.Gaiji
                                         score += 2 * 3
                                         i += 2
                                     Else
-                                        matched = (bytes(i + 1) = &H24 And bytes(i + 1) <= &H44)
+                                        matched = (bytes(i + 1) = &H24 And bytes(i + 2) = &H44)
 
                                         If matched Then
                                             charset = JisCharset.Extended
@@ -276,7 +276,7 @@ Public Class EncodingTable
                         ' consumed alone.
                         Dim hasNext As Boolean = i <= UBound(bytes) - 1
                         If hasNext Then
-                            Dim matched As Boolean = (bytes(i) >= &H21 And bytes(i) <= &H7E And (bytes(i - 1) >= &H21 And bytes(i - 1) <= &H7E))
+                            Dim matched As Boolean = (bytes(i) >= &H21 And bytes(i) <= &H7E And (bytes(i + 1) >= &H21 And bytes(i + 1) <= &H7E))
                             If matched Then
                                 score += 2 * 2
                                 i += 1

@@ -171,6 +171,8 @@ Public Class Connector
 		Me.DrawArrowHead(g, MyBase._startSide, New PointF(MyBase._startOffset, MyBase._endOffset), New PointF(MyBase._sourceGap, MyBase._targetGap), Me.EndEnd, lineColor)
 		Me.DrawArrowHead(g, MyBase._startSide, New PointF(MyBase._sourceGap, MyBase._targetGap), New PointF(MyBase._startOffset, MyBase._endOffset), Me.StartEnd, lineColor)
 		g.DrawLine(linePen, MyBase._startOffset, MyBase._endOffset, MyBase._sourceGap, MyBase._targetGap)
+		linePen.Dispose()
+		backPen.Dispose()
 	End Sub
 
 	''' <summary>

@@ -36,6 +36,7 @@ Namespace App.Model
             Dim brush As System.Drawing.Brush = System.Drawing.Brushes.Black
             If Me.Selected Then
                 ' Replaces the dashed pen, so a selected connector is drawn solid red.
+                pen.Dispose()
                 pen = New System.Drawing.Pen(System.Drawing.Color.Red)
                 brush = System.Drawing.Brushes.Red
             End If
@@ -84,6 +85,7 @@ Namespace App.Model
             If Me.StartEnd.IsFilled Then pen.StartCap = System.Drawing.Drawing2D.LineCap.ArrowAnchor
             If Me.EndEnd.IsFilled Then pen.EndCap = System.Drawing.Drawing2D.LineCap.ArrowAnchor
             g.DrawLine(pen, Me._startOffset, Me._endOffset, Me._sourceGap, Me._targetGap)
+            pen.Dispose()
 
         End Sub
 

@@ -296,6 +296,7 @@ Namespace App.Model
                     ' glyphs.
                     imageGraphics.DrawPath(HaloPen, path)
                     imageGraphics.FillPath(MyBase.TextBrush, path)
+                    imageGraphics.Dispose()
                 Else
                     m_CachedImage = Nothing
                 End If
@@ -330,7 +331,7 @@ Namespace App.Model
                 fitHeight = size * Height / MyBase.Width
                 y += (size - fitHeight) / 2
             End If
-            DrawIconLeft(g, x, y)
+            g.DrawImage(If(Enabled AndAlso Active, m_SymbolData._sourceImage, m_SymbolData._sourceGrayImage), x, y, fitWidth, fitHeight)
         End Sub
 
         Public Overrides ReadOnly Property HitRegion As Region
@@ -340,7 +341,7 @@ Namespace App.Model
                 Dim margin As Integer = 5
                 Dim hitArea As Region = MyBase.HitRegion
                 If m_Alignment = Alignment.Center Then
-                    m_LabelRegion = New Region(New RectangleF(DisplayCenterX - m_TextSize.Width / 2 - margin, MyBase.DisplayCenterY - m_TextSize.Height / 4 - margin, m_TextSize.Width + margin * 2, m_TextSize.Height + margin * 2))
+                    m_LabelRegion = New Region(New RectangleF(DisplayCenterX - m_TextSize.Width / 2 - margin, MyBase.DisplayCenterY - m_TextSize.Height / 2 - margin, m_TextSize.Width + margin * 2, m_TextSize.Height + margin * 2))
                 ElseIf m_Alignment = Alignment.Bottom Then
                     m_LabelRegion = New Region(New RectangleF(DisplayCenterX - m_TextSize.Width / 2 - margin, DisplayBottom - m_TextSize.Height - margin, m_TextSize.Width + margin * 2, m_TextSize.Height + margin * 2))
                 End If

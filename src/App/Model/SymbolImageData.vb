@@ -76,6 +76,10 @@ Public Class SymbolImageData
 		gAtt.DrawImage(_sourceImage, New Rectangle(0, 0, _sourceImage.Width, _sourceImage.Height), 0, 0, _sourceImage.Width, _sourceImage.Height, GraphicsUnit.Pixel, imageAttr)
 		gUp.DrawImage(_hoverImage, New Rectangle(0, 0, _hoverImage.Width, _hoverImage.Height), 0, 0, _hoverImage.Width, _hoverImage.Height, GraphicsUnit.Pixel, imageAttr)
 		gIc.DrawImage(_pressedImage, New Rectangle(0, 0, _pressedImage.Width, _pressedImage.Height), 0, 0, _pressedImage.Width, _pressedImage.Height, GraphicsUnit.Pixel, imageAttr)
+		gAtt.Dispose()
+		gUp.Dispose()
+		gIc.Dispose()
+		imageAttr.Dispose()
 	End Sub
 
 	Public Sub DrawHoverImage(ByVal g As Graphics)

@@ -281,9 +281,9 @@ Public Class ObjectRegistry
         Dim doc As LabelNode = Nothing
         Dim sl As System.Collections.SortedList = Me.FindGroup(LabelNode.ParentName(docname))
 
-        ' FindGroup returns Nothing for an unknown type, so this indexing throws. A known type
-        ' without this ID yields Nothing.
-        doc = CType(sl(docname), LabelNode)
+        ' FindGroup returns Nothing for an unknown type or one with no objects, and then so does
+        ' this. A known type without this ID yields Nothing too.
+        If sl IsNot Nothing Then doc = CType(sl(docname), LabelNode)
 
         Return doc
     End Function
@@ -349,6 +349,7 @@ Public Class ObjectRegistry
             Else
                 od.DrawPressedImage(g)
             End If
+            g.Dispose()
             img.Images.Add(bmp)
         Next
 
