@@ -134,7 +134,7 @@ Public Class ImportTests
         Parts.Field(Of TextBox)(dialog, "txtSymbolName1").Text = "Box"
         Parts.Field(Of TextBox)(dialog, "txtSymbolName2").Text = "箱"
         Parts.Click(dialog, "btnOK_Click")
-        Assert.Equal("箱", Parts.Field(Of ListView)(PaletteForm.Instance, "pbt").Items(0).Text)
+        Assert.Equal("箱", Parts.Field(Of ListView)(PaletteForm.Instance, "lvTypes").Items(0).Text)
         Dim item As LabelNode = ObjectRegistry.Current.AddObject("Square")
         Assert.Equal("Box1", item.Label)
         Assert.Equal("箱1", item.Subtitle)
@@ -194,7 +194,7 @@ Public Class ImportTests
         Dim version As String = Nothing
         Dialogs.WhileShown(Sub() about.ShowDialog(), Sub(f)
                                                          version = Parts.Field(Of Label)(f, "lblVersion").Text
-                                                         Parts.Field(Of Button)(f, "button1").PerformClick()
+                                                         Parts.Field(Of Button)(f, "btnClose").PerformClick()
                                                      End Sub)
         Assert.Equal("Version 1.0.0", version)
         Assert.False(about.Visible)

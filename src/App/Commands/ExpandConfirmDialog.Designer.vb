@@ -56,8 +56,8 @@ Partial Class ExpandConfirmDialog
         Me.Name = "ExpandAction"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "ノードの展開"
-        AddHandler Me.FormClosing, AddressOf ExpandAction_FormClosing
-        AddHandler Me.Load, AddressOf ExpandAction_Load
+        AddHandler Me.FormClosing, AddressOf ExpandConfirmDialog_FormClosing
+        AddHandler Me.Load, AddressOf ExpandConfirmDialog_Load
         Me.ResumeLayout(False)
         Me.PerformLayout()
 

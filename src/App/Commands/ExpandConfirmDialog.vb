@@ -8,13 +8,13 @@ Partial Public Class ExpandConfirmDialog
     ''' <summary>
     ''' While true, the main form's zoom is turned off. Yes sets it to true.
     ''' </summary>
-    Public Shared Property EditorEnabled() As Boolean
+    Public Shared Property IsExpandEditing() As Boolean
         Get
-            Return _editorEnabled
+            Return _isExpandEditing
         End Get
         Set(ByVal value As Boolean)
-            _editorEnabled = value
-            If _editorEnabled Then
+            _isExpandEditing = value
+            If _isExpandEditing Then
                 MainForm.Instance.SetZoomEnabled(False)
             Else
                 MainForm.Instance.SetZoomEnabled(True)
@@ -26,33 +26,33 @@ Partial Public Class ExpandConfirmDialog
     ''' Blocks on the single shared dialog until a button closes it. _closeAllowed is cleared first,
     ''' so any other close is cancelled.
     ''' </summary>
-    Private Shared Sub setInfo(ByVal g As App.Model.ImageObject)
+    Private Shared Sub ShowPrompt(ByVal group As App.Model.ImageObject)
         ' ノードの設定
         _closeAllowed = False
-        ExpandTarget = g
+        ExpandTarget = group
         _dialog.ShowDialog()
     End Sub
 
 
 #Region "private_method"
 
-    Private Sub yes_button_Click(ByVal f_sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub yes_button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' ノードの設定
-        _declined = False
-        EditorEnabled = True
+        Declined = False
+        IsExpandEditing = True
         ' Must be set before Close, or FormClosing cancels the close.
         _closeAllowed = True
-        For Each p0 As App.Model.ImageObject In MainForm.Instance.CurrentView.Nodes.Values
-            p0.Selected = False
+        For Each node As App.Model.ImageObject In MainForm.Instance.CurrentView.Nodes.Values
+            node.Selected = False
         Next
         ExpandTarget.Highlighted = True
         ExpandTarget.Selected = True
-        LastResult = New CommandStack()
+        PendingCommands = New CommandStack()
         Me.Close()
     End Sub
 
-    Private Sub no_button_Click(ByVal f_sender As System.Object, ByVal e As System.EventArgs)
-        _declined = True
+    Private Sub no_button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Declined = True
         _closeAllowed = True
         Me.Close()
     End Sub
@@ -68,57 +68,57 @@ Partial Public Class ExpandConfirmDialog
     ''' group without lying inside it, or when it overlaps or contains any other node that is not
     ''' detached. Its own descendants are ignored.
     ''' </summary>
-    Public Shared Sub CheckSpace(ByVal g As App.Model.ImageObject)
-        Dim qki As Boolean = False
+    Public Shared Sub CheckSpace(ByVal group As App.Model.ImageObject)
+        Dim needsPrompt As Boolean = False
         ' 親の判定
-        Dim it As App.Model.ContainerShape = g.Members
-        If MainForm.Instance.CurrentView.Bounds.Contains(it.Bounds) = False Then
-            qki = True
+        Dim members As App.Model.ContainerShape = group.Members
+        If MainForm.Instance.CurrentView.Bounds.Contains(members.Bounds) = False Then
+            needsPrompt = True
         End If
 
         ' 子や孫に重なっていたら問題なし
         ' 他の親ノードと重なっていたら問題あり
-        For Each g0 As App.Model.ImageObject In MainForm.Instance.CurrentView.Nodes.Values
-            If g0 Is g Then Continue For
+        For Each other As App.Model.ImageObject In MainForm.Instance.CurrentView.Nodes.Values
+            If other Is group Then Continue For
 
-            If it.IsDescendant(g0) Then
+            If members.IsDescendant(other) Then
                 Continue For
             End If
 
-            If g0.Members.IsDescendant(g) Then
-                If g0.Members.Overlaps(it) Then
-                    If g0.Members.IsInside(it) Then
+            If other.Members.IsDescendant(group) Then
+                If other.Members.Overlaps(members) Then
+                    If other.Members.IsInside(members) Then
                         Continue For
                     Else
-                        qki = True
+                        needsPrompt = True
                         Exit For
                     End If
                 Else
                     Continue For
                 End If
             Else
-                If g0.IsDetached Then
+                If other.IsDetached Then
                     Continue For
                 End If
 
-                If it.IsInside(g0) OrElse _
-                    it.Overlaps(g0) Then
-                    qki = True
+                If members.IsInside(other) OrElse _
+                    members.Overlaps(other) Then
+                    needsPrompt = True
                     Exit For
                 End If
             End If
         Next
 
-        If qki Then
-            setInfo(g)
+        If needsPrompt Then
+            ShowPrompt(group)
         End If
     End Sub
 
-    Private Sub ExpandAction_Load(ByVal f_sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExpandConfirmDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
         TopMost = True
     End Sub
 
-    Private Sub ExpandAction_FormClosing(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub ExpandConfirmDialog_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
         If _closeAllowed Then
             e.Cancel = False
         Else
@@ -133,10 +133,10 @@ Partial Public Class ExpandConfirmDialog
     ''' One instance is created when the type is first used and reused for every prompt.
     ''' </summary>
     Private Shared _dialog As New ExpandConfirmDialog
-    Public Shared _declined As Boolean = False
-    Private Shared _editorEnabled As Boolean = False
+    Public Shared Declined As Boolean = False
+    Private Shared _isExpandEditing As Boolean = False
     Public Shared ExpandTarget As App.Model.ImageObject = Nothing
-    Public Shared LastResult As CommandStack = Nothing
+    Public Shared PendingCommands As CommandStack = Nothing
     Public Shared _closeAllowed As Boolean = False
 #End Region
 

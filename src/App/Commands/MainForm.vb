@@ -603,7 +603,7 @@ Partial Public Class MainForm
         m_selectY = e.Y
 
         'ノードの展開中
-        If ExpandConfirmDialog.EditorEnabled Then
+        If ExpandConfirmDialog.IsExpandEditing Then
 
             ExpandConfirmDialog.ExpandTarget.Highlighted = False
 
@@ -613,7 +613,7 @@ Partial Public Class MainForm
                 Dim dialogResult As DialogResult = MessageBox.Show("処理を中止しますか？", "ノードの展開", _
                                                                    MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If dialogResult = DialogResult.Yes Then
-                    ExpandConfirmDialog.EditorEnabled = False
+                    ExpandConfirmDialog.IsExpandEditing = False
                     ExpandConfirmDialog.ExpandTarget.IsAttached = False
                     ExpandConfirmDialog.ExpandTarget.Highlighted = True
                     m_currentView.MarkLinksDirty()
@@ -840,7 +840,7 @@ Partial Public Class MainForm
 
     Private Sub pb_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pb.MouseDoubleClick
 
-        If ExpandConfirmDialog.EditorEnabled Then
+        If ExpandConfirmDialog.IsExpandEditing Then
             Exit Sub
         End If
 
@@ -2490,7 +2490,7 @@ Partial Public Class MainForm
             Return
         End If
 
-        If ExpandConfirmDialog.EditorEnabled Then
+        If ExpandConfirmDialog.IsExpandEditing Then
             Return
         End If
 
@@ -2511,7 +2511,7 @@ Partial Public Class MainForm
             Return
         End If
 
-        If ExpandConfirmDialog.EditorEnabled Then
+        If ExpandConfirmDialog.IsExpandEditing Then
             Return
         End If
 
@@ -2751,23 +2751,23 @@ Partial Public Class MainForm
 
     Private Sub expand(ByVal n As ImageObject)
 
-        ' CheckSpace may decline, and _declined is reset after every call. If expand editing
-        ' starts, the command waits on LastResult instead of being recorded now.
+        ' CheckSpace may decline, and Declined is reset after every call. If expand editing
+        ' starts, the command waits on PendingCommands instead of being recorded now.
         ExpandConfirmDialog.CheckSpace(n)
 
-        If Not ExpandConfirmDialog._declined Then
+        If Not ExpandConfirmDialog.Declined Then
             Dim command As ObjectHiddenCommand = New ObjectHiddenCommand(n.Name, True)
             command.Apply()
 
-            If ExpandConfirmDialog.EditorEnabled Then
-                ExpandConfirmDialog.LastResult.Push(command)
+            If ExpandConfirmDialog.IsExpandEditing Then
+                ExpandConfirmDialog.PendingCommands.Push(command)
                 tssExplain.Text = "展開したい位置に移動してください。"
             Else
                 UndoManager.Execute(command)
             End If
         End If
 
-        ExpandConfirmDialog._declined = False
+        ExpandConfirmDialog.Declined = False
 
     End Sub
 

@@ -12,53 +12,53 @@ Partial Class PaletteForm
     End Sub
 
     Private Sub InitializeComponent()
-        Me.pbt = New System.Windows.Forms.ListView
-        Me.VdnMainPnl = New System.Windows.Forms.Panel
-        Me.VdnCtlSysBtn = New System.Windows.Forms.Button
-        Me.VdnMainPnl.SuspendLayout()
+        Me.lvTypes = New System.Windows.Forms.ListView
+        Me.pnlMain = New System.Windows.Forms.Panel
+        Me.btnClose = New System.Windows.Forms.Button
+        Me.pnlMain.SuspendLayout()
         Me.SuspendLayout()
         '
-        'pbt
+        'lvTypes
         '
-        Me.pbt.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.pbt.Location = New System.Drawing.Point(0, 20)
-        Me.pbt.MultiSelect = False
-        Me.pbt.Name = "listView1"
-        Me.pbt.Size = New System.Drawing.Size(263, 253)
-        Me.pbt.TabIndex = 4
-        Me.pbt.TileSize = New System.Drawing.Size(64, 64)
-        Me.pbt.UseCompatibleStateImageBehavior = False
-        AddHandler Me.pbt.ItemDrag, AddressOf pbt_ItemDrag
-        AddHandler Me.pbt.MouseDoubleClick, AddressOf pbt_MouseDoubleClick
-        AddHandler Me.pbt.MouseEnter, AddressOf pbt_MouseEnter
+        Me.lvTypes.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.lvTypes.Location = New System.Drawing.Point(0, 20)
+        Me.lvTypes.MultiSelect = False
+        Me.lvTypes.Name = "listView1"
+        Me.lvTypes.Size = New System.Drawing.Size(263, 253)
+        Me.lvTypes.TabIndex = 4
+        Me.lvTypes.TileSize = New System.Drawing.Size(64, 64)
+        Me.lvTypes.UseCompatibleStateImageBehavior = False
+        AddHandler Me.lvTypes.ItemDrag, AddressOf lvTypes_ItemDrag
+        AddHandler Me.lvTypes.MouseDoubleClick, AddressOf lvTypes_MouseDoubleClick
+        AddHandler Me.lvTypes.MouseEnter, AddressOf lvTypes_MouseEnter
         '
-        'VdnMainPnl
+        'pnlMain
         '
-        Me.VdnMainPnl.Controls.Add(Me.VdnCtlSysBtn)
-        Me.VdnMainPnl.Controls.Add(Me.pbt)
-        Me.VdnMainPnl.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.VdnMainPnl.Location = New System.Drawing.Point(0, 0)
-        Me.VdnMainPnl.Name = "panel1"
-        Me.VdnMainPnl.Size = New System.Drawing.Size(263, 273)
-        Me.VdnMainPnl.TabIndex = 5
-        AddHandler Me.VdnMainPnl.Paint, AddressOf VdnMainPnl_Paint
-        AddHandler Me.VdnMainPnl.MouseDown, AddressOf VdnMainPnl_MouseDown
-        AddHandler Me.VdnMainPnl.MouseEnter, AddressOf VdnMainPnl_MouseEnter
-        AddHandler Me.VdnMainPnl.MouseMove, AddressOf VdnMainPnl_MouseMove
-        AddHandler Me.VdnMainPnl.MouseUp, AddressOf VdnMainPnl_MouseUp
+        Me.pnlMain.Controls.Add(Me.btnClose)
+        Me.pnlMain.Controls.Add(Me.lvTypes)
+        Me.pnlMain.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlMain.Location = New System.Drawing.Point(0, 0)
+        Me.pnlMain.Name = "panel1"
+        Me.pnlMain.Size = New System.Drawing.Size(263, 273)
+        Me.pnlMain.TabIndex = 5
+        AddHandler Me.pnlMain.Paint, AddressOf pnlMain_Paint
+        AddHandler Me.pnlMain.MouseDown, AddressOf pnlMain_MouseDown
+        AddHandler Me.pnlMain.MouseEnter, AddressOf pnlMain_MouseEnter
+        AddHandler Me.pnlMain.MouseMove, AddressOf pnlMain_MouseMove
+        AddHandler Me.pnlMain.MouseUp, AddressOf pnlMain_MouseUp
         '
-        'VdnCtlSysBtn
+        'btnClose
         '
-        Me.VdnCtlSysBtn.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.VdnCtlSysBtn.Location = New System.Drawing.Point(248, 5)
-        Me.VdnCtlSysBtn.Name = "button1"
-        Me.VdnCtlSysBtn.Size = New System.Drawing.Size(11, 11)
-        Me.VdnCtlSysBtn.TabIndex = 5
-        Me.VdnCtlSysBtn.UseVisualStyleBackColor = True
-        AddHandler Me.VdnCtlSysBtn.Click, AddressOf cls_Click
-        AddHandler Me.VdnCtlSysBtn.Paint, AddressOf cls_Paint
-        AddHandler Me.VdnCtlSysBtn.MouseDown, AddressOf cls_MouseDown
-        AddHandler Me.VdnCtlSysBtn.MouseUp, AddressOf cls_MouseUp
+        Me.btnClose.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.btnClose.Location = New System.Drawing.Point(248, 5)
+        Me.btnClose.Name = "button1"
+        Me.btnClose.Size = New System.Drawing.Size(11, 11)
+        Me.btnClose.TabIndex = 5
+        Me.btnClose.UseVisualStyleBackColor = True
+        AddHandler Me.btnClose.Click, AddressOf btnClose_Click
+        AddHandler Me.btnClose.Paint, AddressOf btnClose_Paint
+        AddHandler Me.btnClose.MouseDown, AddressOf btnClose_MouseDown
+        AddHandler Me.btnClose.MouseUp, AddressOf btnClose_MouseUp
         '
         'Palette
         '
@@ -66,22 +66,22 @@ Partial Class PaletteForm
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(263, 273)
         Me.ControlBox = False
-        Me.Controls.Add(Me.VdnMainPnl)
+        Me.Controls.Add(Me.pnlMain)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.Name = "Palette"
         Me.ShowInTaskbar = False
-        AddHandler Me.Activated, AddressOf Palette_Activated
-        AddHandler Me.FormClosing, AddressOf Palette_FormClosing
-        AddHandler Me.Load, AddressOf Palette_Load
-        Me.VdnMainPnl.ResumeLayout(False)
+        AddHandler Me.Activated, AddressOf PaletteForm_Activated
+        AddHandler Me.FormClosing, AddressOf PaletteForm_FormClosing
+        AddHandler Me.Load, AddressOf PaletteForm_Load
+        Me.pnlMain.ResumeLayout(False)
         Me.ResumeLayout(False)
 
     End Sub
 
     Private components As System.ComponentModel.IContainer
-    Private pbt As System.Windows.Forms.ListView
-    Private VdnMainPnl As System.Windows.Forms.Panel
-    Private VdnCtlSysBtn As System.Windows.Forms.Button
+    Private lvTypes As System.Windows.Forms.ListView
+    Private pnlMain As System.Windows.Forms.Panel
+    Private btnClose As System.Windows.Forms.Button
 
 End Class
 End Namespace

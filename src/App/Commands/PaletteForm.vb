@@ -4,12 +4,12 @@ Partial Public Class PaletteForm
     ''' <summary>
     ''' Close button side and margin in pixels. RefreshItems uses its own 32-pixel icon size.
     ''' </summary>
-    Private Const MINSIZ As Integer = 11
-    Private Const SPQLSZ As Integer = 2
+    Private Const CloseButtonSize As Integer = 11
+    Private Const CaptionMargin As Integer = 2
 
     Public Shared ReadOnly Property Instance() As PaletteForm
         Get
-            Return _Plt
+            Return _instance
         End Get
     End Property
 
@@ -17,45 +17,45 @@ Partial Public Class PaletteForm
         InitializeComponent()
     End Sub
 
-    Private Sub Palette_Load(ByVal f_sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PaletteForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
         RefreshItems()
 
         ' 限定初期化
-        VdnCtlSysBtn.Width = MINSIZ
-        VdnCtlSysBtn.Height = MINSIZ
+        btnClose.Width = CloseButtonSize
+        btnClose.Height = CloseButtonSize
         ' Pins the close button to the top-right corner: 263 - 2 - 11 = 250 across and 2 down. The
         ' list, docked to the bottom, is then sized to 273 - 11 - 4 - 2 = 256, leaving a 17-pixel
         ' title band above it.
-        VdnCtlSysBtn.Location = New Point(VdnMainPnl.Width - SPQLSZ - MINSIZ, SPQLSZ)
+        btnClose.Location = New Point(pnlMain.Width - CaptionMargin - CloseButtonSize, CaptionMargin)
 
         ' ListView reset
-        pbt.Height = VdnMainPnl.Height - MINSIZ - SPQLSZ * 2 - SPQLSZ
+        lvTypes.Height = pnlMain.Height - CloseButtonSize - CaptionMargin * 2 - CaptionMargin
     End Sub
 
     ''' <summary>
     ''' The title band is painted by hand, its height taken from where the list begins, minus 3.
     ''' </summary>
-    Private Sub VdnMainPnl_Paint(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub pnlMain_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         ' Palette title
-        e.Graphics.FillRectangle(System.Drawing.SystemBrushes.ActiveCaption, 1, 1, pbt.Width - 2, pbt.Location.Y - 3)
-        e.Graphics.DrawString("パレット", Me.Font, Brushes.White, VdnMainPnl.Location.X + 2, VdnMainPnl.Location.Y + 2, StringFormat.GenericDefault)
+        e.Graphics.FillRectangle(System.Drawing.SystemBrushes.ActiveCaption, 1, 1, lvTypes.Width - 2, lvTypes.Location.Y - 3)
+        e.Graphics.DrawString("パレット", Me.Font, Brushes.White, pnlMain.Location.X + 2, pnlMain.Location.Y + 2, StringFormat.GenericDefault)
     End Sub
 
-    Private Sub cls_Paint(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub btnClose_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
         '特定のコントロールボタンの描画
-        If TebBtn Then
-            ' Drawn pushed while TebBtn is set, which the button's MouseDown sets and MouseUp
+        If _closePressed Then
+            ' Drawn pushed while _closePressed is set, which the button's MouseDown sets and MouseUp
             ' clears.
-            System.Windows.Forms.ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, MINSIZ, MINSIZ, Windows.Forms.CaptionButton.Close, Windows.Forms.ButtonState.Pushed)
+            System.Windows.Forms.ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, CloseButtonSize, CloseButtonSize, Windows.Forms.CaptionButton.Close, Windows.Forms.ButtonState.Pushed)
         Else
-            System.Windows.Forms.ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, MINSIZ, MINSIZ, Windows.Forms.CaptionButton.Close, Windows.Forms.ButtonState.Normal)
+            System.Windows.Forms.ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, CloseButtonSize, CloseButtonSize, Windows.Forms.CaptionButton.Close, Windows.Forms.ButtonState.Normal)
         End If
     End Sub
 
     ''' <summary>
     ''' The drop payload is the item's Tag, the type's initial name, offered as a copy.
     ''' </summary>
-    Private Sub pbt_ItemDrag(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.ItemDragEventArgs)
+    Private Sub lvTypes_ItemDrag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemDragEventArgs)
         Dim currentItem As ListViewItem = e.Item
         DoDragDrop(currentItem.Tag.ToString, DragDropEffects.Copy)
     End Sub
@@ -64,7 +64,7 @@ Partial Public Class PaletteForm
     ''' Any close other than the owner closing only hides the form, so the single instance can be
     ''' shown again later.
     ''' </summary>
-    Private Sub Palette_FormClosing(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub PaletteForm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
         If e.CloseReason = System.Windows.Forms.CloseReason.FormOwnerClosing OrElse e.CloseReason = System.Windows.Forms.CloseReason.WindowsShutDown OrElse e.CloseReason = System.Windows.Forms.CloseReason.ApplicationExitCall Then
         Else
             e.Cancel = True
@@ -73,114 +73,114 @@ Partial Public Class PaletteForm
         End If
     End Sub
 
-    Private Sub pbt_MouseEnter(ByVal f_sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lvTypes_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Me.Focus()
-        VdnMainPnl.Select()
+        pnlMain.Select()
     End Sub
-    Private Sub VdnMainPnl_MouseEnter(ByVal f_sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub pnlMain_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Me.Focus()
-        VdnMainPnl.Select()
+        pnlMain.Select()
     End Sub
 
 
     ' 左クリック検知のみ
-    Private Sub VdnMainPnl_MouseDown(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub pnlMain_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' The press point stays fixed in panel coordinates because the panel moves with the form.
         ' Each move shifts the form by the offset from that point.
         If e.Button = Windows.Forms.MouseButtons.Left Then
             _dragging = True
-            NeeMvmPnt = New Point(e.X, e.Y)
+            _dragStart = New Point(e.X, e.Y)
         End If
     End Sub
-    Private Sub VdnMainPnl_MouseUp(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub pnlMain_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         _dragging = False
     End Sub
-    Private Sub VdnMainPnl_MouseMove(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub pnlMain_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If _dragging Then
-                Me.Left += e.X - NeeMvmPnt.X
-                Me.Top += e.Y - NeeMvmPnt.Y
+                Me.Left += e.X - _dragStart.X
+                Me.Top += e.Y - _dragStart.Y
             End If
         End If
     End Sub
 
-    Private Sub cls_Click(ByVal f_sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Me.Close()
     End Sub
-    Private Sub cls_MouseDown(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        TebBtn = True
+    Private Sub btnClose_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        _closePressed = True
     End Sub
-    Private Sub cls_MouseUp(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        TebBtn = False
+    Private Sub btnClose_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        _closePressed = False
     End Sub
 
-    Private Sub Palette_Activated(ByVal f_sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PaletteForm_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Clears the previous selection each time the palette is activated.
-        If pbt.FocusedItem Is Nothing Then
+        If lvTypes.FocusedItem Is Nothing Then
         Else
-            pbt.FocusedItem.Selected = False
+            lvTypes.FocusedItem.Selected = False
         End If
     End Sub
 
-    Private Sub pbt_MouseDoubleClick(ByVal f_sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-        Dim lvi As ListViewItem
-        Dim ti As String
-        lvi = pbt.GetItemAt(e.X, e.Y)
-        If lvi Is Nothing Then Exit Sub
-        ti = lvi.Tag.ToString
-        Dim kad As App.Model.SymbolImageData = Brilenex.Container.ObjectRegistry.ObjectTypes(ti)
-        Dim tkm As New SymbolImageForm(kad)
-        tkm.ShowDialog()
-        tkm.Dispose()
+    Private Sub lvTypes_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Dim item As ListViewItem
+        Dim typeName As String
+        item = lvTypes.GetItemAt(e.X, e.Y)
+        If item Is Nothing Then Exit Sub
+        typeName = item.Tag.ToString
+        Dim symbol As App.Model.SymbolImageData = Brilenex.Container.ObjectRegistry.ObjectTypes(typeName)
+        Dim dialog As New SymbolImageForm(symbol)
+        dialog.ShowDialog()
+        dialog.Dispose()
     End Sub
 
     Public Sub RefreshItems()
 
-        Dim LRGHGT As Integer = 32
-        pbt.Items.Clear()
-        pbt.LargeImageList = New ImageList
-        pbt.LargeImageList.ImageSize = New Size(LRGHGT, LRGHGT)
-        pbt.LargeImageList.ColorDepth = Windows.Forms.ColorDepth.Depth32Bit
+        Dim iconSide As Integer = 32
+        lvTypes.Items.Clear()
+        lvTypes.LargeImageList = New ImageList
+        lvTypes.LargeImageList.ImageSize = New Size(iconSide, iconSide)
+        lvTypes.LargeImageList.ColorDepth = Windows.Forms.ColorDepth.Depth32Bit
 
         Dim imageIndex As Integer = 0
 
         ' Items appear in _index order. Two types with the same _index make SortedList.Add throw.
-        Dim orderBySrl As New SortedList(Of Integer, App.Model.SymbolImageData)
-        For Each cmp As App.Model.SymbolImageData In Brilenex.Container.ObjectRegistry.ObjectTypes.Values
-            orderBySrl.Add(cmp._index, cmp)
+        Dim byIndex As New SortedList(Of Integer, App.Model.SymbolImageData)
+        For Each symbol As App.Model.SymbolImageData In Brilenex.Container.ObjectRegistry.ObjectTypes.Values
+            byIndex.Add(symbol._index, symbol)
         Next
 
-        For Each cmp As App.Model.SymbolImageData In orderBySrl.Values
-            Dim gra As Bitmap = New Bitmap(32, 32, Imaging.PixelFormat.Format32bppPArgb)
+        For Each symbol As App.Model.SymbolImageData In byIndex.Values
+            Dim icon As Bitmap = New Bitmap(iconSide, iconSide, Imaging.PixelFormat.Format32bppPArgb)
 
-            Dim g As Graphics = Graphics.FromImage(gra)
+            Dim g As Graphics = Graphics.FromImage(icon)
             g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
             g.CompositingQuality = Drawing2D.CompositingQuality.HighSpeed
 
-            cmp.DrawHoverImage(g)
+            symbol.DrawHoverImage(g)
             g.Dispose()
-            pbt.LargeImageList.Images.Add(gra)
+            lvTypes.LargeImageList.Images.Add(icon)
 
 
             ' imageIndex counts the images added so far, keeping each item paired with the icon
             ' drawn for it.
-            Dim i1 As ListViewItem = pbt.Items.Add(cmp._currentText, imageIndex)
-            i1.Tag = cmp._initialName
+            Dim item As ListViewItem = lvTypes.Items.Add(symbol._currentText, imageIndex)
+            item.Tag = symbol._initialName
             imageIndex += 1
 
         Next
 
     End Sub
 
-    Public Sub SetListEnabled(ByVal wtr As Boolean)
-        pbt.Enabled = wtr
+    Public Sub SetListEnabled(ByVal enabled As Boolean)
+        lvTypes.Enabled = enabled
     End Sub
 
     'private_field
-    Private Shared _Plt As New PaletteForm
-    Private NeeMvmPnt As Point
+    Private Shared _instance As New PaletteForm
+    Private _dragStart As Point
     Private _dragging As Boolean
-    Private TebBtn As Boolean
+    Private _closePressed As Boolean
 
 End Class
 End Namespace

@@ -111,12 +111,12 @@ Namespace App.Commands
                 Next
                 cc.Apply()
 
-                ' While EditorEnabled is set, this move joins LastResult and runs as one undo unit
+                ' While IsExpandEditing is set, this move joins PendingCommands and runs as one undo unit
                 ' with it. The flag is cleared, so only one move joins.
-                If ExpandConfirmDialog.EditorEnabled Then
-                    ExpandConfirmDialog.EditorEnabled = False
-                    ExpandConfirmDialog.LastResult.Push(cc)
-                    UndoManager.Execute(ExpandConfirmDialog.LastResult)
+                If ExpandConfirmDialog.IsExpandEditing Then
+                    ExpandConfirmDialog.IsExpandEditing = False
+                    ExpandConfirmDialog.PendingCommands.Push(cc)
+                    UndoManager.Execute(ExpandConfirmDialog.PendingCommands)
                     MainForm.Instance.SetStatusText("")
                 Else
                     UndoManager.Execute(cc)

@@ -12,7 +12,7 @@ Namespace App.Commands
         Private Shared _mainWindow As MainForm = Nothing
 
         Private Shared splashThread As Thread = Nothing
-        Private Shared ReadOnly isThreadManip As Object = New Object()
+        Private Shared ReadOnly threadLock As Object = New Object()
         Private Shared waitStartup As ManualResetEvent = Nothing
 
         ''' <summary>
@@ -22,11 +22,11 @@ Namespace App.Commands
         Public Sub New(ByVal isSplash As Boolean)
             InitializeComponent()
             If isSplash Then
-                button1.Visible = False
+                btnClose.Visible = False
                 lblText.Visible = False
                 llmail.Visible = False
             Else
-                button1.Visible = True
+                btnClose.Visible = True
                 lblText.Visible = True
                 llmail.Visible = True
             End If
@@ -64,7 +64,7 @@ Namespace App.Commands
         ''' without doing anything.
         ''' </summary>
         Public Shared Shadows Sub Show(ByVal owner As MainForm)
-            SyncLock isThreadManip
+            SyncLock threadLock
 
                 ' ActiveSplash is only assigned once the thread runs, so the thread check also
                 ' covers the gap before the window exists.
@@ -76,7 +76,7 @@ Namespace App.Commands
                 If SplashForm._mainWindow IsNot Nothing Then
                     ' The owner's Ready event ends the splash through CloseSplash.
                     AddHandler SplashForm._mainWindow.Ready, _
-                               New EventHandler(AddressOf mainWindow_Activated)
+                               New EventHandler(AddressOf mainWindow_Ready)
                 End If
 
                 ' Stays unset until the splash is first activated. CloseSplash waits on it, so a
@@ -100,7 +100,7 @@ Namespace App.Commands
         Public Shared Sub CloseSplash()
             ' The lock is held for the whole teardown, so Show cannot start a new thread until the
             ' fields are cleared.
-            SyncLock isThreadManip
+            SyncLock threadLock
 
                 If splashThread Is Nothing Then
                     Return
@@ -109,7 +109,7 @@ Namespace App.Commands
                 'イベントハンドラを外す
                 If SplashForm._mainWindow IsNot Nothing Then
                     RemoveHandler SplashForm._mainWindow.Ready, _
-                               AddressOf mainWindow_Activated
+                               AddressOf mainWindow_Ready
                 End If
 
                 If waitStartup IsNot Nothing Then
@@ -136,7 +136,7 @@ Namespace App.Commands
                     If (SplashForm._mainWindow.InvokeRequired) Then
                         SplashForm._mainWindow.BeginInvoke(New MethodInvoker(AddressOf SplashForm._mainWindow.Activate))
                     Else
-                        CloseMainWindow()
+                        ActivateMainWindow()
                     End If
                 End If
 
@@ -167,7 +167,7 @@ Namespace App.Commands
             End If
         End Sub
 
-        Private Shared Sub CloseMainWindow()
+        Private Shared Sub ActivateMainWindow()
             If Not SplashForm._mainWindow.IsDisposed Then
                 SplashForm._mainWindow.Activate()
             End If
@@ -179,7 +179,7 @@ Namespace App.Commands
             ThreadPool.QueueUserWorkItem(Sub(state) SplashForm.CloseSplash())
         End Sub
 
-        Private Shared Sub mainWindow_Activated(ByVal sender As Object, ByVal e As EventArgs)
+        Private Shared Sub mainWindow_Ready(ByVal sender As Object, ByVal e As EventArgs)
             SplashForm.CloseSplash()
         End Sub
 
@@ -195,22 +195,22 @@ Namespace App.Commands
         ''' True between MouseDown and MouseUp, so the close glyph paints pushed while the button is
         ''' held.
         ''' </summary>
-        Private canceled As Boolean
-        Private Sub button1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
-            If canceled Then
-                ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, button1.Width, button1.Height, CaptionButton.Close, ButtonState.Pushed)
+        Private _closePressed As Boolean
+        Private Sub btnClose_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+            If _closePressed Then
+                ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, btnClose.Width, btnClose.Height, CaptionButton.Close, ButtonState.Pushed)
             Else
-                ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, button1.Width, button1.Height, CaptionButton.Close, ButtonState.Flat)
+                ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, btnClose.Width, btnClose.Height, CaptionButton.Close, ButtonState.Flat)
             End If
         End Sub
-        Private Sub button1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
-            canceled = True
+        Private Sub btnClose_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+            _closePressed = True
         End Sub
-        Private Sub button1_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
-            canceled = False
+        Private Sub btnClose_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+            _closePressed = False
         End Sub
 
-        Private Sub button1_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub btnClose_Click(ByVal sender As Object, ByVal e As EventArgs)
             Me.Close()
         End Sub
 

@@ -9,13 +9,13 @@ Public Class SymbolImageForm
 
 	Private _symbol As SymbolImageData
 
-	Public Sub New(ByVal wUserControl_Image As SymbolImageData)
+	Public Sub New(ByVal symbol As SymbolImageData)
 		InitializeComponent()
 
-		_symbol = wUserControl_Image
+		_symbol = symbol
 	End Sub
 
-	Private Sub SymbolImageConfiguration_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub SymbolImageForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
 		txtSymbolName1.Text = _symbol._currentName
 		txtSymbolName2.Text = _symbol._currentText
 	End Sub
@@ -36,8 +36,8 @@ Public Class SymbolImageForm
 	Private Sub pictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
 		' Integer division centers the image: a 201-wide box and a 51-wide image give x = 75. A
 		' larger image gets a negative offset and is clipped on both sides.
-		Dim x As Single = CSng((pictureBox1.Width - _symbol._sourceImage.Width) \ 2)
-		Dim y As Single = CSng((pictureBox1.Height - _symbol._sourceImage.Height) \ 2)
+		Dim x As Single = (pictureBox1.Width - _symbol._sourceImage.Width) \ 2
+		Dim y As Single = (pictureBox1.Height - _symbol._sourceImage.Height) \ 2
 
 		e.Graphics.DrawImage(_symbol._sourceImage, x, y, CSng(_symbol._sourceImage.Width), CSng(_symbol._sourceImage.Height))
 	End Sub

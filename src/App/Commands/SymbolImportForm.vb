@@ -10,21 +10,21 @@ Namespace App.Commands
 #Region "コンストラクタ"
 
         ''' <summary>
-        ''' Reads rows of "full name,display name 1,display name 2". vRet is False if any row fails
-        ''' ValidateRow or the file cannot be read, and mRet then holds the message of the last
-        ''' failure. dRet counts rows whose full name is not yet in the registry. Invalid rows are
+        ''' Reads rows of "full name,display name 1,display name 2". isValid is False if any row fails
+        ''' ValidateRow or the file cannot be read, and message then holds the message of the last
+        ''' failure. newCount counts rows whose full name is not yet in the registry. Invalid rows are
         ''' still kept.
         ''' </summary>
-        Public Sub New(ByVal fileName As String, ByVal hasTitle As Boolean, ByVal ConTanaParent As CommandBatch, ByRef vRet As Boolean, ByRef mRet As String, ByRef dRet As Integer)
+        Public Sub New(ByVal fileName As String, ByVal hasTitle As Boolean, ByVal batch As CommandBatch, ByRef isValid As Boolean, ByRef message As String, ByRef newCount As Integer)
 
             Me.InitializeComponent()
 
-            vRet = True
-            Dim exists As Boolean = True
-            dRet = 0
-            Me._importBatch = ConTanaParent
+            isValid = True
+            Dim allRegistered As Boolean = True
+            newCount = 0
+            Me._importBatch = batch
 
-            Dim objList As New List(Of String())
+            Dim rows As New List(Of String())
 
             ' Only IOException is caught; any other exception leaves the constructor.
             Try
@@ -35,34 +35,34 @@ Namespace App.Commands
                     Dim ec As System.Text.Encoding = App.Files.EncodingDetector.DetectEncoding(fs)
 
                     Using sr As New System.IO.StreamReader(fs, ec)
-                        Dim l As String = sr.ReadLine()
+                        Dim line As String = sr.ReadLine()
                         ' A title line is skipped, so it is neither checked nor imported.
-                        If hasTitle Then l = sr.ReadLine()
+                        If hasTitle Then line = sr.ReadLine()
 
 
-                        While l IsNot Nothing
+                        While line IsNot Nothing
                             '取り込み対象ファイルのデータ取得
 
-                            Dim onaLine() As String = l.Split(","c)
+                            Dim fields() As String = line.Split(","c)
 
 
                             ' Plain Split with no quoting: a field containing a comma gives more
                             ' than three columns and fails validation. Index 0 always exists, even
                             ' on a blank line.
-                            If Not ValidateRow(onaLine, mRet) Then
-                                vRet = False
+                            If Not ValidateRow(fields, message) Then
+                                isValid = False
                             End If
 
-                            If Brilenex.Container.ObjectRegistry.Current.FindObjectByName(onaLine(0)) Is Nothing Then
-                                exists = False
+                            If Brilenex.Container.ObjectRegistry.Current.FindObjectByName(fields(0)) Is Nothing Then
+                                allRegistered = False
 
-                                dRet = dRet + 1
+                                newCount = newCount + 1
                             End If
 
 
-                            objList.Add(onaLine)
+                            rows.Add(fields)
 
-                            l = sr.ReadLine()
+                            line = sr.ReadLine()
                         End While
 
                         sr.Close()
@@ -77,9 +77,9 @@ Namespace App.Commands
 
             Catch ex As System.IO.IOException
 
-                vRet = False
+                isValid = False
 
-                mRet = ex.Message
+                message = ex.Message
 
                 Exit Sub
 
@@ -88,11 +88,11 @@ Namespace App.Commands
 
 
 
-            ' exists stays True only if every row is already in the registry. An empty file also
+            ' allRegistered stays True only if every row is already in the registry. An empty file also
             ' ends here and is reported as already imported.
-            If exists Then
-                mRet = "既に取り込まれています。"
-                vRet = False
+            If allRegistered Then
+                message = "既に取り込まれています。"
+                isValid = False
 
                 Exit Sub
 
@@ -101,7 +101,7 @@ Namespace App.Commands
 
             ' _importRows is set only on success; after the early exits it stays the empty list
             ' from the field.
-            Me._importRows = objList
+            Me._importRows = rows
 
         End Sub
 
@@ -109,15 +109,15 @@ Namespace App.Commands
         ''' Builds rows from names alone: the full name and display name 1 are both the name, and
         ''' display name 2 is empty.
         ''' </summary>
-        Public Sub New(ByVal objNameList As List(Of String), ByVal hasTitle As Boolean, ByVal ConTanaParent As CommandBatch, ByRef vRet As Boolean, ByRef mRet As String)
+        Public Sub New(ByVal objNameList As List(Of String), ByVal hasTitle As Boolean, ByVal batch As CommandBatch, ByRef isValid As Boolean, ByRef message As String)
 
             Me.InitializeComponent()
 
-            vRet = True
+            isValid = True
 
-            Me._importBatch = ConTanaParent
+            Me._importBatch = batch
 
-            Dim objList As New List(Of String())
+            Dim rows As New List(Of String())
 
             For Each objName As String In objNameList
 
@@ -125,16 +125,15 @@ Namespace App.Commands
                 data(0) = objName
                 data(1) = objName
                 data(2) = ""
-                Dim item As String() = data
 
-                If Not ValidateRow(item, mRet) Then
-                    vRet = False
+                If Not ValidateRow(data, message) Then
+                    isValid = False
                 End If
-                objList.Add(item)
+                rows.Add(data)
 
             Next
 
-            Me._importRows = objList
+            Me._importRows = rows
 
         End Sub
 
@@ -142,7 +141,7 @@ Namespace App.Commands
         ''' Item height 20 replaces the designer's 12 for all three owner-drawn controls, and the
         ''' icon offsets below are computed from it.
         ''' </summary>
-        Private Sub SymbolImporter_Load(sender As Object, e As EventArgs)
+        Private Sub SymbolImportForm_Load(sender As Object, e As EventArgs)
 
             btnRight.Enabled = False
 
@@ -235,11 +234,11 @@ Namespace App.Commands
         ''' </summary>
         Private Sub btnRight_Click(sender As Object, e As EventArgs)
 
-            Dim objType As SymbolTypeItem = CType(Me.cmbSymbol.SelectedItem, SymbolTypeItem)
+            Dim selectedType As SymbolTypeItem = CType(Me.cmbSymbol.SelectedItem, SymbolTypeItem)
 
-            For Each objInfo As ImportItem In lbImportObjects.SelectedItems
+            For Each row As ImportItem In lbImportObjects.SelectedItems
 
-                Me.lbAfterRelate.Items.Add(New ImportItem(objInfo.RowValues, objType.SymbolType))
+                Me.lbAfterRelate.Items.Add(New ImportItem(row.RowValues, selectedType.SymbolType))
 
             Next
 
@@ -247,9 +246,9 @@ Namespace App.Commands
             ' from SelectedItems, which would shift the indexes still to be visited.
             For i As Integer = Me.lbImportObjects.SelectedItems.Count - 1 To 0 Step -1
 
-                Dim objCtl As ImportItem = CType(Me.lbImportObjects.SelectedItems(i), ImportItem)
+                Dim item As ImportItem = CType(Me.lbImportObjects.SelectedItems(i), ImportItem)
 
-                Me.lbImportObjects.Items.Remove(objCtl)
+                Me.lbImportObjects.Items.Remove(item)
 
 
             Next
@@ -265,17 +264,17 @@ Namespace App.Commands
 
 
             ' Rows moved back lose their assigned type.
-            For Each objInfo As ImportItem In Me.lbAfterRelate.SelectedItems
+            For Each row As ImportItem In Me.lbAfterRelate.SelectedItems
 
-                Me.lbImportObjects.Items.Add(New ImportItem(objInfo.RowValues, Nothing))
+                Me.lbImportObjects.Items.Add(New ImportItem(row.RowValues, Nothing))
 
             Next
 
             For i As Integer = Me.lbAfterRelate.SelectedItems.Count - 1 To 0 Step -1
 
-                Dim objCtl As ImportItem = CType(Me.lbAfterRelate.SelectedItems(i), ImportItem)
+                Dim item As ImportItem = CType(Me.lbAfterRelate.SelectedItems(i), ImportItem)
 
-                Me.lbAfterRelate.Items.Remove(objCtl)
+                Me.lbAfterRelate.Items.Remove(item)
 
 
             Next
@@ -312,7 +311,7 @@ Namespace App.Commands
                 Dim text As String = CType(sender, ListBox).Items(e.Index).ToString
                 Dim sf As New StringFormat()
 
-                ' center text virtically
+                ' center text vertically
                 sf.LineAlignment = StringAlignment.Center
                 sf.FormatFlags = StringFormatFlags.NoWrap
 
@@ -342,12 +341,12 @@ Namespace App.Commands
 
                 End If
 
-                Dim roz As ImportItem = CType(CType(sender, ListBox).Items(e.Index), ImportItem)
+                Dim item As ImportItem = CType(CType(sender, ListBox).Items(e.Index), ImportItem)
 
 
                 Dim sf As New StringFormat
 
-                ' center text virtically
+                ' center text vertically
                 sf.LineAlignment = StringAlignment.Center
                 sf.FormatFlags = StringFormatFlags.NoWrap
 
@@ -359,7 +358,7 @@ Namespace App.Commands
 
                 Dim g As Graphics = Graphics.FromImage(bmp)
 
-                roz.SymbolType.DrawPressedImage(g)
+                item.SymbolType.DrawPressedImage(g)
 
                 e.Graphics.DrawImage(bmp, e.Bounds.X + imgPos, e.Bounds.Y + imgPos)
                 g.Dispose()
@@ -369,7 +368,7 @@ Namespace App.Commands
                 Dim descArea As Rectangle = New Rectangle(e.Bounds.X + Me._itemHeight, e.Bounds.Y, e.Bounds.Width - Me._itemHeight, e.Bounds.Height)
 
 
-                e.Graphics.DrawString(roz.ToString, e.Font, brush, descArea, sf)
+                e.Graphics.DrawString(item.ToString, e.Font, brush, descArea, sf)
 
             End If
 
@@ -416,7 +415,7 @@ Namespace App.Commands
 
                 ' 画像表示位置
 
-                Dim bmp As New Bitmap(16, 16)
+                Dim bmp As New Bitmap(imgSize, imgSize)
 
                 Dim g As Graphics = Graphics.FromImage(bmp)
 
@@ -433,7 +432,7 @@ Namespace App.Commands
 
             Dim sf As New StringFormat()
 
-            ' center text virtically
+            ' center text vertically
             sf.LineAlignment = StringAlignment.Center
             sf.FormatFlags = StringFormatFlags.NoWrap
             Dim descArea As Rectangle = New Rectangle(e.Bounds.X + Me._itemHeight, e.Bounds.Y - 2, e.Bounds.Width - Me._itemHeight, e.Bounds.Height)
@@ -456,53 +455,53 @@ Namespace App.Commands
 
         ''' <summary> データチェック関数 </summary>
         ''' <param name="item"> 1行分データ</param>
-        Private Function ValidateRow(ByVal item As String(), ByRef mRet As String) As Boolean
+        Private Function ValidateRow(ByVal item As String(), ByRef message As String) As Boolean
 
             ' Checks run in order, and only the first failure's message is written, e.g. the line
             ' "A,B" gives the format error. Each field is limited to 100 characters, and display
             ' name 2 may be empty.
-            Dim vRet As Boolean = True
+            Dim isValid As Boolean = True
 
             If item.Length <> 3 Then
 
-                mRet = "ファイル形式が不正です。"
+                message = "ファイル形式が不正です。"
 
-                vRet = False
+                isValid = False
 
             ElseIf 100 < item(0).Length Then
 
-                mRet = "完全名が長すぎます。（最大" & (100).ToString() & "文字）"
+                message = "完全名が長すぎます。（最大" & (100).ToString() & "文字）"
 
-                vRet = False
+                isValid = False
 
             ElseIf 100 < item(1).Length Then
 
-                mRet = "表示名１が長すぎます。（最大" & (100).ToString() & "文字）"
+                message = "表示名１が長すぎます。（最大" & (100).ToString() & "文字）"
 
-                vRet = False
+                isValid = False
 
             ElseIf 100 < item(2).Length Then
 
-                mRet = "表示名２が長すぎます。（最大" & (100).ToString() & "文字）"
+                message = "表示名２が長すぎます。（最大" & (100).ToString() & "文字）"
 
-                vRet = False
+                isValid = False
 
             ElseIf item(0) = "" OrElse item(0) Is Nothing Then
 
-                mRet = "完全名をカラにすることはできません。"
+                message = "完全名をカラにすることはできません。"
 
-                vRet = False
+                isValid = False
 
             ElseIf item(1) = "" OrElse item(1) Is Nothing Then
 
-                mRet = "表示名１をカラにすることはできません。"
+                message = "表示名１をカラにすることはできません。"
 
-                vRet = False
+                isValid = False
 
             End If
 
 
-            Return vRet
+            Return isValid
         End Function
 
 #End Region
@@ -552,11 +551,11 @@ Namespace App.Commands
                 End Get
             End Property
 
-            Public Sub New(ByVal data As String(), ByVal objType As App.Model.SymbolImageData)
+            Public Sub New(ByVal rowValues As String(), ByVal symbolType As App.Model.SymbolImageData)
 
-                Me._rowValues = data
+                Me._rowValues = rowValues
 
-                Me._symbolType = objType
+                Me._symbolType = symbolType
 
             End Sub
             ''' <summary>

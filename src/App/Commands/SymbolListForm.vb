@@ -46,35 +46,34 @@ Public Class SymbolListForm
         ' The dragged data is the node's tag string, offered as a copy.
         DoDragDrop(node.Tag.ToString(), DragDropEffects.Copy)
     End Sub
-    Private Sub SymbolList_Load(ByVal sender As Object, ByVal e As EventArgs)
-        Dim img As Image = ControllerIcons.AppIcon16
+    Private Sub SymbolListForm_Load(ByVal sender As Object, ByVal e As EventArgs)
         Me.tvSymbols.ItemHeight = 18
         Me.tvSymbols.ImageList = ObjectRegistry.BuildImageList(IconSize.eSmallIcon)
         ' Appended after the type icons, so this icon lands at index ObjectTypes.Count, the index
         ' the registry gives its root node.
-        Me.tvSymbols.ImageList.Images.Add(img)
+        Me.tvSymbols.ImageList.Images.Add(ControllerIcons.AppIcon16)
 
         RefreshSymbols()
 
         ' 閉じるボタン
-        Me.button1.Width = CloseButtonSize
-        Me.button1.Height = CloseButtonSize
+        Me.btnClose.Width = CloseButtonSize
+        Me.btnClose.Height = CloseButtonSize
         ' The close button sits 2 px from the right edge and CaptionMargin from the top. Resize
         ' repeats this layout, so the two must stay in step.
-        Me.button1.Location = New Point(Me.panel1.Width - 2 - CloseButtonSize, CaptionMargin)
+        Me.btnClose.Location = New Point(Me.pnlMain.Width - 2 - CloseButtonSize, CaptionMargin)
 
         ' With the designer height of 590 the tree becomes 590 - 11 - 4 - 2 = 573. Because it is
         ' docked to the bottom, the 17 px left above it form the caption strip.
-        Me.tvSymbols.Height = Me.panel1.Height - CloseButtonSize - 4 - CaptionMargin
+        Me.tvSymbols.Height = Me.pnlMain.Height - CloseButtonSize - 4 - CaptionMargin
     End Sub
-    Private Sub panel1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+    Private Sub pnlMain_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
         ' The band ends 3 px above the tree. With the tree at Y 17 that gives a 14 px band.
         e.Graphics.FillRectangle(SystemBrushes.ActiveCaption, 1, 1, Me.tvSymbols.Width - 2, Me.tvSymbols.Location.Y - 3)
-        e.Graphics.DrawString("オブジェクトリスト", Me.Font, Brushes.White, Me.panel1.Location.X + 2, Me.panel1.Location.Y + 2, StringFormat.GenericDefault)
+        e.Graphics.DrawString("オブジェクトリスト", Me.Font, Brushes.White, Me.pnlMain.Location.X + 2, Me.pnlMain.Location.Y + 2, StringFormat.GenericDefault)
     End Sub
-    Private Sub button1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+    Private Sub btnClose_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
         ' The button is drawn pressed only between MouseDown and MouseUp on it.
-        If bIsClicked Then
+        If _closePressed Then
             ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, CloseButtonSize, CloseButtonSize, CaptionButton.Close, ButtonState.Pushed)
         Else
             ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, CloseButtonSize, CloseButtonSize, CaptionButton.Close, ButtonState.Normal)
@@ -86,7 +85,7 @@ Public Class SymbolListForm
         Me.tvSymbols.Nodes.Clear()
         tvSymbols.Nodes.Add(ObjectRegistry.Current.RootNode)
     End Sub
-    Private Sub SymbolList_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
+    Private Sub SymbolListForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
         ' Closing only hides the form, so the shared instance stays usable. Owner closing, a
         ' Windows shutdown and Application.Exit really close it.
         If e.CloseReason <> CloseReason.FormOwnerClosing AndAlso e.CloseReason <> CloseReason.WindowsShutDown AndAlso e.CloseReason <> CloseReason.ApplicationExitCall Then
@@ -96,34 +95,34 @@ Public Class SymbolListForm
             MainForm.Instance.Activate()
         End If
     End Sub
-    Private Sub panel1_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub pnlMain_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
         ' イベント配送先となりフォーカスを当てる
         Me.Focus()
-        panel1.Select()
+        pnlMain.Select()
     End Sub
     Private Sub tvSymbols_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
         ' イベント配送先となりフォーカスを当てる
         Me.Focus()
-        panel1.Select()
+        pnlMain.Select()
     End Sub
 
     ' リストの移動　開始
 #Region "リストの移動"
     Private MouseDownPoint As Point
-    Private bIsDraging As Boolean
-    Private bIsClicked As Boolean
-    Private Sub panel1_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
-        bIsDraging = False
+    Private _dragging As Boolean
+    Private _closePressed As Boolean
+    Private Sub pnlMain_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+        _dragging = False
     End Sub
-    Private Sub panel1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub pnlMain_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
         If e.Button = MouseButtons.Left Then
-            bIsDraging = True
+            _dragging = True
             MouseDownPoint = New Point(e.X, e.Y)
         End If
     End Sub
-    Private Sub panel1_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub pnlMain_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         If e.Button = MouseButtons.Left Then
-            If Not bIsDraging Then
+            If Not _dragging Then
                 Return
             End If
 
@@ -135,38 +134,38 @@ Public Class SymbolListForm
     End Sub
 #End Region
     ' リストの移動　終了
-    Private Sub button1_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
-        bIsClicked = False
+    Private Sub btnClose_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+        _closePressed = False
     End Sub
-    Private Sub button1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
-        bIsClicked = True
+    Private Sub btnClose_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        _closePressed = True
     End Sub
-    Private Sub button1_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnClose_Click(ByVal sender As Object, ByVal e As EventArgs)
         Me.Close()
     End Sub
-    Private Sub SymbolList_Activated(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SymbolListForm_Activated(ByVal sender As Object, ByVal e As EventArgs)
         ' Each activation starts with no selection in the tree, unless a press on the tree brought
         ' it, since Mono's tree then already holds the pressed node for a drag.
         If Control.MouseButtons = MouseButtons.None Then Me.tvSymbols.SelectedNode = Nothing
     End Sub
     Private Sub tsmiDelete_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim str As String
+        Dim objectId As String
         ' The tag holds the object ID. The menu item is only visible for object nodes.
-        str = tvSymbols.SelectedNode.Tag.ToString()
+        objectId = tvSymbols.SelectedNode.Tag.ToString()
 
         Dim cmd As SymbolCommands = New SymbolCommands
-        cmd.AddSymbol(str)
+        cmd.AddSymbol(objectId)
         cmd.Apply()
         UndoManager.Execute(cmd)
     End Sub
 
     Private Sub tvSymbols_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs)
         Dim Pt As Point = New Point(e.X, e.Y)
-        Dim ND As TreeNode = tvSymbols.GetNodeAt(Pt)
-        If ND IsNot Nothing Then
+        Dim node As TreeNode = tvSymbols.GetNodeAt(Pt)
+        If node IsNot Nothing Then
             ' This also runs on right clicks, so the context menu acts on the node under the
             ' cursor rather than the previous selection.
-            tvSymbols.SelectedNode = ND
+            tvSymbols.SelectedNode = node
         End If
     End Sub
 
@@ -178,15 +177,15 @@ Public Class SymbolListForm
         End If
 
         Me.tsmiDelete.Enabled = True
-        Dim str As String = tvSymbols.SelectedNode.Tag.ToString()
+        Dim objectId As String = tvSymbols.SelectedNode.Tag.ToString()
         ' Delete stays disabled while any view still uses the object, because RemoveObject throws
         ' in that case.
-        If ViewCollection.Current.CountNodesNamed(str) <> 0 Then
+        If ViewCollection.Current.CountNodesNamed(objectId) <> 0 Then
             Me.tsmiDelete.Enabled = False
         End If
 
         ' Shown only for object nodes, whose tags are type.number.
-        If ObjectRegistry.GetObjectCategory(str) = ItemKind.eType_Folder Then
+        If ObjectRegistry.GetObjectCategory(objectId) = ItemKind.eType_Folder Then
             Me.tsmiDelete.Visible = True
         Else
             Me.tsmiDelete.Visible = False
@@ -219,14 +218,14 @@ Public Class SymbolListForm
         End If
     End Sub
 
-    Private Sub SymbolList_Resize(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SymbolListForm_Resize(ByVal sender As Object, ByVal e As EventArgs)
         ' Same layout as in Load.
-        Me.button1.Location = New Point(Me.panel1.Width - 2 - CloseButtonSize, CaptionMargin)
-        Me.tvSymbols.Height = Me.panel1.Height - CloseButtonSize - 4 - CaptionMargin
+        Me.btnClose.Location = New Point(Me.pnlMain.Width - 2 - CloseButtonSize, CaptionMargin)
+        Me.tvSymbols.Height = Me.pnlMain.Height - CloseButtonSize - 4 - CaptionMargin
         Me.Invalidate()
     End Sub
-    Public Sub SetTreeEnabled(ByVal flg As Boolean)
-        Me.tvSymbols.Enabled = flg
+    Public Sub SetTreeEnabled(ByVal enabled As Boolean)
+        Me.tvSymbols.Enabled = enabled
     End Sub
 
     Private Shared _instance As SymbolListForm = New SymbolListForm

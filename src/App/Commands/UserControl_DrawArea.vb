@@ -295,7 +295,7 @@ Public Class ResizeTool
 		' メモリ界域からウィンドウへ描画
 		g.DrawImage(MainForm.Instance.BackBufferProperty, 0.0F, 0.0F, MainForm.Instance.ViewBounds, GraphicsUnit.Pixel)
 
-		If ExpandConfirmDialog.EditorEnabled Then
+		If ExpandConfirmDialog.IsExpandEditing Then
 			Return
 		End If
 

@@ -9,13 +9,13 @@ Namespace App.Commands
             Edit = 1
         End Enum
 
-        Private _DialogType As ViewEditMode
-        Private _EditView As Brilenex.Container.View
+        Private _mode As ViewEditMode
+        Private _view As Brilenex.Container.View
 
         Public Sub New(view As Brilenex.Container.View)
             InitializeComponent()
-            _DialogType = ViewEditMode.Edit
-            _EditView = view
+            _mode = ViewEditMode.Edit
+            _view = view
 
             txtViewName.Text = view.Title
             txtWidth.Text = view.Width.ToString
@@ -23,23 +23,23 @@ Namespace App.Commands
         End Sub
 
         ''' <summary>
-        ''' Create mode: NextId gives the number in the default title. The size literals match
-        ''' View.DefaultWidth and View.DefaultHeight.
+        ''' Create mode: NextId gives the number in the default title, and the size is
+        ''' View.DefaultWidth by View.DefaultHeight.
         ''' </summary>
         Public Sub New()
             InitializeComponent()
 
             '--追加時はデフォルト値をいれる
-            _DialogType = ViewEditMode.Create
+            _mode = ViewEditMode.Create
 
             Dim nextViewId As Integer = Brilenex.Container.ViewCollection.Current.NextId()
 
             txtViewName.Text = "新規ビュー" + nextViewId.ToString
-            txtWidth.Text = (2560).ToString
-            txtHeight.Text = (2048).ToString
+            txtWidth.Text = Brilenex.Container.View.DefaultWidth.ToString
+            txtHeight.Text = Brilenex.Container.View.DefaultHeight.ToString
         End Sub
 
-        Private Sub ViewEdit_Load(sender As System.Object, e As System.EventArgs)
+        Private Sub ViewEditDialog_Load(sender As System.Object, e As System.EventArgs)
             Me.TopMost = True
         End Sub
 
@@ -63,7 +63,7 @@ Namespace App.Commands
             End If
         End Sub
 
-        Private Sub button1_Click(sender As System.Object, e As System.EventArgs)
+        Private Sub btnOK_Click(sender As System.Object, e As System.EventArgs)
 
             Dim size As Integer
             If Not Integer.TryParse(txtWidth.Text, size) OrElse Not Integer.TryParse(txtHeight.Text, size) Then
@@ -72,47 +72,47 @@ Namespace App.Commands
             End If
 
             ' UndoManager.Execute only records the command, so it is applied here first.
-            If _DialogType = ViewEditMode.Create Then
+            If _mode = ViewEditMode.Create Then
                 Dim addView As UndoableCommand = New CreateViewCommand(txtViewName.Text, Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text))
                 addView.Execute()
 
                 UndoManager.Execute(addView)
             Else
-                Dim alertBool As Boolean = True
-                Dim oldWidth As Integer = _EditView.Width
-                Dim oldHeight As Integer = _EditView.Height
+                Dim fitsInView As Boolean = True
+                Dim oldWidth As Integer = _view.Width
+                Dim oldHeight As Integer = _view.Height
 
                 ' The new size is set first so Bounds can test it; it is put back if any expanded
                 ' non-link item falls outside.
-                _EditView.Width = Integer.Parse(txtWidth.Text)
-                _EditView.Height = Integer.Parse(txtHeight.Text)
+                _view.Width = Integer.Parse(txtWidth.Text)
+                _view.Height = Integer.Parse(txtHeight.Text)
 
-                For Each node As ConnectorNodeBase In _EditView.Ports
-                    If CType(node, DiagramElement).Enabled AndAlso Not TypeOf node Is LabelShape Then
-                        alertBool = _EditView.Bounds.Contains(node.Bounds)
-                        If Not alertBool Then
+                For Each node As ConnectorNodeBase In _view.Ports
+                    If node.Enabled AndAlso Not TypeOf node Is LabelShape Then
+                        fitsInView = _view.Bounds.Contains(node.Bounds)
+                        If Not fitsInView Then
                             Exit For
                         End If
                     End If
                 Next node
 
-                If Not alertBool Then
-                    _EditView.Width = oldWidth
-                    _EditView.Height = oldHeight
+                If Not fitsInView Then
+                    _view.Width = oldWidth
+                    _view.Height = oldHeight
 
                     MessageBox.Show("いくつかのノードがビューからはみ出ます。", "ビューの編集", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Return
                 End If
 
-                Dim oldName As String = _EditView.Title
-                ' Title and size are set on _EditView here, since Execute does not apply the
+                Dim oldName As String = _view.Title
+                ' Title and size are set on _view here, since Execute does not apply the
                 ' command. Undo and redo later act on MainForm.Instance.CurrentView, not on
-                ' _EditView.
-                _EditView.Title = txtViewName.Text
+                ' _view.
+                _view.Title = txtViewName.Text
 
-                Dim modOn As ViewEditCommand = New ViewEditCommand(Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text), oldWidth, oldHeight, txtViewName.Text, oldName)
+                Dim command As ViewEditCommand = New ViewEditCommand(Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text), oldWidth, oldHeight, txtViewName.Text, oldName)
 
-                UndoManager.Execute(modOn)
+                UndoManager.Execute(command)
                 MainForm.Instance.RefreshViewCombo()
             End If
 
@@ -120,7 +120,7 @@ Namespace App.Commands
             Me.Close()
         End Sub
 
-        Private Sub button2_Click(sender As System.Object, e As System.EventArgs)
+        Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs)
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
         End Sub
