@@ -34,7 +34,7 @@ Public Class PanelTests
         Assert.False(a.Frame.Enabled)
         UndoManager.Undo()
         UndoManager.Undo()
-        Assert.Equal("四角1", a.Kind)
+        Assert.Equal("四角1", a.Subtitle)
         UndoManager.Undo()
         Assert.Equal("Square1", a.Text)
         UndoManager.Redo()
@@ -83,7 +83,7 @@ Public Class PanelTests
         Raise("dgvBasic", "OnLeave", EventArgs.Empty)
         Assert.Equal("Square1[M1]", App.Files.TreeHelper.FindNode(form.CurrentView.RootNode, a.Name).Text)
         MainWindow.Press("tsmiUndo_Click", Nothing, EventArgs.Empty)
-        Assert.Equal("四角1", a.Kind)
+        Assert.Equal("四角1", a.Subtitle)
 
         ' A checkbox click reaches the connector at once and is recorded once.
         LinkTool.FindOrCreateLink(a, b, form.CurrentView.Links)

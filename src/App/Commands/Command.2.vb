@@ -73,7 +73,7 @@ Namespace App.Commands
             Select Case Me.m_kind
                 Case ItemKind.BuildIn
                     '複数のitemから参照されていないならREmoveする
-                    If ViewCollection.Current.CountNodesNamed(Me.m_addedimgName) = 0 Then
+                    If ViewCollection.Current.CountViewsContaining(Me.m_addedimgName) = 0 Then
                         ObjectRegistry.Current.RemoveObject(Me.m_addedimgName)
                     End If
                 Case ItemKind.User
@@ -148,7 +148,7 @@ Namespace App.Commands
         Public Sub Apply() Implements UndoableCommand.Execute
             ' The registry entry is removed only when no view still holds a node with this name;
             ' otherwise Apply changes nothing.
-            If ViewCollection.Current.CountNodesNamed(Me.m_name) = 0 Then ObjectRegistry.Current.RemoveObject(Me.m_name)
+            If ViewCollection.Current.CountViewsContaining(Me.m_name) = 0 Then ObjectRegistry.Current.RemoveObject(Me.m_name)
         End Sub
         Public Sub Revert() Implements UndoableCommand.Undo
             ' Adds a fresh clone each time, so repeated undo and redo never share one instance.

@@ -48,7 +48,7 @@ Namespace App.Commands
     End Class
 
     ''' <summary>
-    ''' Sets jim.Flag and keeps the current view's tree and the registry's tree in step with the
+    ''' Sets jim.UseLabel and keeps the current view's tree and the registry's tree in step with the
     ''' resulting label.
     ''' </summary>
     Public Class ObjectActivationCommand
@@ -73,9 +73,9 @@ Namespace App.Commands
 
         Protected Overrides Sub BuildTransform()
             Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Flag = Me._state
+            jim.UseLabel = Me._state
 
-            ' Node text and position are recomputed after Flag is set, because GetLabel is read
+            ' Node text and position are recomputed after UseLabel is set, because GetLabel is read
             ' after the assignment. The view tree takes its parent key from the view's own tree
             ' node tag; the registry tree takes it from jim.Data.OwnerTitle.
             Dim node As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
@@ -91,10 +91,10 @@ Namespace App.Commands
 
         Protected Overrides Sub BuildPreviewTransform()
             Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Flag = Not Me._state
+            jim.UseLabel = Not Me._state
             ' The captured label is restored when the flag goes back off. With the flag on, the
             ' label follows the full name.
-            If Not jim.Flag Then
+            If Not jim.UseLabel Then
 
                 jim.Label = Me._previousLabel
 
@@ -286,7 +286,7 @@ Namespace App.Commands
     End Class
 
     ''' <summary>
-    ''' Swaps jim.Kind between the given new and old values, then refreshes the object's node in
+    ''' Swaps jim.Subtitle between the given new and old values, then refreshes the object's node in
     ''' both trees.
     ''' </summary>
     Public Class ObjectDisplayName2Command
@@ -311,7 +311,7 @@ Namespace App.Commands
 
             Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
 
-            jim.Kind = Me._newKind
+            jim.Subtitle = Me._newKind
 
             Dim tn As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
             tn.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
@@ -327,7 +327,7 @@ Namespace App.Commands
         Protected Overrides Sub BuildPreviewTransform()
 
             Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Kind = Me._oldKind
+            jim.Subtitle = Me._oldKind
 
 
             Dim tn As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)

@@ -185,9 +185,9 @@ Partial Public Class MainForm
                 Dim node As ImageObject = SelectedNode
                 Me.dgvBasic.CurrentCell = Nothing
                 Me.dgvBasic.Item(1, 0).Value = node.Text
-                Me.dgvBasic.Item(1, 1).Value = node.Flag
+                Me.dgvBasic.Item(1, 1).Value = node.UseLabel
                 Me.dgvBasic.Item(1, 2).Value = node.Label
-                Me.dgvBasic.Item(1, 3).Value = node.Kind
+                Me.dgvBasic.Item(1, 3).Value = node.Subtitle
                 Me.dgvBasic.Item(1, 4).Value = node.Visible
                 Me.dgvBasic.Item(1, 5).Value = node.Frame.Enabled
                 Me.dgvBasic.Item(1, 6).Value = node.Frame.Text
@@ -195,7 +195,7 @@ Partial Public Class MainForm
                 ' Display name 1 is locked and greyed while the flag is set.
                 ' dgvBasic_CellValueChanged row 1 applies the same rule, so the two must change
                 ' together.
-                If node.Flag Then
+                If node.UseLabel Then
                     Me.dgvBasic.Item(1, 2).Style.BackColor = Color.LightGray
                     Me.dgvBasic.Item(1, 2).ReadOnly = True
                 Else
@@ -434,7 +434,7 @@ Partial Public Class MainForm
         Me.dgvBasic.Rows.Clear()
         ' The row order is fixed, and the SelectedItem setter and the dgvBasic handlers address
         ' rows by index. 0 is the full name, 1 the flag that uses the full name as display name 1,
-        ' and 2 is display name 1. 3 is display name 2 (Kind), 4 shows the node (Visible), 5 shows
+        ' and 2 is display name 1. 3 is display name 2 (Subtitle), 4 shows the node (Visible), 5 shows
         ' the comment (Frame.Enabled) and 6 is the comment text. Reordering these rows means
         ' updating every Select Case on e.RowIndex.
         Me.dgvBasic.Rows.Add(7)
@@ -1323,8 +1323,8 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        ' The primary selection becomes the first entry of VisibleItems.
-        SelectedItem = DirectCast(CurrentView.VisibleItems(0), DiagramElement)
+        ' The primary selection becomes the first entry of SelectedItems.
+        SelectedItem = DirectCast(CurrentView.SelectedItems(0), DiagramElement)
         UpdateMultipleSelection()
 
     End Sub
@@ -1353,7 +1353,7 @@ Partial Public Class MainForm
     End Sub
 
     Public Sub SetItemsHighlight(ByVal highlight As Boolean)
-        For Each port As ConnectorNodeBase In CurrentView.ConnectablePorts
+        For Each port As ConnectorNodeBase In CurrentView.SelectedPorts
             port.Active = highlight
         Next
     End Sub
@@ -1468,7 +1468,7 @@ Partial Public Class MainForm
                     If category = ItemKind.BuildIn Then ObjectRegistry.Current.RemoveObject(node.Name)
                     accepted = False
                 Else
-                    For Each leaf As ImageObject In CurrentView.LeafNodes
+                    For Each leaf As ImageObject In CurrentView.ContainerNodes
                         If leaf.Members.Overlaps(node) AndAlso Not leaf.Members.IsInside(node) Then
                             CurrentView.RemoveNode(node)
                             TreeHelper.RemoveNode(CurrentView.RootNode, node.Name)
@@ -1595,7 +1595,7 @@ Partial Public Class MainForm
 
                 Me.dgvBasic.Item(1, 2).Value = n.Label
 
-                If n.Flag Then
+                If n.UseLabel Then
                     Me.dgvBasic.Item(1, 2).Style.BackColor = Color.LightGray
                     Me.dgvBasic.Item(1, 2).ReadOnly = True
                 Else
@@ -1607,7 +1607,7 @@ Partial Public Class MainForm
                 n.Label = DirectCast(i, String)
 
             Case 3
-                n.Kind = DirectCast(i, String)
+                n.Subtitle = DirectCast(i, String)
 
             Case 4
                 um = New ObjectLockCommand(n.Name, DirectCast(i, Boolean))
@@ -2014,7 +2014,7 @@ Partial Public Class MainForm
                 For Each node As ImageObject In CurrentView.Nodes.Values
                     ' Full deletion is refused when any selected node also exists in another view.
                     ' contextMenuStrip1_Opening applies the same rule to enable the menu item.
-                    If node.Selected AndAlso ViewCollection.Current.CountNodesNamed(node.Name) <> 1 Then
+                    If node.Selected AndAlso ViewCollection.Current.CountViewsContaining(node.Name) <> 1 Then
                         deletable = False
                     End If
                 Next
@@ -2038,7 +2038,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Function CreateDeleteCommand() As SymbolCommands
 
-        ' A connector is included when it is selected or touches a node in VisibleItems, and each
+        ' A connector is included when it is selected or touches a node in SelectedItems, and each
         ' connector is added once. It returns Nothing when there is nothing to delete, and callers
         ' then do nothing.
         Dim command As SymbolCommands = New SymbolCommands()
@@ -2047,7 +2047,7 @@ Partial Public Class MainForm
             If conn.Selected Then
                 command.AddReference(conn.Source.Name, conn.Target.Name)
             Else
-                For Each item As ConnectorNodeBase In CurrentView.VisibleItems
+                For Each item As ConnectorNodeBase In CurrentView.SelectedItems
                     If TypeOf item Is ImageObject Then
                         Dim node As ImageObject = TryCast(item, ImageObject)
                         If conn.Source Is node OrElse conn.Target Is node Then
@@ -2662,8 +2662,8 @@ Partial Public Class MainForm
 
                 Me.tsmiCopyDisplayName1.Enabled = True
                 Me.tsmiCopyDisplayName1.Visible = True
-                ' Display name 2 can be copied only when Kind is not empty.
-                If cmp.Kind IsNot Nothing AndAlso cmp.Kind <> "" Then
+                ' Display name 2 can be copied only when Subtitle is not empty.
+                If cmp.Subtitle IsNot Nothing AndAlso cmp.Subtitle <> "" Then
                     Me.tsmiCopyDisplayName2.Enabled = True
                     Me.tsmiCopyDisplayName2.Visible = True
                 End If
@@ -2693,7 +2693,7 @@ Partial Public Class MainForm
                 '他のビューに存在するノードが選択されていれば、完全には削除できない。
                 Dim deletable As Boolean = True
                 For Each cmp2 As ImageObject In CurrentView.Nodes.Values
-                    If cmp2.Selected AndAlso ViewCollection.Current.CountNodesNamed(cmp2.Name) <> 1 Then
+                    If cmp2.Selected AndAlso ViewCollection.Current.CountViewsContaining(cmp2.Name) <> 1 Then
                         deletable = False
                     End If
                 Next
@@ -2832,7 +2832,7 @@ Partial Public Class MainForm
 
             Dim n As ImageObject = TryCast(CurrentView.Selection, ImageObject)
 
-            Clipboard.SetDataObject(n.Kind, True)
+            Clipboard.SetDataObject(n.Subtitle, True)
 
         End If
     End Sub
@@ -2868,7 +2868,7 @@ Partial Public Class MainForm
         ' share one command, so a single undo restores both.
         Dim names As New List(Of String)
 
-        For Each item As ConnectorNodeBase In CurrentView.VisibleItems
+        For Each item As ConnectorNodeBase In CurrentView.SelectedItems
             If TypeOf item Is ImageObject Then
                 Dim node As ImageObject = TryCast(item, ImageObject)
                 names.Add(node.Name)

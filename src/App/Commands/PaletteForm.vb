@@ -144,20 +144,21 @@ Partial Public Class PaletteForm
 
         Dim imageIndex As Integer = 0
 
-        ' Items appear in _index order. Two types with the same _index make SortedList.Add throw.
-        Dim byIndex As New SortedList(Of Integer, App.Model.SymbolImageData)
+        ' Items appear in _sortOrder order. Two types with the same _sortOrder make SortedList.Add
+        ' throw.
+        Dim byOrder As New SortedList(Of Integer, App.Model.SymbolImageData)
         For Each symbol As App.Model.SymbolImageData In Brilenex.Container.ObjectRegistry.ObjectTypes.Values
-            byIndex.Add(symbol._index, symbol)
+            byOrder.Add(symbol._sortOrder, symbol)
         Next
 
-        For Each symbol As App.Model.SymbolImageData In byIndex.Values
+        For Each symbol As App.Model.SymbolImageData In byOrder.Values
             Dim icon As Bitmap = New Bitmap(iconSide, iconSide, Imaging.PixelFormat.Format32bppPArgb)
 
             Dim g As Graphics = Graphics.FromImage(icon)
             g.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
             g.CompositingQuality = Drawing2D.CompositingQuality.HighSpeed
 
-            symbol.DrawHoverImage(g)
+            symbol.DrawMediumImage(g)
             g.Dispose()
             lvTypes.LargeImageList.Images.Add(icon)
 

@@ -78,7 +78,7 @@ Namespace App.Commands
             ' The old and new positions are united, so both get repainted. The clone becomes the
             ' "previous" region for the next call.
             viewRegion.MakeEmpty()
-            For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.VisibleItems
+            For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.SelectedItems
                 If CType(n, DiagramElement).Selected Then
                     restoreRegion.Union(n.HitRegion)
                 End If
@@ -101,7 +101,7 @@ Namespace App.Commands
             ' On an invalid placement no command runs. Offsets are still reset below, so the items
             ' return to their original place.
             If IsValidPlacement() Then
-                For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.VisibleItems
+                For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.SelectedItems
                     If TypeOf (n) Is ImageObject Then
                         cc.AddMove(TryCast(n, ImageObject).Name, False, BoundedShape.OffsetX, BoundedShape.OffsetY)
                     ElseIf TypeOf (n) Is LabelShape Then
@@ -152,7 +152,7 @@ Namespace App.Commands
                     CType(MainForm.Instance.CurrentView.Links(i), Link).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
                 Next
 
-                Dim selected As ArrayList = MainForm.Instance.CurrentView.VisibleItems
+                Dim selected As ArrayList = MainForm.Instance.CurrentView.SelectedItems
                 For i As Integer = selected.Count - 1 To 0 Step -1
                     CType(CType(selected(i), ConnectorNodeBase), DiagramElement).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
                 Next
@@ -169,7 +169,7 @@ Namespace App.Commands
         ''' </summary>
         Private Function IsValidPlacement() As Boolean
             Dim valid As Boolean = True
-            For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.VisibleItems
+            For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.SelectedItems
                 If TypeOf (n) Is ImageObject Then
                     Dim item As ImageObject = TryCast(n, ImageObject)
 

@@ -36,10 +36,10 @@ Public Class SymbolImageForm
 	Private Sub pictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
 		' Integer division centers the image: a 201-wide box and a 51-wide image give x = 75. A
 		' larger image gets a negative offset and is clipped on both sides.
-		Dim x As Single = (pictureBox1.Width - _symbol._sourceImage.Width) \ 2
-		Dim y As Single = (pictureBox1.Height - _symbol._sourceImage.Height) \ 2
+		Dim x As Single = (pictureBox1.Width - _symbol._largeImage.Width) \ 2
+		Dim y As Single = (pictureBox1.Height - _symbol._largeImage.Height) \ 2
 
-		e.Graphics.DrawImage(_symbol._sourceImage, x, y, CSng(_symbol._sourceImage.Width), CSng(_symbol._sourceImage.Height))
+		e.Graphics.DrawImage(_symbol._largeImage, x, y, CSng(_symbol._largeImage.Width), CSng(_symbol._largeImage.Height))
 	End Sub
 
 End Class

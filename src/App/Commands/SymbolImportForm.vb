@@ -358,7 +358,7 @@ Namespace App.Commands
 
                 Dim g As Graphics = Graphics.FromImage(bmp)
 
-                item.SymbolType.DrawPressedImage(g)
+                item.SymbolType.DrawSmallImage(g)
 
                 e.Graphics.DrawImage(bmp, e.Bounds.X + imgPos, e.Bounds.Y + imgPos)
                 g.Dispose()
@@ -419,7 +419,7 @@ Namespace App.Commands
 
                 Dim g As Graphics = Graphics.FromImage(bmp)
 
-                item.SymbolType.DrawPressedImage(g)
+                item.SymbolType.DrawSmallImage(g)
 
                 e.Graphics.DrawImage(bmp, e.Bounds.X + imgPos, e.Bounds.Y + imgPos)
                 g.Dispose()

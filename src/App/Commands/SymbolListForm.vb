@@ -180,7 +180,7 @@ Public Class SymbolListForm
         Dim objectId As String = tvSymbols.SelectedNode.Tag.ToString()
         ' Delete stays disabled while any view still uses the object, because RemoveObject throws
         ' in that case.
-        If ViewCollection.Current.CountNodesNamed(objectId) <> 0 Then
+        If ViewCollection.Current.CountViewsContaining(objectId) <> 0 Then
             Me.tsmiDelete.Enabled = False
         End If
 

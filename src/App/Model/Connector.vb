@@ -32,20 +32,20 @@ Public Class Connector
 		End Get
 	End Property
 
-	Public Sub New(ByVal source As ImageObject, ByVal target As ImageObject, ByVal flag As Boolean)
-		Me.New(source, target, flag, New ConnectorEnd(False), New ConnectorEnd(True))
+	Public Sub New(ByVal source As ImageObject, ByVal target As ImageObject, ByVal visible As Boolean)
+		Me.New(source, target, visible, New ConnectorEnd(False), New ConnectorEnd(True))
 	End Sub
 
-	Public Sub New(ByVal source As ImageObject, ByVal target As ImageObject, ByVal flag As Boolean, ByVal startEnd As ConnectorEnd, ByVal endEnd As ConnectorEnd)
-		Me.New(source, target, flag, startEnd, endEnd, True)
+	Public Sub New(ByVal source As ImageObject, ByVal target As ImageObject, ByVal visible As Boolean, ByVal startEnd As ConnectorEnd, ByVal endEnd As ConnectorEnd)
+		Me.New(source, target, visible, startEnd, endEnd, True)
 	End Sub
 
-	Public Sub New(ByVal source As ImageObject, ByVal target As ImageObject, ByVal flag As Boolean, ByVal startFilled As Boolean, ByVal endFilled As Boolean, ByVal enabled As Boolean)
-		Me.New(source, target, flag, New ConnectorEnd(startFilled), New ConnectorEnd(endFilled), enabled)
+	Public Sub New(ByVal source As ImageObject, ByVal target As ImageObject, ByVal visible As Boolean, ByVal startFilled As Boolean, ByVal endFilled As Boolean, ByVal enabled As Boolean)
+		Me.New(source, target, visible, New ConnectorEnd(startFilled), New ConnectorEnd(endFilled), enabled)
 	End Sub
 
-	Public Sub New(ByVal source As ImageObject, ByVal target As ImageObject, ByVal flag As Boolean, ByVal startEnd As ConnectorEnd, ByVal endEnd As ConnectorEnd, ByVal enabled As Boolean)
-		MyBase.New(source, target, flag, startEnd, endEnd, enabled)
+	Public Sub New(ByVal source As ImageObject, ByVal target As ImageObject, ByVal visible As Boolean, ByVal startEnd As ConnectorEnd, ByVal endEnd As ConnectorEnd, ByVal enabled As Boolean)
+		MyBase.New(source, target, visible, startEnd, endEnd, enabled)
 	End Sub
 
 	Public ReadOnly Property Source() As ImageObject
@@ -59,17 +59,17 @@ Public Class Connector
 		End Get
 	End Property
 
-	Public Overrides Sub DrawLink(ByVal g As Drawing.Graphics, ByVal flag As Boolean)
+	Public Overrides Sub DrawLink(ByVal g As Drawing.Graphics, ByVal useDisplay As Boolean)
 		' Everything is reset first, so a mode that returns before the endpoints are computed
 		' leaves zeros rather than the previous positions.
-		MyBase._startOffset = 0
-		MyBase._endOffset = 0
+		MyBase._startX = 0
+		MyBase._startY = 0
 		Me._startLimitX = 0
 		Me._startLimitY = 0
 		Me._endLimitX = 0
 		Me._endLimitY = 0
-		MyBase._sourceGap = 0
-		MyBase._targetGap = 0
+		MyBase._endX = 0
+		MyBase._endY = 0
 
 		'Pen setting
 		Dim lineColor As Color = Color.Transparent
@@ -111,66 +111,66 @@ Public Class Connector
 		' _startLimitX=120.
 		Select Case MyBase._startSide
 			Case AnchorSide.Top
-				MyBase._startOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Top)
-				MyBase._endOffset = MyBase._fromNode.Top
+				MyBase._startX = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Top)
+				MyBase._startY = MyBase._fromNode.Top
 
-				Me._startLimitX = MyBase._startOffset
-				Me._startLimitY = MyBase._endOffset - Me.ArrowSize
+				Me._startLimitX = MyBase._startX
+				Me._startLimitY = MyBase._startY - Me.ArrowSize
 			Case AnchorSide.Right
-				MyBase._startOffset = MyBase._fromNode.Right
-				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Right)
+				MyBase._startX = MyBase._fromNode.Right
+				MyBase._startY = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Right)
 
-				Me._startLimitX = MyBase._startOffset + Me.ArrowSize
-				Me._startLimitY = MyBase._endOffset
+				Me._startLimitX = MyBase._startX + Me.ArrowSize
+				Me._startLimitY = MyBase._startY
 			Case AnchorSide.Bottom
-				MyBase._startOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Bottom)
-				MyBase._endOffset = MyBase._fromNode.Bottom
+				MyBase._startX = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Bottom)
+				MyBase._startY = MyBase._fromNode.Bottom
 
-				Me._startLimitX = MyBase._startOffset
-				Me._startLimitY = MyBase._endOffset + Me.ArrowSize
+				Me._startLimitX = MyBase._startX
+				Me._startLimitY = MyBase._startY + Me.ArrowSize
 			Case AnchorSide.Left
-				MyBase._startOffset = MyBase._fromNode.Left
-				MyBase._endOffset = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Left)
+				MyBase._startX = MyBase._fromNode.Left
+				MyBase._startY = Me.ComputeEdgeOffset(MyBase._fromNode, MyBase._toNode, AnchorSide.Left)
 
-				Me._startLimitX = MyBase._startOffset - Me.ArrowSize
-				Me._startLimitY = MyBase._endOffset
+				Me._startLimitX = MyBase._startX - Me.ArrowSize
+				Me._startLimitY = MyBase._startY
 		End Select
 
 		' The end point follows the same rules, using the target's side.
 		Select Case MyBase._endSide
 			Case AnchorSide.Top
-				MyBase._sourceGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Top)
-				MyBase._targetGap = MyBase._toNode.Top
+				MyBase._endX = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Top)
+				MyBase._endY = MyBase._toNode.Top
 
-				Me._endLimitX = MyBase._sourceGap
-				Me._endLimitY = MyBase._targetGap - Me.ArrowSize
+				Me._endLimitX = MyBase._endX
+				Me._endLimitY = MyBase._endY - Me.ArrowSize
 			Case AnchorSide.Right
-				MyBase._sourceGap = MyBase._toNode.Right
-				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Right)
+				MyBase._endX = MyBase._toNode.Right
+				MyBase._endY = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Right)
 
-				Me._endLimitX = MyBase._sourceGap + Me.ArrowSize
-				Me._endLimitY = MyBase._targetGap
+				Me._endLimitX = MyBase._endX + Me.ArrowSize
+				Me._endLimitY = MyBase._endY
 			Case AnchorSide.Bottom
-				MyBase._sourceGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Bottom)
-				MyBase._targetGap = MyBase._toNode.Bottom
+				MyBase._endX = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Bottom)
+				MyBase._endY = MyBase._toNode.Bottom
 
-				Me._endLimitX = MyBase._sourceGap
-				Me._endLimitY = MyBase._targetGap + Me.ArrowSize
+				Me._endLimitX = MyBase._endX
+				Me._endLimitY = MyBase._endY + Me.ArrowSize
 			Case AnchorSide.Left
-				MyBase._sourceGap = MyBase._toNode.Left
-				MyBase._targetGap = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Left)
+				MyBase._endX = MyBase._toNode.Left
+				MyBase._endY = Me.ComputeEdgeOffset(MyBase._toNode, MyBase._fromNode, AnchorSide.Left)
 
-				Me._endLimitX = MyBase._sourceGap - Me.ArrowSize
-				Me._endLimitY = MyBase._targetGap
+				Me._endLimitX = MyBase._endX - Me.ArrowSize
+				Me._endLimitY = MyBase._endY
 		End Select
 
 		' Order matters. The 5-pixel white line goes first as a halo, then the heads, then the
 		' thin line on top. The first head has its tip at the end point and uses EndEnd; the
 		' second has its tip at the start point and uses StartEnd.
-		g.DrawLine(backPen, MyBase._startOffset, MyBase._endOffset, MyBase._sourceGap, MyBase._targetGap)
-		Me.DrawArrowHead(g, MyBase._startSide, New PointF(MyBase._startOffset, MyBase._endOffset), New PointF(MyBase._sourceGap, MyBase._targetGap), Me.EndEnd, lineColor)
-		Me.DrawArrowHead(g, MyBase._startSide, New PointF(MyBase._sourceGap, MyBase._targetGap), New PointF(MyBase._startOffset, MyBase._endOffset), Me.StartEnd, lineColor)
-		g.DrawLine(linePen, MyBase._startOffset, MyBase._endOffset, MyBase._sourceGap, MyBase._targetGap)
+		g.DrawLine(backPen, MyBase._startX, MyBase._startY, MyBase._endX, MyBase._endY)
+		Me.DrawArrowHead(g, MyBase._startSide, New PointF(MyBase._startX, MyBase._startY), New PointF(MyBase._endX, MyBase._endY), Me.EndEnd, lineColor)
+		Me.DrawArrowHead(g, MyBase._startSide, New PointF(MyBase._endX, MyBase._endY), New PointF(MyBase._startX, MyBase._startY), Me.StartEnd, lineColor)
+		g.DrawLine(linePen, MyBase._startX, MyBase._startY, MyBase._endX, MyBase._endY)
 		linePen.Dispose()
 		backPen.Dispose()
 	End Sub
@@ -182,19 +182,19 @@ Public Class Connector
 	''' </summary>
 	Public Overrides Function ShapeAt(ByVal pt As PointF) As Boolean
 		Dim hit As Boolean = False
-		Dim dx As Single = Me._sourceGap - Me._startOffset
-		Dim dy As Single = Me._targetGap - Me._endOffset
+		Dim dx As Single = Me._endX - Me._startX
+		Dim dy As Single = Me._endY - Me._startY
 		Dim length As Single = System.Math.Sqrt((dx * dx + dy * dy))
 		Dim unitX As Single = dx / length
 		Dim unitY As Single = dy / length
 
-		Dim startX As Single = Me._startOffset + unitX * Me.ArrowSize
-		Dim startY As Single = Me._endOffset + unitY * Me.ArrowSize
-		Dim endX As Single = Me._sourceGap - unitX * Me.ArrowSize
-		Dim endY As Single = Me._targetGap - unitY * Me.ArrowSize
+		Dim startX As Single = Me._startX + unitX * Me.ArrowSize
+		Dim startY As Single = Me._startY + unitY * Me.ArrowSize
+		Dim endX As Single = Me._endX - unitX * Me.ArrowSize
+		Dim endY As Single = Me._endY - unitY * Me.ArrowSize
 
-		If Me.IsOnSegment(pt, New PointF(Me._startOffset, Me._endOffset), New PointF(startX, startY), ConnectorArrowKind.Start) _
-				OrElse Me.IsOnSegment(pt, New PointF(endX, endY), New PointF(Me._sourceGap, Me._targetGap), ConnectorArrowKind.Finish) _
+		If Me.IsOnSegment(pt, New PointF(Me._startX, Me._startY), New PointF(startX, startY), ConnectorArrowKind.Start) _
+				OrElse Me.IsOnSegment(pt, New PointF(endX, endY), New PointF(Me._endX, Me._endY), ConnectorArrowKind.Finish) _
 				OrElse Me.IsOnSegment(pt, New PointF(startX, startY), New PointF(endX, endY), ConnectorArrowKind.Line) Then
 			hit = True
 		End If
@@ -215,13 +215,13 @@ Public Class Connector
 		Dim limitX As Single
 		Dim limitY As Single
 		If isStart Then
-			x = Me._startOffset
-			y = Me._endOffset
+			x = Me._startX
+			y = Me._startY
 			limitX = Me._startLimitX
 			limitY = Me._startLimitY
 		Else
-			x = Me._sourceGap
-			y = Me._targetGap
+			x = Me._endX
+			y = Me._endY
 			limitX = Me._endLimitX
 			limitY = Me._endLimitY
 		End If

@@ -1,7 +1,6 @@
 Namespace App.Model
     ''' <summary>
-    ''' Dashed connector line. _startOffset, _endOffset, _sourceGap and _targetGap hold x1, y1, x2,
-    ''' y2 of the drawn segment.
+    ''' Dashed connector line, drawn from (_startX, _startY) to (_endX, _endY).
     ''' </summary>
     <System.Runtime.InteropServices.ComVisible(True)> _
     Public Class ConnectorLine : Inherits Link
@@ -25,12 +24,12 @@ Namespace App.Model
             End Get
         End Property
 
-        Public Overrides Sub DrawLink(ByVal g As System.Drawing.Graphics, ByVal drawsquare As Boolean)
+        Public Overrides Sub DrawLink(ByVal g As System.Drawing.Graphics, ByVal useDisplay As Boolean)
             ' If a side matches none of the cases below, that end stays at (0, 0).
-            Me._startOffset = 0.0F
-            Me._endOffset = 0.0F
-            Me._sourceGap = 0.0F
-            Me._targetGap = 0.0F
+            Me._startX = 0.0F
+            Me._startY = 0.0F
+            Me._endX = 0.0F
+            Me._endY = 0.0F
             Dim pen As New System.Drawing.Pen(System.Drawing.Color.DarkGray, 1.0F)
             pen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
             Dim brush As System.Drawing.Brush = System.Drawing.Brushes.Black
@@ -48,43 +47,43 @@ Namespace App.Model
             ' compute y. For example, Right gives x = fromNode.Right.
             Select Case Me._startSide
                 Case AnchorSide.Top
-                    Me._startOffset = Me.ComputeEdgeOffset(Me._fromNode, Me._toNode, AnchorSide.Top)
-                    Me._endOffset = Me._fromNode.Top
+                    Me._startX = Me.ComputeEdgeOffset(Me._fromNode, Me._toNode, AnchorSide.Top)
+                    Me._startY = Me._fromNode.Top
 
                 Case AnchorSide.Right
-                    Me._startOffset = Me._fromNode.Right
-                    Me._endOffset = Me.ComputeEdgeOffset(Me._fromNode, Me._toNode, AnchorSide.Right)
+                    Me._startX = Me._fromNode.Right
+                    Me._startY = Me.ComputeEdgeOffset(Me._fromNode, Me._toNode, AnchorSide.Right)
 
                 Case AnchorSide.Bottom
-                    Me._startOffset = Me.ComputeEdgeOffset(Me._fromNode, Me._toNode, AnchorSide.Bottom)
-                    Me._endOffset = Me._fromNode.Bottom
+                    Me._startX = Me.ComputeEdgeOffset(Me._fromNode, Me._toNode, AnchorSide.Bottom)
+                    Me._startY = Me._fromNode.Bottom
 
                 Case AnchorSide.Left
-                    Me._startOffset = Me._fromNode.Left
-                    Me._endOffset = Me.ComputeEdgeOffset(Me._fromNode, Me._toNode, AnchorSide.Left)
+                    Me._startX = Me._fromNode.Left
+                    Me._startY = Me.ComputeEdgeOffset(Me._fromNode, Me._toNode, AnchorSide.Left)
             End Select
 
             Select Case Me._endSide
                 Case AnchorSide.Top
-                    Me._sourceGap = Me.ComputeEdgeOffset(Me._toNode, Me._fromNode, AnchorSide.Top)
-                    Me._targetGap = Me._toNode.Top
+                    Me._endX = Me.ComputeEdgeOffset(Me._toNode, Me._fromNode, AnchorSide.Top)
+                    Me._endY = Me._toNode.Top
 
                 Case AnchorSide.Right
-                    Me._sourceGap = Me._toNode.Right
-                    Me._targetGap = Me.ComputeEdgeOffset(Me._toNode, Me._fromNode, AnchorSide.Right)
+                    Me._endX = Me._toNode.Right
+                    Me._endY = Me.ComputeEdgeOffset(Me._toNode, Me._fromNode, AnchorSide.Right)
 
                 Case AnchorSide.Bottom
-                    Me._sourceGap = Me.ComputeEdgeOffset(Me._toNode, Me._fromNode, AnchorSide.Bottom)
-                    Me._targetGap = Me._toNode.Bottom
+                    Me._endX = Me.ComputeEdgeOffset(Me._toNode, Me._fromNode, AnchorSide.Bottom)
+                    Me._endY = Me._toNode.Bottom
 
                 Case AnchorSide.Left
-                    Me._sourceGap = Me._toNode.Left
-                    Me._targetGap = Me.ComputeEdgeOffset(Me._toNode, Me._fromNode, AnchorSide.Left)
+                    Me._endX = Me._toNode.Left
+                    Me._endY = Me.ComputeEdgeOffset(Me._toNode, Me._fromNode, AnchorSide.Left)
             End Select
 
             If Me.StartEnd.IsFilled Then pen.StartCap = System.Drawing.Drawing2D.LineCap.ArrowAnchor
             If Me.EndEnd.IsFilled Then pen.EndCap = System.Drawing.Drawing2D.LineCap.ArrowAnchor
-            g.DrawLine(pen, Me._startOffset, Me._endOffset, Me._sourceGap, Me._targetGap)
+            g.DrawLine(pen, Me._startX, Me._startY, Me._endX, Me._endY)
             pen.Dispose()
 
         End Sub
@@ -96,7 +95,7 @@ Namespace App.Model
         Public Overrides Function ShapeAt(ByVal pt As System.Drawing.PointF) As Boolean
             Dim r As Boolean = False
 
-            If Me.IsHitPath(pt, New System.Drawing.PointF(Me._startOffset, Me._endOffset), New System.Drawing.PointF(Me._sourceGap, Me._targetGap)) Then
+            If Me.IsHitPath(pt, New System.Drawing.PointF(Me._startX, Me._startY), New System.Drawing.PointF(Me._endX, Me._endY)) Then
                 Return True
             End If
 

@@ -6,7 +6,7 @@ Namespace App.Model
         Property Caption() As String
         Property Selected() As Boolean
         Property Enabled() As Boolean
-        Sub Paint(ByVal g As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+        Sub Paint(ByVal g As System.Drawing.Graphics, ByVal useDisplay As Boolean)
         Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean
         Function ShapeAt(ByVal pt As System.Drawing.PointF) As DiagramElement
     End Interface

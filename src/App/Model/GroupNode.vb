@@ -13,14 +13,14 @@ Public Class LabelShape
     ''' </summary>
     Public Sub New(ByVal node As ImageObject)
         MyBase.New(0, 0)
-        AsNs = node
-        _XCogPerDef = node.CenterX + 130
-        _YCogPerDef = node.CenterY - 130
+        _node = node
+        _centerX = node.CenterX + 130
+        _centerY = node.CenterY - 130
         Selected = False
         Enabled = True
         Active = True
         ' The line to the node is created once here and painted at the end of every Draw.
-        _Pp = New ConnectorLine(Me, AsNs)
+        _leaderLine = New ConnectorLine(Me, _node)
     End Sub
 
     ''' <summary>
@@ -36,19 +36,19 @@ Public Class LabelShape
 
     Public Overrides Property CenterX() As Single
         Get
-            Return _XCogPerDef
+            Return _centerX
         End Get
         Set(ByVal value As Single)
-            _XCogPerDef = value
+            _centerX = value
         End Set
     End Property
 
     Public Overrides Property CenterY() As Single
         Get
-            Return _YCogPerDef
+            Return _centerY
         End Get
         Set(ByVal value As Single)
-            _YCogPerDef = value
+            _centerY = value
         End Set
     End Property
 
@@ -58,28 +58,28 @@ Public Class LabelShape
     ''' </summary>
     Public Overrides Property Active() As Boolean
         Get
-            Return _BbEnable
+            Return _active
         End Get
         Set(ByVal value As Boolean)
-            _BbEnable = value
+            _active = value
         End Set
     End Property
 
     Public Overrides Property Selected() As Boolean
         Get
-            Return _BbSeiz
+            Return _selected
         End Get
         Set(ByVal value As Boolean)
-            _BbSeiz = value
+            _selected = value
         End Set
     End Property
 
     Public Overrides Property Enabled() As Boolean
         Get
-            Return _BbVisible
+            Return _enabled
         End Get
         Set(ByVal value As Boolean)
-            _BbVisible = value
+            _enabled = value
         End Set
     End Property
 
@@ -88,7 +88,7 @@ Public Class LabelShape
     ''' </summary>
     Public Overrides ReadOnly Property IsHidden() As Boolean
         Get
-            Return AsNs.IsDetached
+            Return _node.IsDetached
         End Get
     End Property
 
@@ -97,16 +97,16 @@ Public Class LabelShape
     ''' </summary>
     Public Property Text() As String
         Get
-            Return AsNs.Data.LabelText
+            Return _node.Data.LabelText
         End Get
         Set(ByVal value As String)
-            AsNs.Data.LabelText = value
+            _node.Data.LabelText = value
         End Set
     End Property
 
     Public ReadOnly Property CurrentNode() As ImageObject
         Get
-            Return AsNs
+            Return _node
         End Get
     End Property
 
@@ -114,13 +114,13 @@ Public Class LabelShape
     ''' Width and Height are recomputed from the text on every call, so they only mean something
     ''' after a first Draw. Example: text measuring 40 by 12 gives a 44 by 16 box with padding 2.
     ''' </summary>
-    Public Overrides Sub Draw(ByVal pG As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+    Public Overrides Sub Draw(ByVal pG As System.Drawing.Graphics, ByVal useDisplay As Boolean)
         If Enabled <> True Then Exit Sub
         ' Also skipped while the owning node is not visible, even if the label itself is enabled.
         If CurrentNode.Visible <> True Then Exit Sub
-        Dim iSi As SizeF = pG.MeasureString(Text, New Font("MS PGothic", FontSize))
-        Width = iSi.Width + iNmgs * 2
-        Height = iSi.Height + iNmgs * 2
+        Dim textSize As SizeF = pG.MeasureString(Text, New Font("MS PGothic", FontSize))
+        Width = textSize.Width + _textPadding * 2
+        Height = textSize.Height + _textPadding * 2
 
 
         ' Left and Top derive from the Width and Height just set, so these reads must stay after
@@ -128,29 +128,29 @@ Public Class LabelShape
         Dim iX As Single = Left
         Dim iY As Single = Top
         ' Display coordinates differ from model ones only while selected, by the shared offset.
-        If TrCheck Then
+        If useDisplay Then
             iX = DisplayLeft
             iY = DisplayTop
         End If
 
         ' rect
 
-        Dim iPen As New Pen(Color.Black)
+        Dim pen As New Pen(Color.Black)
         If Selected Then
-            iPen = New Pen(Color.Red, 1)
-            iPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
+            pen = New Pen(Color.Red, 1)
+            pen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
         Else
-            iPen = New Pen(Color.DarkGray, 1)
-            iPen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
+            pen = New Pen(Color.DarkGray, 1)
+            pen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
         End If
-        pG.DrawRectangle(iPen, iX, iY, Width, Height)
+        pG.DrawRectangle(pen, iX, iY, Width, Height)
 
         ' string
 
-        pG.DrawString(Text, New Font("MS PGothic", FontSize), Brushes.DarkGray, iX + iNmgs, iY + iNmgs)
+        pG.DrawString(Text, New Font("MS PGothic", FontSize), Brushes.DarkGray, iX + _textPadding, iY + _textPadding)
 
         ' Drawn after the box and text, and skipped with them when the label or node is not shown.
-        _Pp.Paint(pG, TrCheck)
+        _leaderLine.Paint(pG, useDisplay)
 
     End Sub
 
@@ -162,18 +162,18 @@ Public Class LabelShape
         Return MyBase.HitTest(pt)
     End Function
 
-    Private _XCogPerDef As Single
-    Private _YCogPerDef As Single
-    Private _BbSeiz As Boolean
-    Private _BbVisible As Boolean
-    Private _BbEnable As Boolean
-    Private AsNs As ImageObject
-    Private _Pp As ConnectorLine
+    Private _centerX As Single
+    Private _centerY As Single
+    Private _selected As Boolean
+    Private _enabled As Boolean
+    Private _active As Boolean
+    Private _node As ImageObject
+    Private _leaderLine As ConnectorLine
 
     ''' <summary>
     ''' Gap in pixels between the text and the dashed border on every side, shared by all labels.
     ''' </summary>
-    Private Shared iNmgs As Integer = 2
+    Private Shared _textPadding As Integer = 2
 
 End Class
 End Namespace
@@ -190,7 +190,7 @@ Public MustInherit Class Shape
     Public MustOverride Property Caption() As String Implements DiagramElement.Caption
     Public MustOverride Property Selected() As Boolean Implements DiagramElement.Selected
     Public MustOverride Property Enabled() As Boolean Implements DiagramElement.Enabled
-    Public MustOverride Sub Paint(ByVal p0 As System.Drawing.Graphics, ByVal TrCheck As Boolean) Implements DiagramElement.Paint
+    Public MustOverride Sub Paint(ByVal p0 As System.Drawing.Graphics, ByVal useDisplay As Boolean) Implements DiagramElement.Paint
     Public MustOverride Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean Implements DiagramElement.HitTest
     Public Sub New()
     End Sub
@@ -229,14 +229,14 @@ Public MustInherit Class BoundedShape
     Public MustOverride ReadOnly Property IsHidden() As Boolean Implements ConnectorNodeBase.IsHidden
     Public MustOverride Property Active() As Boolean Implements ConnectorNodeBase.Active
 
-    Public Sub New(ByVal iWidth As Integer, ByVal iHeight As Integer)
-        _Width = iWidth
-        _Height = iHeight
+    Public Sub New(ByVal width As Integer, ByVal height As Integer)
+        _Width = width
+        _Height = height
         ' A 4-pixel translucent white pen with round joins, created once per shape and returned by
         ' DefaultPen.
         Dim iColor As Color = Color.FromArgb(200, Color.White)
-        _PnPnt = New Pen(New SolidBrush(iColor), 4)
-        _PnPnt.LineJoin = Drawing2D.LineJoin.Round
+        _defaultPen = New Pen(New SolidBrush(iColor), 4)
+        _defaultPen.LineJoin = Drawing2D.LineJoin.Round
     End Sub
 
     ''' <summary>
@@ -271,7 +271,7 @@ Public MustInherit Class BoundedShape
 
     Protected ReadOnly Property DefaultPen() As Pen
         Get
-            Return _PnPnt
+            Return _defaultPen
         End Get
     End Property
 
@@ -334,19 +334,19 @@ Public MustInherit Class BoundedShape
     ''' </summary>
     Public Shared Property OffsetX() As Single
         Get
-            Return _XCogOri
+            Return _offsetX
         End Get
         Set(ByVal value As Single)
-            _XCogOri = value
+            _offsetX = value
         End Set
     End Property
 
     Public Shared Property OffsetY() As Single
         Get
-            Return _YCogOri
+            Return _offsetY
         End Get
         Set(ByVal value As Single)
-            _YCogOri = value
+            _offsetY = value
         End Set
     End Property
 
@@ -370,7 +370,7 @@ Public MustInherit Class BoundedShape
 
     Public ReadOnly Property FontSize() As Single
         Get
-            Return _FntSze
+            Return _fontSize
         End Get
     End Property
 
@@ -447,7 +447,7 @@ Public MustInherit Class BoundedShape
         End Get
     End Property
 
-    Public MustOverride Sub Draw(ByVal p0 As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+    Public MustOverride Sub Draw(ByVal p0 As System.Drawing.Graphics, ByVal useDisplay As Boolean)
 
     ''' <summary>
     ''' Display bounds grown 5 pixels on each side, so a 40 by 20 shape yields a 50 by 30 region.
@@ -526,9 +526,9 @@ Public MustInherit Class BoundedShape
         Return ShapeAt(pt)
     End Function
 
-    Public Overrides Sub Paint(ByVal pG As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+    Public Overrides Sub Paint(ByVal pG As System.Drawing.Graphics, ByVal useDisplay As Boolean)
         If IsHidden Then Return
-        Draw(pG, TrCheck)
+        Draw(pG, useDisplay)
     End Sub
 
     ''' <summary>
@@ -564,12 +564,12 @@ Public MustInherit Class BoundedShape
     End Function
 
 #Region "field"
-    Private Shared _XCogOri As Single
-    Private Shared _YCogOri As Single
+    Private Shared _offsetX As Single
+    Private Shared _offsetY As Single
     Private _Width As Single
     Private _Height As Single
-    Private _FntSze As Single = 9    ' ここの変化でキャラエリアサイズが変わる
-    Private _PnPnt As Pen
+    Private _fontSize As Single = 9    ' ここの変化でキャラエリアサイズが変わる
+    Private _defaultPen As Pen
     Private _PntSrg As New System.Collections.ArrayList
 #End Region
 
@@ -592,20 +592,20 @@ Public Class ContainerShape
     ''' </summary>
     Public Sub New()
         MyBase.New(192, 160)
-        GduPrs = 5
+        _borderHitWidth = 5
     End Sub
 
-    Public Sub New(ByVal iWidth As Integer, ByVal iHeight As Integer)
-        MyBase.New(iWidth, iHeight)
-        GduPrs = 5
+    Public Sub New(ByVal width As Integer, ByVal height As Integer)
+        MyBase.New(width, height)
+        _borderHitWidth = 5
     End Sub
 
     Public Property OwnerNode() As ImageObject
         Get
-            Return AsNs
+            Return _ownerNode
         End Get
         Set(ByVal value As ImageObject)
-            AsNs = value
+            _ownerNode = value
         End Set
     End Property
 
@@ -676,21 +676,21 @@ Public Class ContainerShape
     ''' </summary>
     Public ReadOnly Property Children() As ImageObject()
         Get
-            Return _ChlSrg.ToArray(GetType(ImageObject))
+            Return _children.ToArray(GetType(ImageObject))
         End Get
     End Property
 
-    Public Overrides Sub Draw(ByVal pG As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+    Public Overrides Sub Draw(ByVal pG As System.Drawing.Graphics, ByVal useDisplay As Boolean)
         Dim iX As Single = Left
         Dim iY As Single = Top
-        If TrCheck Then
+        If useDisplay Then
             iX = DisplayLeft
             iY = DisplayTop
         End If
-        ' The header band is 16 + 2 * GrpPbt = 20 pixels tall, and the separator sits on its last
+        ' The header band is 16 + 2 * _headerPadding = 20 pixels tall, and the separator sits on its last
         ' row, y + 19.
-        pG.FillRectangle(FillBrush, iX, iY, Width, 16 + GrpPbt * 2)
-        pG.DrawLine(OutlinePen, iX, iY + 16 + GrpPbt * 2 - 1, iX + Width, iY + 16 + GrpPbt * 2 - 1)
+        pG.FillRectangle(FillBrush, iX, iY, Width, 16 + _headerPadding * 2)
+        pG.DrawLine(OutlinePen, iX, iY + 16 + _headerPadding * 2 - 1, iX + Width, iY + 16 + _headerPadding * 2 - 1)
 
         ' rectangle
 
@@ -702,17 +702,17 @@ Public Class ContainerShape
         Dim iStr As String
         iStr = OwnerNode.GetLabel(False)
         Dim iGrp As New System.Drawing.Drawing2D.GraphicsPath
-        ' Style 0 is regular, size 12. The text starts FntSze pixels right of the icon position to
+        ' Style 0 is regular, size 12. The text starts _textIndent pixels right of the icon position to
         ' leave room for the icon drawn below.
         iGrp.AddString(iStr, _
                        New Drawing.FontFamily("MS PGothic"), _
                        0, 12, _
-                       New PointF(iX + GrpPbt + FntSze, iY + GrpPbt), _
+                       New PointF(iX + _headerPadding + _textIndent, iY + _headerPadding), _
                        StringFormat.GenericDefault)
         pG.FillPath(TextBrush, iGrp)
 
 
-        OwnerNode.Data.DrawIcon(pG, iX + GrpPbt, iY + GrpPbt)
+        OwnerNode.Data.DrawIcon(pG, iX + _headerPadding, iY + _headerPadding)
 
     End Sub
 
@@ -727,9 +727,9 @@ Public Class ContainerShape
         Dim rX0 As RectangleF
         Dim rX1 As RectangleF
         Dim rA0 As RectangleF
-        rX0 = New RectangleF(Left - GduPrs, Top - GduPrs, Width + GduPrs * 2, Height + GduPrs * 2)
-        rX1 = New RectangleF(Left + GduPrs, Top + GduPrs, Width - GduPrs * 2, Height - GduPrs * 2)
-        rA0 = New RectangleF(Left, Top, Width + GrpLng, GrpLng)
+        rX0 = New RectangleF(Left - _borderHitWidth, Top - _borderHitWidth, Width + _borderHitWidth * 2, Height + _borderHitWidth * 2)
+        rX1 = New RectangleF(Left + _borderHitWidth, Top + _borderHitWidth, Width - _borderHitWidth * 2, Height - _borderHitWidth * 2)
+        rA0 = New RectangleF(Left, Top, Width + _tabLength, _tabLength)
         If rX0.Contains(Fix(PtMia.X), Fix(PtMia.Y)) AndAlso _
         rX1.Contains(Fix(PtMia.X), Fix(PtMia.Y)) = False OrElse _
             rA0.Contains(Fix(PtMia.X), Fix(PtMia.Y)) Then
@@ -740,17 +740,17 @@ Public Class ContainerShape
     End Function
 
     ''' <summary>
-    ''' 子要素となるAssy(AsNs)を登録する。
+    ''' 子要素となるAssy(node)を登録する。
     ''' </summary>
-    ''' <param name="node">Assy(AsNs)</param>
+    ''' <param name="node">Assy(node)</param>
     Public Sub AddChild(ByVal node As ImageObject)
         ' A node whose own group is this container is never added. Duplicates are not checked, and
         ' RemoveChild removes only the first match.
         If Me Is node.Members Then Exit Sub
-        _ChlSrg.Add(node)
+        _children.Add(node)
     End Sub
     Public Sub RemoveChild(ByVal node As ImageObject)
-        _ChlSrg.Remove(node)
+        _children.Remove(node)
     End Sub
 
     ''' <summary>
@@ -830,12 +830,12 @@ Public Class ContainerShape
     End Function
 
 #Region "private_field"
-    Private GduPrs As Single
-    Private AsNs As ImageObject
-    Private _ChlSrg As New ArrayList
-    Private GrpPbt As Single = 2
-    Private GrpLng As Single = 17       ' Groupを示す場所の長さ
-    Private FntSze As Integer = 15
+    Private _borderHitWidth As Single
+    Private _ownerNode As ImageObject
+    Private _children As New ArrayList
+    Private _headerPadding As Single = 2
+    Private _tabLength As Single = 17       ' Groupを示す場所の長さ
+    Private _textIndent As Integer = 15
 #End Region
 
 End Class
@@ -851,29 +851,29 @@ Public MustInherit Class Link
     Inherits Shape
 
 
-    Public Sub New(ByVal iN0 As ConnectorNodeBase, ByVal iN1 As ConnectorNodeBase, ByVal bm As Boolean, ByVal b0 As ConnectorEnd, ByVal b1 As ConnectorEnd)
-        Me.New(iN0, iN1, bm, b0, b1, True)
+    Public Sub New(ByVal fromNode As ConnectorNodeBase, ByVal toNode As ConnectorNodeBase, ByVal visible As Boolean, ByVal fromEnd As ConnectorEnd, ByVal toEnd As ConnectorEnd)
+        Me.New(fromNode, toNode, visible, fromEnd, toEnd, True)
     End Sub
 
     ''' <summary>
-    ''' bm sets Visible and BbEnb sets Enabled. Both ends get this link as Owner, so b0 and b1 must
-    ''' not be Nothing. Arrow length is 10 and width 4, and the link starts unselected.
+    ''' Both ends get this link as Owner, so fromEnd and toEnd must not be Nothing. Arrow length
+    ''' is 10 and width 4, and the link starts unselected.
     ''' </summary>
-    Public Sub New(ByVal iN0 As ConnectorNodeBase, ByVal iN1 As ConnectorNodeBase, ByVal bm As Boolean, ByVal b0 As ConnectorEnd, ByVal b1 As ConnectorEnd, ByVal BbEnb As Boolean)
-        _fromNode = iN0
-        _toNode = iN1
-        CnrWth = 10
+    Public Sub New(ByVal fromNode As ConnectorNodeBase, ByVal toNode As ConnectorNodeBase, ByVal visible As Boolean, ByVal fromEnd As ConnectorEnd, ByVal toEnd As ConnectorEnd, ByVal enabled As Boolean)
+        _fromNode = fromNode
+        _toNode = toNode
+        _arrowLength = 10
         _arrowWidth = 4
-        StartEnd = b0
-        EndEnd = b1
-        _BbLef = False
-        BbEnb0 = BbEnb
-        BbStgOrl = bm
+        StartEnd = fromEnd
+        EndEnd = toEnd
+        _selected = False
+        _enabled = enabled
+        _visible = visible
         _startEnd.Owner = Me
         _endEnd.Owner = Me
     End Sub
 
-    Public Overrides Sub Paint(ByVal pG As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+    Public Overrides Sub Paint(ByVal pG As System.Drawing.Graphics, ByVal useDisplay As Boolean)
         ' 座標が一緒の場合は見た目的に描く必要なし
         If _fromNode.Left = _toNode.Left AndAlso _
             _fromNode.Top = _toNode.Top Then Exit Sub
@@ -882,10 +882,10 @@ Public MustInherit Class Link
         If FromNode.IsHidden Then Exit Sub
         If ToNode.IsHidden Then Exit Sub
 
-        DrawLink(pG, TrCheck)
+        DrawLink(pG, useDisplay)
     End Sub
 
-    Public MustOverride Sub DrawLink(ByVal p0 As System.Drawing.Graphics, ByVal TrCheck As Boolean)
+    Public MustOverride Sub DrawLink(ByVal p0 As System.Drawing.Graphics, ByVal useDisplay As Boolean)
 
     Public Overrides Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean
         If FromNode.IsHidden Then Return False
@@ -917,28 +917,28 @@ Public MustInherit Class Link
 
     Public Overrides Property Selected() As Boolean
         Get
-            Return _BbLef
+            Return _selected
         End Get
         Set(ByVal Value As Boolean)
-            _BbLef = Value
+            _selected = Value
         End Set
     End Property
 
     Public Overrides Property Enabled() As Boolean
         Get
-            Return BbEnb0
+            Return _enabled
         End Get
         Set(ByVal Value As Boolean)
-            BbEnb0 = Value
+            _enabled = Value
         End Set
     End Property
 
     Public Property Visible() As Boolean
         Get
-            Return BbStgOrl
+            Return _visible
         End Get
         Set(ByVal Value As Boolean)
-            BbStgOrl = Value
+            _visible = Value
         End Set
     End Property
 
@@ -962,7 +962,7 @@ Public MustInherit Class Link
 
     Public ReadOnly Property ArrowLength() As Single
         Get
-            Return CnrWth
+            Return _arrowLength
         End Get
     End Property
 
@@ -1137,16 +1137,16 @@ Public MustInherit Class Link
     End Function
 
 #Region "private_field"
-    Private _BbLef As Boolean
-    Private BbEnb0 As Boolean
-    Private BbStgOrl As Boolean
+    Private _selected As Boolean
+    Private _enabled As Boolean
+    Private _visible As Boolean
     Protected _fromNode As ConnectorNodeBase
     Protected _toNode As ConnectorNodeBase
-    Protected _startOffset As Single
-    Protected _endOffset As Single
-    Protected _sourceGap As Single
-    Protected _targetGap As Single
-    Protected CnrWth As Single
+    Protected _startX As Single
+    Protected _startY As Single
+    Protected _endX As Single
+    Protected _endY As Single
+    Protected _arrowLength As Single
     Protected _arrowWidth As Single
     Protected _startSide As AnchorSide
     Protected _endSide As AnchorSide

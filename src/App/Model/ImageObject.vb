@@ -70,7 +70,7 @@ Public Class ImageObject
 	End Property
 
 	' 汎用属性３
-	Public Property Kind() As String
+	Public Property Subtitle() As String
 		Get
 			Return _data.Subtitle
 		End Get
@@ -79,7 +79,7 @@ Public Class ImageObject
 		End Set
 	End Property
 
-	Public Property Flag() As Boolean
+	Public Property UseLabel() As Boolean
 		Get
 			Return _data.UseLabel
 		End Get
@@ -395,30 +395,31 @@ Public Class ImageObject
 	End Sub
 
 	''' <summary>
-	''' ofX and ofY size Members, x and y are the center, and ofX2 and ofY2 place the text frame.
+	''' width and height size Members, centerX and centerY are the center, and frameX and frameY
+	''' place the text frame.
 	''' </summary>
-	Public Sub New(ByVal prop As LabelNode, ByVal ofX As Single, ByVal ofY As Single, ByVal objs As Boolean, ByVal adjust As Boolean, ByVal moveable As Boolean, ByVal x As Single, ByVal y As Single, ByVal TxtLink As Boolean, ByVal ofX2 As Single, ByVal ofY2 As Single)
+	Public Sub New(ByVal prop As LabelNode, ByVal width As Single, ByVal height As Single, ByVal attached As Boolean, ByVal detached As Boolean, ByVal visible As Boolean, ByVal centerX As Single, ByVal centerY As Single, ByVal frameEnabled As Boolean, ByVal frameX As Single, ByVal frameY As Single)
 		_data = prop
 		_data.Item = Me
 		_members = New ContainerShape()
 		_members.OwnerNode = Me
-		_members.Width = ofX
-		_members.Height = ofY
-		Me.IsAttached = objs
-		Me.IsDetached = adjust
+		_members.Width = width
+		_members.Height = height
+		Me.IsAttached = attached
+		Me.IsDetached = detached
 		Me.Selected = False
-		Me.Visible = moveable
+		Me.Visible = visible
 		Me.Highlighted = True
-		Me.CenterX = x
-		Me.CenterY = y
+		Me.CenterX = centerX
+		Me.CenterY = centerY
 
 		' テキストリンク用 {
 		Me._frame = New LabelShape(Me)
-		Me._frame.Enabled = TxtLink
+		Me._frame.Enabled = frameEnabled
 		Me._frame.Selected = False
 		Me._frame.Active = True
-		Me._frame.CenterX = ofX2
-		Me._frame.CenterY = ofY2
+		Me._frame.CenterX = frameX
+		Me._frame.CenterY = frameY
 		' } テキストリンク用
 	End Sub
 
@@ -426,20 +427,20 @@ Public Class ImageObject
 		Return CType(Me._target, ConnectorNodeBase).CompareTo(obj)
 	End Function
 
-	Public Sub Draw(ByVal g As Graphics, ByVal diffWork As Boolean) Implements DiagramElement.Paint
-		CType(Me._target, DiagramElement).Paint(g, diffWork)
+	Public Sub Draw(ByVal g As Graphics, ByVal useDisplay As Boolean) Implements DiagramElement.Paint
+		CType(Me._target, DiagramElement).Paint(g, useDisplay)
 	End Sub
 
 	Public Function Contains(ByVal pt As System.Drawing.PointF) As Boolean Implements DiagramElement.HitTest
 		Return CType(Me._target, DiagramElement).HitTest(pt)
 	End Function
 
-	Public Function ScaleX(ByVal RotateCenter As Direction, ByVal Theta As Single) As Single Implements ConnectorNodeBase.ProjectX
-		Return Me._target.ProjectX(RotateCenter, Theta)
+	Public Function ProjectX(ByVal direction As Direction, ByVal y As Single) As Single Implements ConnectorNodeBase.ProjectX
+		Return Me._target.ProjectX(direction, y)
 	End Function
 
-	Public Function ScaleY(ByVal RotateCenter As Direction, ByVal Theta As Single) As Single Implements ConnectorNodeBase.ProjectY
-		Return Me._target.ProjectY(RotateCenter, Theta)
+	Public Function ProjectY(ByVal direction As Direction, ByVal x As Single) As Single Implements ConnectorNodeBase.ProjectY
+		Return Me._target.ProjectY(direction, x)
 	End Function
 
 	Public Function Intersects(ByVal targetDraw As ConnectorNodeBase) As Boolean Implements ConnectorNodeBase.Overlaps
@@ -507,17 +508,17 @@ Public Class ImageObject
 	''' is not read here.
 	''' </summary>
 	Public Shared Function ReadObject(ByVal s As System.IO.BinaryReader, ByVal keyName As String, ByVal prop As LabelNode) As ImageObject
-		Dim x As Single = s.ReadSingle()
-		Dim y As Single = s.ReadSingle()
+		Dim width As Single = s.ReadSingle()
+		Dim height As Single = s.ReadSingle()
 		Dim attached As Boolean = s.ReadBoolean()
-		Dim adjust As Boolean = s.ReadBoolean()
-		Dim moveable As Boolean = s.ReadBoolean()
-		Dim sx As Single = s.ReadSingle()
-		Dim sy As Single = s.ReadSingle()
-		Dim textLink As Boolean = s.ReadBoolean()
-		Dim ofX2 As Single = s.ReadSingle()
-		Dim ofY2 As Single = s.ReadSingle()
-		Dim obj As New ImageObject(prop, x, y, attached, adjust, moveable, sx, sy, textLink, ofX2, ofY2)
+		Dim detached As Boolean = s.ReadBoolean()
+		Dim visible As Boolean = s.ReadBoolean()
+		Dim centerX As Single = s.ReadSingle()
+		Dim centerY As Single = s.ReadSingle()
+		Dim frameEnabled As Boolean = s.ReadBoolean()
+		Dim frameX As Single = s.ReadSingle()
+		Dim frameY As Single = s.ReadSingle()
+		Dim obj As New ImageObject(prop, width, height, attached, detached, visible, centerX, centerY, frameEnabled, frameX, frameY)
 
 		Return obj
 	End Function
@@ -529,16 +530,16 @@ Public Class ImageObject
 	Public Shared Sub ReadLinks(ByVal s As System.IO.BinaryReader, ByVal list As System.Collections.SortedList)
 		Dim objName As String = s.ReadString()
 		Dim o As ImageObject = TryCast(list(objName), ImageObject)
-		Dim frameName As String = s.ReadString()
-		Dim other As ImageObject = TryCast(list(frameName), ImageObject)
+		Dim ownerName As String = s.ReadString()
+		Dim owner As ImageObject = TryCast(list(ownerName), ImageObject)
 		' A group name not found in list leaves Group as Nothing.
-		o.Group = If(other Is Nothing, CType(Nothing, ContainerShape), other.Members)
+		o.Group = If(owner Is Nothing, CType(Nothing, ContainerShape), owner.Members)
 
-		Dim containInset As Integer = s.ReadInt32()
-		For i As Integer = 0 To containInset - 1
-			Dim containInsetName As String = s.ReadString()
-			Dim oc As ImageObject = TryCast(list(containInsetName), ImageObject)
-			o.Members.AddChild(oc)
+		Dim childCount As Integer = s.ReadInt32()
+		For i As Integer = 0 To childCount - 1
+			Dim childName As String = s.ReadString()
+			Dim child As ImageObject = TryCast(list(childName), ImageObject)
+			o.Members.AddChild(child)
 		Next
 	End Sub
 

@@ -237,26 +237,26 @@ Namespace App.Model
             ' Color image only when both Enabled and Active, otherwise the gray one, drawn at the
             ' color image's size.
             If Enabled AndAlso Active Then
-                g.DrawImage(m_SymbolData._sourceImage, x, y, CSng(m_SymbolData._sourceImage.Width), CSng(m_SymbolData._sourceImage.Height))
+                g.DrawImage(m_SymbolData._largeImage, x, y, CSng(m_SymbolData._largeImage.Width), CSng(m_SymbolData._largeImage.Height))
                 Return
             End If
-            g.DrawImage(m_SymbolData._sourceGrayImage, x, y, CSng(m_SymbolData._sourceImage.Width), CSng(m_SymbolData._sourceImage.Height))
+            g.DrawImage(m_SymbolData._largeGrayImage, x, y, CSng(m_SymbolData._largeImage.Width), CSng(m_SymbolData._largeImage.Height))
         End Sub
 
         Public Sub DrawIconRight(ByVal g As Graphics, ByVal x As Single, ByVal y As Single)
             If Enabled AndAlso Active Then
-                g.DrawImage(m_SymbolData._hoverImage, x, y, CSng(m_SymbolData._hoverImage.Width), CSng(m_SymbolData._hoverImage.Height))
+                g.DrawImage(m_SymbolData._mediumImage, x, y, CSng(m_SymbolData._mediumImage.Width), CSng(m_SymbolData._mediumImage.Height))
                 Return
             End If
-            g.DrawImage(m_SymbolData._hoverGrayImage, x, y, CSng(m_SymbolData._hoverImage.Width), CSng(m_SymbolData._hoverImage.Height))
+            g.DrawImage(m_SymbolData._mediumGrayImage, x, y, CSng(m_SymbolData._mediumImage.Width), CSng(m_SymbolData._mediumImage.Height))
         End Sub
 
         Public Sub DrawIcon(ByVal g As Graphics, ByVal x As Single, ByVal y As Single)
             If Enabled AndAlso Active Then
-                g.DrawImage(m_SymbolData._pressedImage, x, y, CSng(m_SymbolData._pressedImage.Width), CSng(m_SymbolData._pressedImage.Height))
+                g.DrawImage(m_SymbolData._smallImage, x, y, CSng(m_SymbolData._smallImage.Width), CSng(m_SymbolData._smallImage.Height))
                 Return
             End If
-            g.DrawImage(m_SymbolData._pressedGrayImage, x, y, CSng(m_SymbolData._pressedImage.Width), CSng(m_SymbolData._pressedImage.Height))
+            g.DrawImage(m_SymbolData._smallGrayImage, x, y, CSng(m_SymbolData._smallImage.Width), CSng(m_SymbolData._smallImage.Height))
         End Sub
 
         Public Overrides Sub Draw(ByVal g As Graphics, ByVal useDisplay As Boolean)
@@ -331,7 +331,7 @@ Namespace App.Model
                 fitHeight = size * Height / MyBase.Width
                 y += (size - fitHeight) / 2
             End If
-            g.DrawImage(If(Enabled AndAlso Active, m_SymbolData._sourceImage, m_SymbolData._sourceGrayImage), x, y, fitWidth, fitHeight)
+            g.DrawImage(If(Enabled AndAlso Active, m_SymbolData._largeImage, m_SymbolData._largeGrayImage), x, y, fitWidth, fitHeight)
         End Sub
 
         Public Overrides ReadOnly Property HitRegion As Region
@@ -352,7 +352,7 @@ Namespace App.Model
 
         Public Sub New(ByVal data As SymbolImageData, ByVal captionText As String, ByVal labelText As String, ByVal displayText As String, ByVal subtitleText As String, ByVal tagText As String)
             ' The node size defaults to the source image size.
-            Me.New(data, captionText, labelText, displayText, subtitleText, tagText, data._sourceImage.Width, data._sourceImage.Height)
+            Me.New(data, captionText, labelText, displayText, subtitleText, tagText, data._largeImage.Width, data._largeImage.Height)
         End Sub
 
         Public Sub New(ByVal data As SymbolImageData, ByVal captionText As String, ByVal labelText As String, ByVal displayText As String, ByVal subtitleText As String, ByVal tagText As String, ByVal imageWidth As Integer, ByVal imageHeight As Integer)
@@ -365,7 +365,7 @@ Namespace App.Model
             ' UseLabel starts True only when labelText equals displayText.
             m_UseLabel = (labelText = displayText)
             m_Tag = tagText
-            m_Alignment = m_SymbolData._parentGroup
+            m_Alignment = m_SymbolData._alignment
             m_TextFormat = New StringFormat(StringFormat.GenericDefault)
             m_TextFormat.Alignment = StringAlignment.Center
             m_TextFormat.LineAlignment = StringAlignment.Center

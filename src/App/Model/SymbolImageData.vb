@@ -17,35 +17,35 @@ Public Class SymbolImageData
 	Public _currentText As String
 	Public _savedText As String
 
-	Public _sourceImage As Image
-	Public _hoverImage As Image
-	Public _pressedImage As Image
+	Public _largeImage As Image
+	Public _mediumImage As Image
+	Public _smallImage As Image
 
-	Public _sourceGrayImage As Image
-	Public _hoverGrayImage As Image
-	Public _pressedGrayImage As Image
+	Public _largeGrayImage As Image
+	Public _mediumGrayImage As Image
+	Public _smallGrayImage As Image
 
-	Public _parentGroup As Alignment
+	Public _alignment As Alignment
 
-	Public _index As Integer
+	Public _sortOrder As Integer
 
 	''' <summary>
-	''' Image arguments map as bmpIcon to pressed, bmpImageUp to hover and bmpImageAtt to source.
+	''' The images are the symbol's 16-pixel, 32-pixel and large pictures.
 	''' None may be Nothing, since their sizes are read below.
 	''' </summary>
-	Public Sub New(ByVal strKeyOriginalName As String, ByVal strKeyName As String, ByVal bmpIcon As System.Drawing.Bitmap, ByVal bmpImageUp As System.Drawing.Bitmap, ByVal bmpImageAtt As System.Drawing.Bitmap, ByVal LineWidthAndPriceRange As Alignment, ByVal iconStyle As Integer)
-		_initialName = strKeyOriginalName
-		_currentName = strKeyOriginalName
-		_savedName = strKeyOriginalName
-		_currentText = strKeyName
-		_savedText = strKeyName
+	Public Sub New(ByVal typeKey As String, ByVal caption As String, ByVal smallImage As System.Drawing.Bitmap, ByVal mediumImage As System.Drawing.Bitmap, ByVal largeImage As System.Drawing.Bitmap, ByVal alignment As Alignment, ByVal sortOrder As Integer)
+		_initialName = typeKey
+		_currentName = typeKey
+		_savedName = typeKey
+		_currentText = caption
+		_savedText = caption
 
-		_pressedImage = bmpIcon
-		_hoverImage = bmpImageUp
-		_sourceImage = bmpImageAtt
+		_smallImage = smallImage
+		_mediumImage = mediumImage
+		_largeImage = largeImage
 
-		_parentGroup = LineWidthAndPriceRange
-		_index = iconStyle
+		_alignment = alignment
+		_sortOrder = sortOrder
 
 		' Color stays unchanged but alpha is scaled by 0.2, so the copies are the same images at
 		' 20% opacity; a pixel with alpha 255 becomes 51.
@@ -59,35 +59,35 @@ Public Class SymbolImageData
 		imageAttr.SetColorMatrix(grayMatrix)
 		' Each copy has the size of its source image, and the draw below maps pixel to pixel with
 		' no scaling.
-		Me._sourceGrayImage = New Bitmap(_sourceImage.Width, _sourceImage.Height, PixelFormat.Format32bppPArgb)
-		Me._hoverGrayImage = New Bitmap(_hoverImage.Width, _hoverImage.Height, PixelFormat.Format32bppPArgb)
-		Me._pressedGrayImage = New Bitmap(_pressedImage.Width, _pressedImage.Height, PixelFormat.Format32bppPArgb)
-		Dim gAtt As Graphics = Graphics.FromImage(Me._sourceGrayImage)
-		Dim gUp As Graphics = Graphics.FromImage(Me._hoverGrayImage)
-		Dim gIc As Graphics = Graphics.FromImage(Me._pressedGrayImage)
+		Me._largeGrayImage = New Bitmap(_largeImage.Width, _largeImage.Height, PixelFormat.Format32bppPArgb)
+		Me._mediumGrayImage = New Bitmap(_mediumImage.Width, _mediumImage.Height, PixelFormat.Format32bppPArgb)
+		Me._smallGrayImage = New Bitmap(_smallImage.Width, _smallImage.Height, PixelFormat.Format32bppPArgb)
+		Dim gLarge As Graphics = Graphics.FromImage(Me._largeGrayImage)
+		Dim gMedium As Graphics = Graphics.FromImage(Me._mediumGrayImage)
+		Dim gSmall As Graphics = Graphics.FromImage(Me._smallGrayImage)
 
-		gAtt.SmoothingMode = SmoothingMode.HighQuality
-		gUp.SmoothingMode = SmoothingMode.HighQuality
-		gIc.SmoothingMode = SmoothingMode.HighQuality
-		gAtt.CompositingQuality = CompositingQuality.HighSpeed
-		gUp.CompositingQuality = CompositingQuality.HighSpeed
-		gIc.CompositingQuality = CompositingQuality.HighSpeed
+		gLarge.SmoothingMode = SmoothingMode.HighQuality
+		gMedium.SmoothingMode = SmoothingMode.HighQuality
+		gSmall.SmoothingMode = SmoothingMode.HighQuality
+		gLarge.CompositingQuality = CompositingQuality.HighSpeed
+		gMedium.CompositingQuality = CompositingQuality.HighSpeed
+		gSmall.CompositingQuality = CompositingQuality.HighSpeed
 
-		gAtt.DrawImage(_sourceImage, New Rectangle(0, 0, _sourceImage.Width, _sourceImage.Height), 0, 0, _sourceImage.Width, _sourceImage.Height, GraphicsUnit.Pixel, imageAttr)
-		gUp.DrawImage(_hoverImage, New Rectangle(0, 0, _hoverImage.Width, _hoverImage.Height), 0, 0, _hoverImage.Width, _hoverImage.Height, GraphicsUnit.Pixel, imageAttr)
-		gIc.DrawImage(_pressedImage, New Rectangle(0, 0, _pressedImage.Width, _pressedImage.Height), 0, 0, _pressedImage.Width, _pressedImage.Height, GraphicsUnit.Pixel, imageAttr)
-		gAtt.Dispose()
-		gUp.Dispose()
-		gIc.Dispose()
+		gLarge.DrawImage(_largeImage, New Rectangle(0, 0, _largeImage.Width, _largeImage.Height), 0, 0, _largeImage.Width, _largeImage.Height, GraphicsUnit.Pixel, imageAttr)
+		gMedium.DrawImage(_mediumImage, New Rectangle(0, 0, _mediumImage.Width, _mediumImage.Height), 0, 0, _mediumImage.Width, _mediumImage.Height, GraphicsUnit.Pixel, imageAttr)
+		gSmall.DrawImage(_smallImage, New Rectangle(0, 0, _smallImage.Width, _smallImage.Height), 0, 0, _smallImage.Width, _smallImage.Height, GraphicsUnit.Pixel, imageAttr)
+		gLarge.Dispose()
+		gMedium.Dispose()
+		gSmall.Dispose()
 		imageAttr.Dispose()
 	End Sub
 
-	Public Sub DrawHoverImage(ByVal g As Graphics)
-		g.DrawImage(_hoverImage, 0, 0, _hoverImage.Width, _hoverImage.Height)
+	Public Sub DrawMediumImage(ByVal g As Graphics)
+		g.DrawImage(_mediumImage, 0, 0, _mediumImage.Width, _mediumImage.Height)
 	End Sub
 
-	Public Sub DrawPressedImage(ByVal g As Graphics)
-		g.DrawImage(_pressedImage, 0, 0, _pressedImage.Width, _pressedImage.Height)
+	Public Sub DrawSmallImage(ByVal g As Graphics)
+		g.DrawImage(_smallImage, 0, 0, _smallImage.Width, _smallImage.Height)
 	End Sub
 
 	''' <summary>

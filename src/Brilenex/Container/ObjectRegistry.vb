@@ -345,9 +345,9 @@ Public Class ObjectRegistry
 
             Dim od As SymbolImageData = CType(ObjectTypes(key), SymbolImageData)
             If sizeKind = IconSize.eLargeIcon Then
-                od.DrawHoverImage(g)
+                od.DrawMediumImage(g)
             Else
-                od.DrawPressedImage(g)
+                od.DrawSmallImage(g)
             End If
             g.Dispose()
             img.Images.Add(bmp)
@@ -500,7 +500,7 @@ Public Class ObjectRegistry
     ''' <param name="id">ID　例）Document.00001</param>
     Public Sub RemoveObject(ByVal id As String)
         ' An object still present in any view can't be removed.
-        If ViewCollection.Current.CountNodesNamed(id) <> 0 Then
+        If ViewCollection.Current.CountViewsContaining(id) <> 0 Then
             Throw New System.Exception("error")
         End If
 

@@ -246,7 +246,7 @@ Namespace Brilenex.Container
             End Get
         End Property
 
-        Public ReadOnly Property VisibleItems() As System.Collections.ArrayList
+        Public ReadOnly Property SelectedItems() As System.Collections.ArrayList
             Get
                 Dim cols As New System.Collections.ArrayList
 
@@ -281,11 +281,11 @@ Namespace Brilenex.Container
             End Get
         End Property
 
-        Public ReadOnly Property ConnectablePorts() As System.Collections.ArrayList
+        Public ReadOnly Property SelectedPorts() As System.Collections.ArrayList
             Get
                 Dim cols As New System.Collections.ArrayList
 
-                For Each item As ConnectorNodeBase In VisibleItems
+                For Each item As ConnectorNodeBase In SelectedItems
                     If Not TypeOf item Is LabelShape Then cols.Add(item)
                 Next item
 
@@ -312,7 +312,7 @@ Namespace Brilenex.Container
         ''' <summary>
         ''' Candidate containers for AddToTree: nodes that are attached and not detached.
         ''' </summary>
-        Public ReadOnly Property LeafNodes() As System.Collections.ArrayList
+        Public ReadOnly Property ContainerNodes() As System.Collections.ArrayList
             Get
                 Dim cols As New System.Collections.ArrayList
 
@@ -783,7 +783,7 @@ Namespace Brilenex.Container
         Public Sub AddToTree(node As ImageObject, doBind As Boolean)
             Dim topNodeContent As ContainerShape = Nothing
 
-            For Each leafNode As ImageObject In LeafNodes
+            For Each leafNode As ImageObject In ContainerNodes
                 Dim tempNodeContent As ContainerShape = leafNode.Members
 
                 If tempNodeContent.IsInside(node, False, False) Then

@@ -130,7 +130,7 @@ Namespace Brilenex.Container
         ''' Counts views holding a node with this name, not nodes; a view holds at most one node per
         ''' name.
         ''' </summary>
-        Public Function CountNodesNamed(nodeName As String) As Integer
+        Public Function CountViewsContaining(nodeName As String) As Integer
             Dim viewCount As Integer = 0
             For Each item As View In _Views
                 Dim node As ImageObject = item.FindNodeByName(nodeName)
