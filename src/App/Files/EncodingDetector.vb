@@ -69,11 +69,11 @@ Namespace App.Files
         ''' Returns the number after the last dot, e.g. "a.b.12" gives 12. With no dot the whole
         ''' string is parsed, and non-numeric text throws FormatException.
         ''' </summary>
-        Public Shared Function ParseTrailingNumber(ByVal strCount As String) As Integer
+        Public Shared Function ParseTrailingNumber(ByVal text As String) As Integer
 
-            Dim ssa As String() = CStr(strCount).Split("."c)
+            Dim parts As String() = text.Split("."c)
 
-            Return Integer.Parse(ssa(ssa.Length - 1))
+            Return Integer.Parse(parts(parts.Length - 1))
 
         End Function
 

@@ -28,9 +28,9 @@ Public Class TooltipTreeView
             Return
         End If
 
-        Dim test As String = nodeToolTip.GetToolTip(Me)
+        Dim tipText As String = nodeToolTip.GetToolTip(Me)
         ' Puts the text back after an earlier RemoveAll.
-        If [String].IsNullOrEmpty(test) Then
+        If [String].IsNullOrEmpty(tipText) Then
             nodeToolTip.SetToolTip(Me, "View")
         End If
     End Sub

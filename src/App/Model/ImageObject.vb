@@ -42,7 +42,7 @@ Public Class ImageObject
 	' オリジナル名
 	Public Property Name() As String Implements DiagramElement.Caption
 		Get
-			Return CType(_data, Shape).Caption
+			Return _data.Caption
 		End Get
 		Set(ByVal value As String)
 			_data.Caption = value
@@ -150,7 +150,7 @@ Public Class ImageObject
 		Dim ret As DiagramElement = Nothing
 
 		' Any hit inside _target reports this object rather than the inner element.
-		ret = CType(_target, ConnectorNodeBase).ShapeAt(pt)
+		ret = _target.ShapeAt(pt)
 		If ret IsNot Nothing Then
 			ret = Me
 		End If
@@ -205,7 +205,7 @@ Public Class ImageObject
 
 	Public ReadOnly Property Baseline() As Single
 		Get
-			Return CType(Me._target, ConnectorNodeBase).Bottom
+			Return Me._target.Bottom
 		End Get
 	End Property
 
@@ -424,15 +424,15 @@ Public Class ImageObject
 	End Sub
 
 	Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
-		Return CType(Me._target, ConnectorNodeBase).CompareTo(obj)
+		Return Me._target.CompareTo(obj)
 	End Function
 
 	Public Sub Draw(ByVal g As Graphics, ByVal useDisplay As Boolean) Implements DiagramElement.Paint
-		CType(Me._target, DiagramElement).Paint(g, useDisplay)
+		Me._target.Paint(g, useDisplay)
 	End Sub
 
 	Public Function Contains(ByVal pt As System.Drawing.PointF) As Boolean Implements DiagramElement.HitTest
-		Return CType(Me._target, DiagramElement).HitTest(pt)
+		Return Me._target.HitTest(pt)
 	End Function
 
 	Public Function ProjectX(ByVal direction As Direction, ByVal y As Single) As Single Implements ConnectorNodeBase.ProjectX
@@ -475,7 +475,7 @@ Public Class ImageObject
 	''' Field order is the contract with ReadObject, which starts reading after the caption string.
 	''' </summary>
 	Public Shared Sub WriteData(ByVal s As System.IO.BinaryWriter, ByVal obj As ImageObject)
-		s.Write(CType(obj._data, Shape).Caption)
+		s.Write(obj._data.Caption)
 		s.Write(obj.Members.Width)
 		s.Write(obj.Members.Height)
 		s.Write(obj._isAttached)

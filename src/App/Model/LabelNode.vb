@@ -20,7 +20,7 @@ Namespace App.Model
         Private m_DisplayLabel As String
         Private m_Subtitle As String
         Private m_UseLabel As Boolean
-        Private m_Tag As String
+        Private m_LabelText As String
         Private m_TextSize As SizeF
         Private m_CenterFormat As StringFormat
         Protected m_Alignment As Alignment
@@ -95,10 +95,10 @@ Namespace App.Model
 
         Public Property LabelText As String
             Get
-                Return m_Tag
+                Return m_LabelText
             End Get
             Set(ByVal value As String)
-                m_Tag = value
+                m_LabelText = value
             End Set
         End Property
 
@@ -350,21 +350,21 @@ Namespace App.Model
             End Get
         End Property
 
-        Public Sub New(ByVal data As SymbolImageData, ByVal captionText As String, ByVal labelText As String, ByVal displayText As String, ByVal subtitleText As String, ByVal tagText As String)
+        Public Sub New(ByVal data As SymbolImageData, ByVal caption As String, ByVal label As String, ByVal displayLabel As String, ByVal subtitle As String, ByVal labelText As String)
             ' The node size defaults to the source image size.
-            Me.New(data, captionText, labelText, displayText, subtitleText, tagText, data._largeImage.Width, data._largeImage.Height)
+            Me.New(data, caption, label, displayLabel, subtitle, labelText, data._largeImage.Width, data._largeImage.Height)
         End Sub
 
-        Public Sub New(ByVal data As SymbolImageData, ByVal captionText As String, ByVal labelText As String, ByVal displayText As String, ByVal subtitleText As String, ByVal tagText As String, ByVal imageWidth As Integer, ByVal imageHeight As Integer)
+        Public Sub New(ByVal data As SymbolImageData, ByVal caption As String, ByVal label As String, ByVal displayLabel As String, ByVal subtitle As String, ByVal labelText As String, ByVal imageWidth As Integer, ByVal imageHeight As Integer)
             MyBase.New(imageWidth, imageHeight)
             m_SymbolData = data
-            m_Caption = captionText
-            m_Label = labelText
-            m_DisplayLabel = displayText
-            m_Subtitle = subtitleText
-            ' UseLabel starts True only when labelText equals displayText.
-            m_UseLabel = (labelText = displayText)
-            m_Tag = tagText
+            m_Caption = caption
+            m_Label = label
+            m_DisplayLabel = displayLabel
+            m_Subtitle = subtitle
+            ' UseLabel starts True only when label equals displayLabel.
+            m_UseLabel = (label = displayLabel)
+            m_LabelText = labelText
             m_Alignment = m_SymbolData._alignment
             m_TextFormat = New StringFormat(StringFormat.GenericDefault)
             m_TextFormat.Alignment = StringAlignment.Center

@@ -9,6 +9,10 @@ Namespace App.Settings
     Friend NotInheritable Class AppSettings
         Inherits Global.System.Configuration.ApplicationSettingsBase
 
+        ''' <summary>
+        ''' Synchronized wraps the one shared settings instance so it can be read and written from
+        ''' more than one thread.
+        ''' </summary>
         Private Shared defaultInstance As AppSettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New AppSettings()),AppSettings)
 
         Public Shared ReadOnly Property [Default]() As AppSettings

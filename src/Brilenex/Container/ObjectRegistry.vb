@@ -152,17 +152,17 @@ Public Class ObjectRegistry
     ''' </summary>
     ''' <param name="type"></param>
     ''' <returns></returns>
-    Private Function CountGettableDocument(ByVal type As String) As Integer
+    Private Function NextFreeNumber(ByVal type As String) As Integer
         Dim ret As Integer = 1
 
-        Dim dic As System.Collections.SortedList = Me.FindGroup(type)
-        If dic IsNot Nothing Then
+        Dim group As System.Collections.SortedList = Me.FindGroup(type)
+        If group IsNot Nothing Then
             Dim c As Integer = 1
             ' Keys sort as text, and the five-digit padding makes that numeric order. The scan
             ' stops at the first gap: 00001, 00002, 00004 gives 3, while a gap-free 00001 to 00003
             ' gives 4.
-            For Each DocumentName As String In dic.Keys
-                Dim num As Integer = EncodingDetector.ParseTrailingNumber(DocumentName)
+            For Each key As String In group.Keys
+                Dim num As Integer = EncodingDetector.ParseTrailingNumber(key)
                 If c <> num Then
                     Exit For
                 End If
@@ -200,7 +200,7 @@ Public Class ObjectRegistry
     Public Function AddObject(ByVal otype As String) As LabelNode
         Dim retdoc As LabelNode = Nothing
 
-        Dim num As Integer = Me.CountGettableDocument(otype)
+        Dim num As Integer = Me.NextFreeNumber(otype)
         ' For example, number 7 for "Document" gives "Document.00007".
         Dim entno As String = otype + "." + num.ToString("00000")
 
@@ -212,12 +212,12 @@ Public Class ObjectRegistry
 
         Return retdoc
     End Function
-    Public Function AddObject(ByVal otype As String, ByVal itemid As String, ByVal disp As String, ByVal indexdisp As String) As LabelNode
+    Public Function AddObject(ByVal otype As String, ByVal label As String, ByVal displayLabel As String, ByVal subtitle As String) As LabelNode
         Dim retdoc As LabelNode = Nothing
 
-        Dim num As Integer = Me.CountGettableDocument(otype)
+        Dim num As Integer = Me.NextFreeNumber(otype)
         Dim entno As String = otype + "." + num.ToString("00000")
-        retdoc = CreateLabelNode(otype, entno, itemid, disp, indexdisp, "")
+        retdoc = CreateLabelNode(otype, entno, label, displayLabel, subtitle, "")
         AddObject(retdoc)
 
         Return retdoc
@@ -226,10 +226,10 @@ Public Class ObjectRegistry
     ''' Keeps the given ID without renumbering. Load relies on this so IDs survive a save and
     ''' reload.
     ''' </summary>
-    Public Function AddObject(ByVal otype As String, ByVal itemid As String, ByVal disp As String, ByVal filename As String, ByVal description As String, ByVal memo As String) As LabelNode
+    Public Function AddObject(ByVal otype As String, ByVal caption As String, ByVal label As String, ByVal displayLabel As String, ByVal subtitle As String, ByVal labelText As String) As LabelNode
         Dim retdoc As LabelNode = Nothing
 
-        retdoc = CreateLabelNode(otype, itemid, disp, filename, description, memo)
+        retdoc = CreateLabelNode(otype, caption, label, displayLabel, subtitle, labelText)
         AddObject(retdoc)
 
         Return retdoc
@@ -242,7 +242,7 @@ Public Class ObjectRegistry
         ' which FindNode locates below.
         If table Is Nothing Then
             Dim sl As New System.Collections.SortedList
-            sl.Add(CType(doc, Shape).Caption, doc)
+            sl.Add(doc.Caption, doc)
             Groups.Add(sl)
             Dim node As New TreeNode(doc.OwnerSubtitle)
             node.SelectedImageIndex = index
@@ -256,14 +256,14 @@ Public Class ObjectRegistry
             ' ディレクトリUIの情報を追加
             TreeHelper.MoveNode(Me.RootNode, doc.OwnerTitle, doc.OwnerSubtitle, GetImageIndex(doc.OwnerTitle), "root")
         Else
-            table.Add(CType(doc, Shape).Caption, doc)
+            table.Add(doc.Caption, doc)
         End If
 
         Dim docnode As New TreeNode(doc.GetText())
         docnode.ToolTipText = "完全名:" + doc.Label
         docnode.SelectedImageIndex = index
         docnode.ImageIndex = index
-        docnode.Tag = CType(doc, Shape).Caption
+        docnode.Tag = doc.Caption
 
         ' docnodeに親を与える（書類の場合は、書類タイプを親にするのが正解）
         Dim pnode As TreeNode = TreeHelper.FindNode(Me.RootNode, doc.OwnerTitle)
@@ -274,7 +274,7 @@ Public Class ObjectRegistry
         pnode.Expand()
 
         ' ディレクトリUIの情報を追加
-        TreeHelper.MoveNode(Me.RootNode, CType(doc, Shape).Caption, doc.GetText(False, DisplayMode.eItemID_Type), GetImageIndex(doc.OwnerTitle), doc.OwnerTitle)
+        TreeHelper.MoveNode(Me.RootNode, doc.Caption, doc.GetText(False, DisplayMode.eItemID_Type), GetImageIndex(doc.OwnerTitle), doc.OwnerTitle)
     End Sub
 
     Public Function FindObject(ByVal docname As String) As LabelNode
@@ -320,9 +320,9 @@ Public Class ObjectRegistry
         Return ret
     End Function
 
-    Private Function CreateLabelNode(ByVal otype As String, ByVal itemid As String, ByVal disp As String, ByVal indexdisp As String, ByVal description As String, ByVal filename As String) As LabelNode
+    Private Function CreateLabelNode(ByVal otype As String, ByVal caption As String, ByVal label As String, ByVal displayLabel As String, ByVal subtitle As String, ByVal labelText As String) As LabelNode
         Dim doc As LabelNode = Nothing
-        doc = New LabelNode(CType(ObjectTypes(otype), SymbolImageData), itemid, disp, indexdisp, description, filename)
+        doc = New LabelNode(CType(ObjectTypes(otype), SymbolImageData), caption, label, displayLabel, subtitle, labelText)
         Return doc
     End Function
 
@@ -367,7 +367,7 @@ Public Class ObjectRegistry
             Dim doccnt As Integer = dic.Count
             writer.Write(doccnt)
             For Each doc As LabelNode In dic.Values
-                writer.Write(CType(doc, Shape).Caption)
+                writer.Write(doc.Caption)
                 writer.Write(doc.Label)
                 writer.Write(doc.DisplayLabel)
                 writer.Write(doc.Subtitle)

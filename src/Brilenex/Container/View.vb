@@ -250,10 +250,10 @@ Namespace Brilenex.Container
             Get
                 Dim cols As New System.Collections.ArrayList
 
-                ' Every item here, frames included, must be both a ConnectorNodeBase and a
-                ' DiagramElement, or the casts in this loop throw.
+                ' Every item here, frames included, must be a ConnectorNodeBase, or the loop's cast
+                ' throws.
                 For Each item As ConnectorNodeBase In Ports
-                    If CType(item, DiagramElement).Selected Then cols.Add(item)
+                    If item.Selected Then cols.Add(item)
                 Next item
 
                 cols = System.Collections.ArrayList.ReadOnly(cols)
@@ -742,7 +742,7 @@ Namespace Brilenex.Container
             Dim result As ConnectorNodeBase = Nothing
 
             For Each item As ConnectorNodeBase In Ports
-                If CType(item, DiagramElement).Caption = portName Then
+                If item.Caption = portName Then
                     result = item
                     Exit For
                 End If
@@ -762,7 +762,7 @@ Namespace Brilenex.Container
                 Return 0
             Else
                 For Each tempNode As ImageObject In Nodes.Values
-                    If CType(node.Group, Shape).Caption = tempNode.Name Then
+                    If node.Group.Caption = tempNode.Name Then
                         result = GetDepth(tempNode) + 1
                         Exit For
                     End If

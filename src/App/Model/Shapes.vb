@@ -904,12 +904,11 @@ Public MustInherit Class Link
     End Function
 
     ''' <summary>
-    ''' Gives "from:to" from both captions. Both nodes must also be DiagramElement or the cast
-    ''' throws. Assignments are ignored.
+    ''' Gives "from:to" from both captions. Assignments are ignored.
     ''' </summary>
     Public Overrides Property Caption() As String
         Get
-            Return JoinNames(CType(_fromNode, DiagramElement).Caption, CType(_toNode, DiagramElement).Caption)
+            Return JoinNames(_fromNode.Caption, _toNode.Caption)
         End Get
         Set(ByVal value As String)
         End Set

@@ -37,32 +37,32 @@ Public Class EncodingTable
         ' The scorers after it are not run at all.
         Dim jisScore As Double = ScoreJis(bytes)
 
-        If jisScore >= 9999 Then
+        If jisScore >= CertainScore Then
             result = "JIS"
         Else
             Dim unicodeScore As Double = ScoreUnicode(bytes)
 
-            If unicodeScore >= 9999 Then
+            If unicodeScore >= CertainScore Then
                 result = "UNICODE"
             Else
                 Dim utf8Score As Double = ScoreUtf8(bytes)
 
-                If utf8Score >= 9999 Then
+                If utf8Score >= CertainScore Then
                     result = "UTF8"
                 Else
                     Dim utf7Score As Double = ScoreUtf7(bytes)
 
-                    If utf7Score >= 9999 Then
+                    If utf7Score >= CertainScore Then
                         result = "UTF7"
                     Else
                         Dim sjisScore As Double = ScoreShiftJis(bytes)
 
-                        If sjisScore >= 9999 Then
+                        If sjisScore >= CertainScore Then
                             result = "SJIS"
                         Else
                             Dim eucScore As Double = ScoreEuc(bytes)
 
-                            If eucScore >= 9999 Then
+                            If eucScore >= CertainScore Then
                                 result = "EUC"
                             Else
                                 Dim binaryScore As Double
@@ -73,7 +73,7 @@ Public Class EncodingTable
                                 If checkBinary Then
                                     binaryScore = ScoreBinary(bytes)
 
-                                    If binaryScore >= 9999 Then
+                                    If binaryScore >= CertainScore Then
                                         result = "BIN"
                                         Return result
                                     End If
@@ -114,7 +114,7 @@ Public Class EncodingTable
         Dim score As Double
         ' Only the first 100000 bytes (indices 0 to 99999) are scored. Shorter arrays are scanned
         ' to their end.
-        Dim maxIndex As Double = 99999
+        Dim maxIndex As Double = MaxBytes - 1
         Dim test As Boolean = (maxIndex > UBound(bytes))
         If test Then maxIndex = UBound(bytes)
         Dim firstIndex As Long = 0
@@ -180,7 +180,7 @@ Public Class EncodingTable
         ' Starts as Ascii and keeps the charset of the last recognised escape for every following
         ' byte, until the next escape.
         Dim charset As JisCharset
-        Dim maxIndex As Double = 99999
+        Dim maxIndex As Double = MaxBytes - 1
         Dim test As Boolean = (maxIndex > UBound(bytes))
         If test Then maxIndex = UBound(bytes)
         Dim firstIndex As Long = 0
@@ -292,7 +292,7 @@ Public Class EncodingTable
 
     Private Function ScoreEuc(ByRef bytes As Byte(), Optional ByVal reserved As Boolean = False) As Double
         Dim score As Double
-        Dim maxIndex As Double = 99999
+        Dim maxIndex As Double = MaxBytes - 1
         Dim test As Boolean = (maxIndex > UBound(bytes))
         If test Then maxIndex = UBound(bytes)
         Dim firstIndex As Long = 0
@@ -380,7 +380,7 @@ Public Class EncodingTable
     ''' </summary>
     Private Function ScoreUnicode(ByRef bytes As Byte(), Optional ByVal checkBom As Boolean = False) As Double
         Dim score As Double
-        Dim maxIndex As Double = 99999
+        Dim maxIndex As Double = MaxBytes - 1
         Dim test As Boolean = (maxIndex > UBound(bytes))
         If test Then maxIndex = UBound(bytes)
         Dim firstIndex As Long = 0
@@ -397,7 +397,7 @@ Public Class EncodingTable
 
                     If hasNext Then
                         Dim isBom As Boolean = (bytes(i + 1) = &HFE)
-                        If isBom Then Return 9999
+                        If isBom Then Return CertainScore
                     End If
                 End If
             End If
@@ -534,7 +534,7 @@ Public Class EncodingTable
         Dim bitOffset As Long
         Dim bitMask As Long
         Dim base64Chars As String = "ABCDEFGHIJKLMNOPQRSTUVWXYZabcdefghijklmnopqrstuvwxyz0123456789+/"
-        Dim maxIndex As Double = 99999
+        Dim maxIndex As Double = MaxBytes - 1
         Dim test As Boolean = maxIndex > UBound(bytes)
         If test Then maxIndex = UBound(bytes)
         Dim count As Long = 0
@@ -631,7 +631,7 @@ Public Class EncodingTable
 
     Private Function ScoreUtf8(ByRef bytes As Byte(), Optional ByVal checkBom As Boolean = False) As Double
         Dim score As Double
-        Dim maxIndex As Double = 99999
+        Dim maxIndex As Double = MaxBytes - 1
         Dim test As Boolean = (maxIndex > UBound(bytes))
         If test Then maxIndex = UBound(bytes)
         Dim firstIndex As Long = 0
@@ -649,7 +649,7 @@ Public Class EncodingTable
 
                     If hasRoom Then
                         Dim isBom As Boolean = (bytes(i + 1) = &HBB And bytes(i + 2) = &HBF)
-                        If isBom Then Return 9999
+                        If isBom Then Return CertainScore
                     End If
                 End If
             End If
@@ -766,7 +766,7 @@ Public Class EncodingTable
     Private Function ScoreBinary(ByRef bytes As Byte(), Optional ByVal reserved As Boolean = False) As Double
         Dim score As Double
         Dim controlRun As Long
-        Dim maxIndex As Double = 99999
+        Dim maxIndex As Double = MaxBytes - 1
         Dim test As Boolean = (maxIndex > UBound(bytes))
         If test Then maxIndex = UBound(bytes)
         Dim firstIndex As Long = 0
