@@ -194,7 +194,7 @@ Public Class ImportTests
         Dim version As String = Nothing
         Dialogs.WhileShown(Sub() about.ShowDialog(), Sub(f)
                                                          version = Parts.Field(Of Label)(f, "lblVersion").Text
-                                                         Parts.Field(Of Button)(f, "btnClose").PerformClick()
+                                                         Parts.Field(Of Button)(f, "button1").PerformClick()
                                                      End Sub)
         Assert.Equal("Version 1.0.0", version)
         Assert.False(about.Visible)

@@ -187,11 +187,11 @@ Public Class PanelTests
 
         Dim tooSmall As New ViewEditDialog(first)
         tooSmall.Controls.Find("txtWidth", True)(0).Text = "500"
-        Assert.Equal("ビューの編集", Dialogs.Answer(DialogResult.OK, Sub() Parts.Click(tooSmall, "btnOK_Click")))
+        Assert.Equal("ビューの編集", Dialogs.Answer(DialogResult.OK, Sub() Parts.Click(tooSmall, "button1_Click")))
         Assert.Equal(2560, first.Width)
         tooSmall.Controls.Find("txtWidth", True)(0).Text = "3000"
         tooSmall.Controls.Find("txtHeight", True)(0).Text = ""
-        Assert.Equal("ビューの追加", Dialogs.Answer(DialogResult.OK, Sub() Parts.Click(tooSmall, "btnOK_Click")))
+        Assert.Equal("ビューの追加", Dialogs.Answer(DialogResult.OK, Sub() Parts.Click(tooSmall, "button1_Click")))
         Assert.Equal(2560, first.Width)
 
         Dialogs.Answer(DialogResult.OK, Sub() MainWindow.Press("tsmiDeleteView_Click", Nothing, EventArgs.Empty))

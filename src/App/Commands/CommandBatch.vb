@@ -3,17 +3,17 @@ Namespace App.Commands
 Public Class CommandBatch
 	Inherits CommandStack
 
-	Public Sub AddLabel(ByVal objectName As String, ByVal objectType As String, ByVal caption As String, ByVal parentName As String)
-		Me.Push(New ObjectCreateCommand(objectName, objectType, caption, parentName))
+	Public Sub AddLabel(ByVal typeName As String, ByVal label As String, ByVal displayLabel As String, ByVal subtitle As String)
+		Me.Push(New ObjectCreateCommand(typeName, label, displayLabel, subtitle))
 	End Sub
 	''' <summary>
 	''' Each command receives this batch's SelectedNames.
 	''' </summary>
 	Public Sub AddNodeAt(ByVal name As String, ByVal x As Single, ByVal y As Single)
-		Me.Push(New PlaceTableCommand(name, x, y, MyBase.SelectedNames))
+		Me.Push(New PlaceNodeCommand(name, x, y, MyBase.SelectedNames))
 	End Sub
 	Public Sub AddConnection(ByVal fromName As String, ByVal toName As String)
-		Me.Push(New ConnectTablesCommand(fromName, toName, MyBase.SelectedNames))
+		Me.Push(New ConnectNodesCommand(fromName, toName, MyBase.SelectedNames))
 	End Sub
 
 	''' <summary>

@@ -1526,7 +1526,7 @@ Partial Public Class MainForm
 
         ' The connector is identified by its source and target names. byStart selects the start
         ' end, otherwise the end end.
-        Dim command As ObjectFlagCommand = New ObjectFlagCommand(c.Source.Name, c.Target.Name, byStart, hasArrow)
+        Dim command As ConnectorArrowCommand = New ConnectorArrowCommand(c.Source.Name, c.Target.Name, byStart, hasArrow)
         command.Apply()
         UndoManager.Execute(command)
 
@@ -1589,7 +1589,7 @@ Partial Public Class MainForm
                 Me.dgvBasic.Item(1, 2).Value = n.Label
 
             Case 1
-                um = New ObjectActivationCommand(n.Name, DirectCast(i, Boolean))
+                um = New ObjectUseLabelCommand(n.Name, DirectCast(i, Boolean))
                 um.Execute()
                 UndoManager.Execute(um)
 
@@ -1610,12 +1610,12 @@ Partial Public Class MainForm
                 n.Subtitle = DirectCast(i, String)
 
             Case 4
-                um = New ObjectLockCommand(n.Name, DirectCast(i, Boolean))
+                um = New ObjectVisibleCommand(n.Name, DirectCast(i, Boolean))
                 um.Execute()
                 UndoManager.Execute(um)
 
             Case 5
-                um = New ObjectBoolPropertyCommand(n.Name, DirectCast(i, Boolean))
+                um = New CommentVisibleCommand(n.Name, DirectCast(i, Boolean))
                 um.Execute()
                 UndoManager.Execute(um)
 
@@ -1700,7 +1700,7 @@ Partial Public Class MainForm
             Case 6
                 ' The frame center was captured on CellEnter, before the comment text could change
                 ' the frame.
-                command = New ObjectPositionCommand(n.Name, DirectCast(iss, String), DirectCast(m_cellValueBefore, String), m_frameCenterX, m_frameCenterY)
+                command = New CommentTextCommand(n.Name, DirectCast(iss, String), DirectCast(m_cellValueBefore, String), m_frameCenterX, m_frameCenterY)
                 command.Execute()
                 UndoManager.Execute(command)
 
@@ -1820,7 +1820,7 @@ Partial Public Class MainForm
                     ' dgvView_CellValueChanged row 0.
                     Me.dgvView.Item(1, 0).Value = DirectCast(m_cellValueBefore, String)
                 Else
-                    Dim command As ViewTransformAction = New ProjectNameCommand(DirectCast(iss, String), DirectCast(m_cellValueBefore, String))
+                    Dim command As ViewTransformAction = New ViewTitleCommand(DirectCast(iss, String), DirectCast(m_cellValueBefore, String))
                     command.Apply()
                     UndoManager.Execute(command)
                 End If
@@ -2045,13 +2045,13 @@ Partial Public Class MainForm
 
         For Each conn As Connector In CurrentView.Links
             If conn.Selected Then
-                command.AddReference(conn.Source.Name, conn.Target.Name)
+                command.AddConnectorRemoval(conn.Source.Name, conn.Target.Name)
             Else
                 For Each item As ConnectorNodeBase In CurrentView.SelectedItems
                     If TypeOf item Is ImageObject Then
                         Dim node As ImageObject = TryCast(item, ImageObject)
                         If conn.Source Is node OrElse conn.Target Is node Then
-                            command.AddReference(conn.Source.Name, conn.Target.Name)
+                            command.AddConnectorRemoval(conn.Source.Name, conn.Target.Name)
                             Exit For
                         End If
                     End If
@@ -2066,7 +2066,7 @@ Partial Public Class MainForm
         Next
 
         For Each nodeName As String In names
-            command.AddFolder(nodeName)
+            command.AddNodeRemoval(nodeName)
         Next
 
         If command.Count = 0 Then
@@ -2756,7 +2756,7 @@ Partial Public Class MainForm
         ExpandConfirmDialog.CheckSpace(n)
 
         If Not ExpandConfirmDialog.Declined Then
-            Dim command As ObjectHiddenCommand = New ObjectHiddenCommand(n.Name, True)
+            Dim command As ObjectExpandCommand = New ObjectExpandCommand(n.Name, True)
             command.Apply()
 
             If ExpandConfirmDialog.IsExpandEditing Then
@@ -2773,7 +2773,7 @@ Partial Public Class MainForm
 
     Private Sub closeExpand(ByVal n As ImageObject)
 
-        Dim command As ObjectHiddenCommand = New ObjectHiddenCommand(n.Name, False)
+        Dim command As ObjectExpandCommand = New ObjectExpandCommand(n.Name, False)
         command.Apply()
         UndoManager.Execute(command)
 
@@ -2882,7 +2882,7 @@ Partial Public Class MainForm
         End If
 
         For Each nodeName As String In names
-            command.AddSymbol(nodeName)
+            command.AddObjectRemoval(nodeName)
         Next
 
         command.Apply()

@@ -3,78 +3,77 @@ Imports App.Model
 Imports App.Files
 
 Namespace App.Commands
-    'image
-    Public Class PlaceTableCommand : Implements UndoableCommand
-        ''' <summary>
-        ''' Undo step for placing a node on the current view. The name of the created node is
-        ''' appended to the caller's list on the first Apply only.
-        ''' </summary>
+    ''' <summary>
+    ''' Undo step for placing a node on the current view. The name of the created node is
+    ''' appended to the caller's list on the first Apply only.
+    ''' </summary>
+    Public Class PlaceNodeCommand : Implements UndoableCommand
         Private m_x As Single
         Private m_y As Single
-        Private m_fileName As String
-        Private m_imageFileName As List(Of String)
-        Private m_addedfile As Boolean
+        Private m_name As String
+        Private m_selectedNames As List(Of String)
+        Private m_isFirstApply As Boolean
 
-        Private m_addedimgName As String
+        Private m_createdNodeName As String
         Private m_kind As ItemKind
 
-        Public Sub New(ByVal fileName As String, ByVal x As Single, ByVal y As Single, ByVal imageFileName As System.Collections.Generic.List(Of String))
-            Me.m_fileName = fileName
+        Public Sub New(ByVal name As String, ByVal x As Single, ByVal y As Single, ByVal selectedNames As System.Collections.Generic.List(Of String))
+            Me.m_name = name
             Me.m_x = x
             Me.m_y = y
-            Me.m_imageFileName = imageFileName
+            Me.m_selectedNames = selectedNames
             ' Starts True so only the first Apply records the node name; a redo re-creates the
             ' node without appending again.
-            Me.m_addedfile = True
+            Me.m_isFirstApply = True
 
             ' The category is fixed when the command is built, and both Apply and Revert branch on
             ' it.
-            Me.m_kind = ObjectRegistry.GetObjectCategory(fileName)
+            Me.m_kind = ObjectRegistry.GetObjectCategory(name)
 
         End Sub
         Public Sub Apply() Implements UndoableCommand.Execute
-            Dim iitem As ImageObject = Nothing
+            Dim node As ImageObject = Nothing
 
             Select Case Me.m_kind
                 Case ItemKind.BuildIn
-                    iitem = Brilenex.Container.View.CreateNodeByName(MainForm.Instance.CurrentView, Me.m_fileName, CInt(Fix(Me.m_x)), CInt(Fix(Me.m_y)))
+                    node = Brilenex.Container.View.CreateNodeByName(MainForm.Instance.CurrentView, Me.m_name, CInt(Fix(Me.m_x)), CInt(Fix(Me.m_y)))
 
                 Case ItemKind.User
-                    iitem = MainForm.Instance.CurrentView.CreateNode(ObjectRegistry.Current.FindObject(Me.m_fileName), CInt(Fix(Me.m_x)), CInt(Fix(Me.m_y)))
+                    node = MainForm.Instance.CurrentView.CreateNode(ObjectRegistry.Current.FindObject(Me.m_name), CInt(Fix(Me.m_x)), CInt(Fix(Me.m_y)))
 
                 Case ItemKind.Other
 
             End Select
             ' When no node is created (always the case for ItemKind.Other), nothing is added and
-            ' m_addedimgName stays unset.
-            If iitem Is Nothing Then Return
-            MainForm.Instance.CurrentView.AddToTree(iitem, True)
-            If Me.m_addedfile Then
-                Me.m_imageFileName.Add(iitem.Name)
-                Me.m_addedfile = False
+            ' m_createdNodeName stays unset.
+            If node Is Nothing Then Return
+            MainForm.Instance.CurrentView.AddToTree(node, True)
+            If Me.m_isFirstApply Then
+                Me.m_selectedNames.Add(node.Name)
+                Me.m_isFirstApply = False
 
                 ' Revert finds the node by this remembered name, not by an object reference.
-                m_addedimgName = iitem.Name
+                m_createdNodeName = node.Name
 
             End If
         End Sub
         Public Sub Revert() Implements UndoableCommand.Undo
             ' An Apply that created no node leaves nothing to take back.
-            If Me.m_addedimgName Is Nothing Then Return
-            Dim imgItem As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_addedimgName)
+            If Me.m_createdNodeName Is Nothing Then Return
+            Dim node As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_createdNodeName)
 
-            MainForm.Instance.CurrentView.RemoveNode(imgItem)
+            MainForm.Instance.CurrentView.RemoveNode(node)
             ' Detaches the node from its group as well, so the group does not keep a member that
             ' has left the view.
-            If Not imgItem.Group Is Nothing Then imgItem.Group.RemoveChild(imgItem)
+            If Not node.Group Is Nothing Then node.Group.RemoveChild(node)
 
-            TreeHelper.RemoveNode(MainForm.Instance.CurrentView.RootNode, imgItem.Name)
+            TreeHelper.RemoveNode(MainForm.Instance.CurrentView.RootNode, node.Name)
             MainForm.Instance.CurrentView.MarkLinksDirty()
             Select Case Me.m_kind
                 Case ItemKind.BuildIn
                     '複数のitemから参照されていないならREmoveする
-                    If ViewCollection.Current.CountViewsContaining(Me.m_addedimgName) = 0 Then
-                        ObjectRegistry.Current.RemoveObject(Me.m_addedimgName)
+                    If ViewCollection.Current.CountViewsContaining(Me.m_createdNodeName) = 0 Then
+                        ObjectRegistry.Current.RemoveObject(Me.m_createdNodeName)
                     End If
                 Case ItemKind.User
 
@@ -85,42 +84,39 @@ Namespace App.Commands
         End Sub
     End Class
 
-    '-----------------------------------
-    'connect
-    '-----------------------------------
-    Public Class ConnectTablesCommand : Implements UndoableCommand
-        Private m_fromStr As String
-        Private m_toStr As String
-        Private m_result As System.Collections.Generic.List(Of String)
-        Private m_firsttime As Boolean
+    Public Class ConnectNodesCommand : Implements UndoableCommand
+        Private m_fromName As String
+        Private m_toName As String
+        Private m_selectedNames As System.Collections.Generic.List(Of String)
+        Private m_isFirstApply As Boolean
         Private m_arrowsBefore As Boolean()
-        Public Sub New(ByVal s As String, ByVal d As String, ByVal result As System.Collections.Generic.List(Of String))
-            Me.m_fromStr = s
-            Me.m_toStr = d
-            Me.m_result = result
-            Me.m_firsttime = True
+        Public Sub New(ByVal fromName As String, ByVal toName As String, ByVal selectedNames As System.Collections.Generic.List(Of String))
+            Me.m_fromName = fromName
+            Me.m_toName = toName
+            Me.m_selectedNames = selectedNames
+            Me.m_isFirstApply = True
         End Sub
         Public Sub Apply() Implements UndoableCommand.Execute
-            Dim f As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_fromStr)
-            Dim t As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_toStr)
+            Dim f As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_fromName)
+            Dim t As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_toName)
 
             ' A link that already exists only gets an arrow; its arrows are kept for Revert.
-            Dim existing As Connector = MainForm.Instance.CurrentView.FindLink(Me.m_fromStr, Me.m_toStr)
+            Dim existing As Connector = MainForm.Instance.CurrentView.FindLink(Me.m_fromName, Me.m_toName)
             Me.m_arrowsBefore = If(existing Is Nothing, Nothing, New Boolean() {existing.StartEnd.IsFilled, existing.EndEnd.IsFilled})
             LinkTool.FindOrCreateLink(f, t, MainForm.Instance.CurrentView.Links)
 
             '初回ならリストに追加
-            If Me.m_firsttime Then
+            If Me.m_isFirstApply Then
                 ' Appended once per command. A redo relies on FindOrCreateLink and leaves the list
                 ' unchanged.
-                Me.m_result.Add(Link.JoinNames(Me.m_fromStr, Me.m_toStr))
-                Me.m_firsttime = False
+                Me.m_selectedNames.Add(Link.JoinNames(Me.m_fromName, Me.m_toName))
+                Me.m_isFirstApply = False
             End If
         End Sub
         Public Sub Revert() Implements UndoableCommand.Undo
             ' Looks the link up by the stored names, so it still finds a link that a redo
             ' re-created. A link that existed before gets its arrows back instead.
-            Dim item As Connector = MainForm.Instance.CurrentView.FindLink(Me.m_fromStr, Me.m_toStr)
+            Dim item As Connector = MainForm.Instance.CurrentView.FindLink(Me.m_fromName, Me.m_toName)
 
             If Me.m_arrowsBefore Is Nothing Then
                 MainForm.Instance.CurrentView.Links.Remove(item)
@@ -136,7 +132,7 @@ Namespace App.Commands
     ''' Undo step for dropping a registry object. The constructor snapshots a clone so Revert can
     ''' restore it.
     ''' </summary>
-    Public Class LoadTableCommand : Implements UndoableCommand
+    Public Class RemoveObjectCommand : Implements UndoableCommand
         Private m_name As String
         Private m_data As LabelNode
         Public Sub New(ByVal name As String)
@@ -160,7 +156,7 @@ Namespace App.Commands
     ''' Undo step for removing a node. Its group caption, data and node are snapshotted when the
     ''' command is built, before any removal.
     ''' </summary>
-    Public Class RemoveTableCommand : Implements UndoableCommand
+    Public Class RemoveNodeCommand : Implements UndoableCommand
         Private m_name As String
         Private m_groupName As String
         Private m_data As LabelNode
@@ -169,7 +165,7 @@ Namespace App.Commands
             Dim item As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(name)
             Me.m_name = name
             ' The group is remembered by caption; Revert looks it up again by that name.
-            Me.m_groupName = If(item.Group Is Nothing, Nothing, DirectCast(item.Group, Shape).Caption)
+            Me.m_groupName = If(item.Group Is Nothing, Nothing, item.Group.Caption)
             Me.m_data = item.Data.Clone()
             Me.m_item = item.Clone(Me.m_data)
         End Sub
@@ -183,7 +179,7 @@ Namespace App.Commands
         Public Sub Revert() Implements UndoableCommand.Undo
             ' The restored node is bound to the registry's current object with that caption, not
             ' to the snapshot m_data.
-            Dim data As LabelNode = ObjectRegistry.Current.FindObject(DirectCast(Me.m_data, Shape).Caption)
+            Dim data As LabelNode = ObjectRegistry.Current.FindObject(Me.m_data.Caption)
             Dim item As ImageObject = Me.m_item.Clone(data)
             MainForm.Instance.CurrentView.AddNode(item)
             ' Tree placement under a group happens only when the node had one.
@@ -195,17 +191,17 @@ Namespace App.Commands
     End Class
 
     Public Class RemoveConnectorCommand : Implements UndoableCommand
-        Private m_fromStr As String
-        Private m_toStr As String
-        Public Sub New(ByVal s As String, ByVal d As String)
-            Me.m_fromStr = s
-            Me.m_toStr = d
+        Private m_fromName As String
+        Private m_toName As String
+        Public Sub New(ByVal fromName As String, ByVal toName As String)
+            Me.m_fromName = fromName
+            Me.m_toName = toName
         End Sub
         Public Sub Apply() Implements UndoableCommand.Execute
             Dim item As Connector = Nothing
-            ' Direction matters: a connector running from m_toStr to m_fromStr is not matched.
+            ' Direction matters: a connector running from m_toName to m_fromName is not matched.
             For Each c As Connector In MainForm.Instance.CurrentView.Links
-                If c.Source.Name = Me.m_fromStr AndAlso c.Target.Name = Me.m_toStr Then
+                If c.Source.Name = Me.m_fromName AndAlso c.Target.Name = Me.m_toName Then
                     item = c
                     Exit For
                 End If
@@ -216,8 +212,8 @@ Namespace App.Commands
             MainForm.Instance.CurrentView.MarkLinksDirty()
         End Sub
         Public Sub Revert() Implements UndoableCommand.Undo
-            Dim f As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_fromStr)
-            Dim t As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_toStr)
+            Dim f As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_fromName)
+            Dim t As ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me.m_toName)
             LinkTool.FindOrCreateLink(f, t, MainForm.Instance.CurrentView.Links)
         End Sub
     End Class

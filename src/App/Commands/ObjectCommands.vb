@@ -12,33 +12,33 @@ Namespace App.Commands
         Private _deltaX As Single
         Private _deltaY As Single
 
-        Public Sub New(ByVal name As String, ByVal kind As Boolean, ByVal x As Single, ByVal y As Single)
+        Public Sub New(ByVal name As String, ByVal isFrame As Boolean, ByVal deltaX As Single, ByVal deltaY As Single)
             Me._objectName = name
-            Me._isFrame = kind
-            Me._deltaX = x
-            Me._deltaY = y
+            Me._isFrame = isFrame
+            Me._deltaX = deltaX
+            Me._deltaY = deltaY
         End Sub
 
         Public Sub Execute() Implements UndoableCommand.Execute
 
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(_objectName)
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(_objectName)
             If _isFrame Then
-                jim.Frame.CenterX -= _deltaX
-                jim.Frame.CenterY -= _deltaY
+                node.Frame.CenterX -= _deltaX
+                node.Frame.CenterY -= _deltaY
             Else
-                jim.CenterX -= _deltaX
-                jim.CenterY -= _deltaY
+                node.CenterX -= _deltaX
+                node.CenterY -= _deltaY
             End If
         End Sub
 
         Public Sub Undo() Implements UndoableCommand.Undo
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(_objectName)
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(_objectName)
             If _isFrame Then
-                jim.Frame.CenterX += _deltaX
-                jim.Frame.CenterY += _deltaY
+                node.Frame.CenterX += _deltaX
+                node.Frame.CenterY += _deltaY
             Else
-                jim.CenterX += _deltaX
-                jim.CenterY += _deltaY
+                node.CenterX += _deltaX
+                node.CenterY += _deltaY
             End If
         End Sub
     End Class
@@ -46,25 +46,25 @@ Namespace App.Commands
     Public Class ObjectCreateCommand
         Implements UndoableCommand
 
-        Private _moveName As String
-        Private _siteiName As String
-        Private _siteiPron As String
-        Private _siteiFullName As String
+        Private _typeName As String
+        Private _label As String
+        Private _displayLabel As String
+        Private _subtitle As String
         Private _createdName As String
 
 
-        Public Sub New(ByVal moveF As String, ByVal siteiName As String, ByVal siteiPron As String, ByVal siteiFullName As String)
-            _moveName = moveF
-            _siteiName = siteiName
-            _siteiPron = siteiPron
-            _siteiFullName = siteiFullName
+        Public Sub New(ByVal typeName As String, ByVal label As String, ByVal displayLabel As String, ByVal subtitle As String)
+            _typeName = typeName
+            _label = label
+            _displayLabel = displayLabel
+            _subtitle = subtitle
         End Sub
 
         Public Sub Execute() Implements UndoableCommand.Execute
-            Dim kv As App.Model.LabelNode = Brilenex.Container.ObjectRegistry.Current.AddObject(_moveName, _siteiName, _siteiPron, _siteiFullName)
+            Dim created As App.Model.LabelNode = Brilenex.Container.ObjectRegistry.Current.AddObject(_typeName, _label, _displayLabel, _subtitle)
             ' Undo removes by the caption read back from the created object here. Until Execute
             ' has run, Undo has no name to remove.
-            _createdName = CType(kv, App.Model.Shape).Caption
+            _createdName = created.Caption
         End Sub
 
         Public Sub Undo() Implements UndoableCommand.Undo

@@ -1,33 +1,33 @@
 Namespace App.Commands
 
     ''' <summary>
-    ''' Sets one end flag of the link named by object and title. _isOutput selects StartEnd,
-    ''' otherwise EndEnd. The forward direction applies _flagValue and the reverse applies its
+    ''' Sets one end flag of the link named by object and title. _isStart selects StartEnd,
+    ''' otherwise EndEnd. The forward direction applies _filled and the reverse applies its
     ''' negation, so the prior value is taken to be the opposite.
     ''' </summary>
-    Public Class ObjectFlagCommand
+    Public Class ConnectorArrowCommand
         Inherits ViewTransformAction
 
         Private _objectName As String
         Private _title As String
-        Private _isOutput As Boolean
-        Private _flagValue As Boolean
+        Private _isStart As Boolean
+        Private _filled As Boolean
 
-        Public Sub New(ByVal objectName As String, ByVal title As String, ByVal ShuturyokuFlg As Boolean, ByVal NyuuryokuFlg As Boolean)
+        Public Sub New(ByVal objectName As String, ByVal title As String, ByVal isStart As Boolean, ByVal filled As Boolean)
             Me._objectName = objectName
             Me._title = title
-            Me._isOutput = ShuturyokuFlg
-            Me._flagValue = NyuuryokuFlg
+            Me._isStart = isStart
+            Me._filled = filled
             ' The selection entry is the joined link name, not the object name alone.
             Me.SelectedNames.Add(App.Model.Link.JoinNames(objectName, title))
         End Sub
 
         Protected Overrides Sub BuildTransform()
-            Dim flg As App.Model.Connector = MainForm.Instance.CurrentView.FindLink(Me._objectName, Me._title)
-            If Me._isOutput Then
-                flg.StartEnd.IsFilled = Me._flagValue
+            Dim connector As App.Model.Connector = MainForm.Instance.CurrentView.FindLink(Me._objectName, Me._title)
+            If Me._isStart Then
+                connector.StartEnd.IsFilled = Me._filled
             Else
-                flg.EndEnd.IsFilled = Me._flagValue
+                connector.EndEnd.IsFilled = Me._filled
 
             End If
 
@@ -36,11 +36,11 @@ Namespace App.Commands
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
-            Dim flg As App.Model.Connector = MainForm.Instance.CurrentView.FindLink(Me._objectName, Me._title)
-            If Me._isOutput Then
-                flg.StartEnd.IsFilled = Not Me._flagValue
+            Dim connector As App.Model.Connector = MainForm.Instance.CurrentView.FindLink(Me._objectName, Me._title)
+            If Me._isStart Then
+                connector.StartEnd.IsFilled = Not Me._filled
             Else
-                flg.EndEnd.IsFilled = Not Me._flagValue
+                connector.EndEnd.IsFilled = Not Me._filled
 
             End If
             MainForm.Instance.CurrentView.MarkLinksDirty()
@@ -48,123 +48,123 @@ Namespace App.Commands
     End Class
 
     ''' <summary>
-    ''' Sets jim.UseLabel and keeps the current view's tree and the registry's tree in step with the
+    ''' Sets node.UseLabel and keeps the current view's tree and the registry's tree in step with the
     ''' resulting label.
     ''' </summary>
-    Public Class ObjectActivationCommand
+    Public Class ObjectUseLabelCommand
         Inherits ViewTransformAction
 
         Private _objectName As String
         Private _state As Boolean
         Private _previousLabel As String
 
-        Public Sub New(ByVal item As String, ByVal sw As Boolean)
+        Public Sub New(ByVal item As String, ByVal state As Boolean)
             ' The object must exist in the current view when the command is built, because its
             ' label is read here.
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(item)
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(item)
 
             Me._objectName = item
-            Me._state = sw
+            Me._state = state
             Me.SelectedNames.Add(item)
             ' Captured once; the reverse direction puts this label back.
-            Me._previousLabel = jim.Label
+            Me._previousLabel = node.Label
 
         End Sub
 
         Protected Overrides Sub BuildTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.UseLabel = Me._state
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.UseLabel = Me._state
 
             ' Node text and position are recomputed after UseLabel is set, because GetLabel is read
             ' after the assignment. The view tree takes its parent key from the view's own tree
-            ' node tag; the registry tree takes it from jim.Data.OwnerTitle.
-            Dim node As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
-            node.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(jim).Tag.ToString)
+            ' node tag; the registry tree takes it from node.Data.OwnerTitle.
+            Dim treeNode As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
+            treeNode.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(node).Tag.ToString)
 
 
             Dim node2 As TreeNode = App.Files.TreeHelper.FindNode(Brilenex.Container.ObjectRegistry.Current.RootNode, Me._objectName)
-            node2.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), jim.Data.OwnerTitle)
+            node2.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), node.Data.OwnerTitle)
 
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.UseLabel = Not Me._state
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.UseLabel = Not Me._state
             ' The captured label is restored when the flag goes back off. With the flag on, the
             ' label follows the full name.
-            If Not jim.UseLabel Then
+            If Not node.UseLabel Then
 
-                jim.Label = Me._previousLabel
+                node.Label = Me._previousLabel
 
             End If
 
-            Dim node As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
-            node.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(jim).Tag.ToString)
+            Dim treeNode As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
+            treeNode.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(node).Tag.ToString)
 
 
             Dim node2 As TreeNode = App.Files.TreeHelper.FindNode(Brilenex.Container.ObjectRegistry.Current.RootNode, Me._objectName)
-            node2.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), jim.Data.OwnerTitle)
+            node2.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), node.Data.OwnerTitle)
 
         End Sub
 
     End Class
 
     ''' <summary>
-    ''' Sets jim.Visible. The reverse direction applies the negated value, so the object is taken to
+    ''' Sets node.Visible. The reverse direction applies the negated value, so the object is taken to
     ''' have started in the opposite state.
     ''' </summary>
-    Public Class ObjectLockCommand
+    Public Class ObjectVisibleCommand
         Inherits ViewTransformAction
 
         Private _objectName As String
         Private _state As Boolean
 
-        Public Sub New(ByVal item As String, ByVal sw As Boolean)
+        Public Sub New(ByVal item As String, ByVal state As Boolean)
             Me._objectName = item
-            Me._state = sw
+            Me._state = state
             Me.SelectedNames.Add(item)
         End Sub
 
         Protected Overrides Sub BuildTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Visible = Me._state
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.Visible = Me._state
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Visible = Not Me._state
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.Visible = Not Me._state
         End Sub
     End Class
 
     ''' <summary>
-    ''' Same pattern for jim.Frame.Enabled: the reverse direction applies the negation of the given
+    ''' Same pattern for node.Frame.Enabled: the reverse direction applies the negation of the given
     ''' state.
     ''' </summary>
-    Public Class ObjectBoolPropertyCommand
+    Public Class CommentVisibleCommand
         Inherits ViewTransformAction
 
         Private _objectName As String
         Private _state As Boolean
 
-        Public Sub New(ByVal item As String, ByVal sw As Boolean)
+        Public Sub New(ByVal item As String, ByVal state As Boolean)
             Me._objectName = item
-            Me._state = sw
+            Me._state = state
             Me.SelectedNames.Add(item)
         End Sub
 
         Protected Overrides Sub BuildTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Frame.Enabled = Me._state
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.Frame.Enabled = Me._state
 
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Frame.Enabled = Not Me._state
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.Frame.Enabled = Not Me._state
 
         End Sub
     End Class
@@ -172,7 +172,7 @@ Namespace App.Commands
     ''' <summary>
     ''' Both the old and the new full name are passed in, so each direction sets a known value
     ''' rather than a negation. Both trees get the new label, and their tooltips show the prefix
-    ''' followed by jim.Text.
+    ''' followed by node.Text.
     ''' </summary>
     Public Class ObjectFullNameCommand
         Inherits ViewTransformAction
@@ -181,54 +181,54 @@ Namespace App.Commands
         Private _newText As String
         Private _oldText As String
 
-        Public Sub New(ByVal item As String, ByVal moji As String, ByVal soupage As String)
+        Public Sub New(ByVal item As String, ByVal newText As String, ByVal oldText As String)
             MainForm.Instance.CurrentView.FindNodeByName(item)
 
             Me._objectName = item
-            Me._newText = moji
-            Me._oldText = soupage
+            Me._newText = newText
+            Me._oldText = oldText
             Me.SelectedNames.Add(item)
         End Sub
 
         Protected Overrides Sub BuildTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
 
-            jim.Text = Me._newText
+            node.Text = Me._newText
 
             Dim tn As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
-            tn.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            tn.ToolTipText = "完全名:" & jim.Text
+            tn.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            tn.ToolTipText = "完全名:" & node.Text
 
-            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(jim).Tag.ToString)
+            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(node).Tag.ToString)
 
             Dim tn2 As TreeNode = App.Files.TreeHelper.FindNode(Brilenex.Container.ObjectRegistry.Current.RootNode, Me._objectName)
-            tn2.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            tn2.ToolTipText = "完全名:" & jim.Text
+            tn2.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            tn2.ToolTipText = "完全名:" & node.Text
 
-            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), jim.Data.OwnerTitle)
+            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), node.Data.OwnerTitle)
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Text = Me._oldText
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.Text = Me._oldText
 
             Dim tn As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
-            tn.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            tn.ToolTipText = "完全名:" & jim.Text
+            tn.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            tn.ToolTipText = "完全名:" & node.Text
 
-            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(jim).Tag.ToString)
+            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(node).Tag.ToString)
 
             Dim tn2 As TreeNode = App.Files.TreeHelper.FindNode(Brilenex.Container.ObjectRegistry.Current.RootNode, Me._objectName)
-            tn2.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            tn2.ToolTipText = "完全名:" & jim.Text
+            tn2.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            tn2.ToolTipText = "完全名:" & node.Text
 
-            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), jim.Data.OwnerTitle)
+            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), node.Data.OwnerTitle)
         End Sub
 
     End Class
 
     ''' <summary>
-    ''' Swaps jim.Label between the given new and old values, then refreshes the object's node in
+    ''' Swaps node.Label between the given new and old values, then refreshes the object's node in
     ''' both trees.
     ''' </summary>
     Public Class ObjectDisplayName1Command
@@ -238,149 +238,149 @@ Namespace App.Commands
         Private _newLabel As String
         Private _oldLabel As String
 
-        Public Sub New(ByVal item As String, ByVal title As String, ByVal upUnc As String)
+        Public Sub New(ByVal item As String, ByVal newLabel As String, ByVal oldLabel As String)
 
             MainForm.Instance.CurrentView.FindNodeByName(item)
 
             Me._objectName = item
-            Me._newLabel = title
+            Me._newLabel = newLabel
             Me.SelectedNames.Add(item)
 
-            Me._oldLabel = upUnc
+            Me._oldLabel = oldLabel
         End Sub
 
         Protected Overrides Sub BuildTransform()
 
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
 
-            jim.Label = Me._newLabel
+            node.Label = Me._newLabel
 
             Dim tn As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
-            tn.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(jim).Tag.ToString)
+            tn.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(node).Tag.ToString)
 
 
             Dim tn2 As TreeNode = App.Files.TreeHelper.FindNode(Brilenex.Container.ObjectRegistry.Current.RootNode, Me._objectName)
-            tn2.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), jim.Data.OwnerTitle)
+            tn2.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), node.Data.OwnerTitle)
 
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
 
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Label = Me._oldLabel
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.Label = Me._oldLabel
 
 
             Dim tn As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
-            tn.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(jim).Tag.ToString)
+            tn.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(node).Tag.ToString)
 
 
             Dim tn2 As TreeNode = App.Files.TreeHelper.FindNode(Brilenex.Container.ObjectRegistry.Current.RootNode, Me._objectName)
-            tn2.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), jim.Data.OwnerTitle)
+            tn2.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), node.Data.OwnerTitle)
 
         End Sub
 
     End Class
 
     ''' <summary>
-    ''' Swaps jim.Subtitle between the given new and old values, then refreshes the object's node in
+    ''' Swaps node.Subtitle between the given new and old values, then refreshes the object's node in
     ''' both trees.
     ''' </summary>
     Public Class ObjectDisplayName2Command
         Inherits ViewTransformAction
 
         Private _objectName As String
-        Private _newKind As String
-        Private _oldKind As String
+        Private _newSubtitle As String
+        Private _oldSubtitle As String
 
-        Public Sub New(ByVal item As String, ByVal title As String, ByVal downUnc As String)
+        Public Sub New(ByVal item As String, ByVal newSubtitle As String, ByVal oldSubtitle As String)
 
             MainForm.Instance.CurrentView.FindNodeByName(item)
 
             Me._objectName = item
-            Me._newKind = title
+            Me._newSubtitle = newSubtitle
             Me.SelectedNames.Add(item)
 
-            Me._oldKind = downUnc
+            Me._oldSubtitle = oldSubtitle
         End Sub
 
         Protected Overrides Sub BuildTransform()
 
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
 
-            jim.Subtitle = Me._newKind
+            node.Subtitle = Me._newSubtitle
 
             Dim tn As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
-            tn.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(jim).Tag.ToString)
+            tn.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(node).Tag.ToString)
 
 
             Dim tn2 As TreeNode = App.Files.TreeHelper.FindNode(Brilenex.Container.ObjectRegistry.Current.RootNode, Me._objectName)
-            tn2.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), jim.Data.OwnerTitle)
+            tn2.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), node.Data.OwnerTitle)
 
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
 
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.Subtitle = Me._oldKind
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.Subtitle = Me._oldSubtitle
 
 
             Dim tn As TreeNode = App.Files.TreeHelper.FindNode(MainForm.Instance.CurrentView.RootNode, Me._objectName)
-            tn.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(jim).Tag.ToString)
+            tn.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(MainForm.Instance.CurrentView.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey).GetTreeNode(node).Tag.ToString)
 
 
             Dim tn2 As TreeNode = App.Files.TreeHelper.FindNode(Brilenex.Container.ObjectRegistry.Current.RootNode, Me._objectName)
-            tn2.Text = jim.GetLabel(False, App.Model.DisplayMode.NamePath)
-            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, jim.Name, jim.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(jim), jim.Data.OwnerTitle)
+            tn2.Text = node.GetLabel(False, App.Model.DisplayMode.NamePath)
+            App.Files.TreeHelper.MoveNode(Brilenex.Container.ObjectRegistry.Current.RootNode, node.Name, node.GetLabel(False, App.Model.DisplayMode.NamePath), Brilenex.Container.ObjectRegistry.GetImageIndex(node), node.Data.OwnerTitle)
 
         End Sub
 
     End Class
 
     ''' <summary>
-    ''' The forward direction sets only jim.Frame.Text. The reverse also puts the frame centre back
-    ''' to the X and Y given at construction.
+    ''' The forward direction sets only node.Frame.Text. The reverse also puts the frame centre back
+    ''' to the oldX and oldY given at construction.
     ''' </summary>
-    Public Class ObjectPositionCommand
+    Public Class CommentTextCommand
         Inherits ViewTransformAction
 
         Private _objectName As String
-        Private _newTitle As String
-        Private _oldTitle As String
+        Private _newComment As String
+        Private _oldComment As String
         Private _oldX As Single
         Private _oldY As Single
 
-        Public Sub New(ByVal item As String, ByVal title As String, ByVal oldLauncher As String, ByVal X As Single, ByVal Y As Single)
+        Public Sub New(ByVal item As String, ByVal newComment As String, ByVal oldComment As String, ByVal oldX As Single, ByVal oldY As Single)
             MainForm.Instance.CurrentView.FindNodeByName(item)
             Me._objectName = item
-            Me._newTitle = title
-            Me._oldTitle = oldLauncher
-            Me._oldX = X
-            Me._oldY = Y
+            Me._newComment = newComment
+            Me._oldComment = oldComment
+            Me._oldX = oldX
+            Me._oldY = oldY
             Me.SelectedNames.Add(item)
         End Sub
 
         Protected Overrides Sub BuildTransform()
 
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
 
-            jim.Frame.Text = Me._newTitle
+            node.Frame.Text = Me._newComment
 
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
 
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
 
-            jim.Frame.Text = Me._oldTitle
-            jim.Frame.CenterX = Me._oldX
-            jim.Frame.CenterY = Me._oldY
+            node.Frame.Text = Me._oldComment
+            node.Frame.CenterX = Me._oldX
+            node.Frame.CenterY = Me._oldY
 
         End Sub
 
@@ -402,37 +402,37 @@ Namespace App.Commands
         End Sub
 
         Protected Overrides Sub BuildTransform()
-            Dim kv As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey)
-            kv.Background = Me._newMode
+            Dim view As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey)
+            view.Background = Me._newMode
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
-            Dim kv As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey)
-            kv.Background = Me._oldMode
+            Dim view As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey)
+            view.Background = Me._oldMode
         End Sub
     End Class
 
-    Public Class ProjectNameCommand
+    Public Class ViewTitleCommand
         Inherits ViewTransformAction
 
         Private _newTitle As String
         Private _oldTitle As String
 
-        Public Sub New(ByVal newlauncher As String, ByVal oldLauncher As String)
-            Me._newTitle = newlauncher
-            Me._oldTitle = oldLauncher
+        Public Sub New(ByVal newTitle As String, ByVal oldTitle As String)
+            Me._newTitle = newTitle
+            Me._oldTitle = oldTitle
         End Sub
 
         Protected Overrides Sub BuildTransform()
-            Dim goju As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey)
-            goju.Title = Me._newTitle
+            Dim view As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey)
+            view.Title = Me._newTitle
             ' The view combo is refreshed after every title change so it shows the title just set.
             MainForm.Instance.RefreshViewCombo()
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
-            Dim goju As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey)
-            goju.Title = Me._oldTitle
+            Dim view As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(Me._containerKey)
+            view.Title = Me._oldTitle
             MainForm.Instance.RefreshViewCombo()
         End Sub
     End Class
@@ -462,9 +462,9 @@ Namespace App.Commands
             ' A fresh clone is made on every restore. _savedView itself is never added, so it can
             ' be restored again after a later redo.
             Dim targetContainer As Brilenex.Container.ObjectRegistry = Brilenex.Container.ObjectRegistry.Current.Clone()
-            Dim goju As Brilenex.Container.View = Me._savedView.Clone(targetContainer)
-            Brilenex.Container.ViewCollection.Current.AddView(goju)
-            MainForm.Instance.CurrentView = goju
+            Dim view As Brilenex.Container.View = Me._savedView.Clone(targetContainer)
+            Brilenex.Container.ViewCollection.Current.AddView(view)
+            MainForm.Instance.CurrentView = view
             If (Not MainForm.Instance.CurrentView Is Nothing) Then
                 MainForm.Instance.CurrentView.ClearSelection()
             End If
@@ -473,31 +473,31 @@ Namespace App.Commands
     End Class
 
     ''' <summary>
-    ''' Sets jim.IsAttached; links are marked dirty in both directions.
+    ''' Sets node.IsAttached; links are marked dirty in both directions.
     ''' </summary>
-    Public Class ObjectHiddenCommand
+    Public Class ObjectExpandCommand
         Inherits ViewTransformAction
 
         Private _objectName As String
         Private _state As Boolean
 
-        Public Sub New(ByVal objectName As String, ByVal Shuturyokuflg As Boolean)
+        Public Sub New(ByVal objectName As String, ByVal expanded As Boolean)
             Me._objectName = objectName
-            Me._state = Shuturyokuflg
+            Me._state = expanded
             Me.SelectedNames.Add(objectName)
         End Sub
 
         Protected Overrides Sub BuildTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.IsAttached = Me._state
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.IsAttached = Me._state
 
             MainForm.Instance.CurrentView.MarkLinksDirty()
 
         End Sub
 
         Protected Overrides Sub BuildPreviewTransform()
-            Dim jim As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
-            jim.IsAttached = Not Me._state
+            Dim node As App.Model.ImageObject = MainForm.Instance.CurrentView.FindNodeByName(Me._objectName)
+            node.IsAttached = Not Me._state
 
             MainForm.Instance.CurrentView.MarkLinksDirty()
 

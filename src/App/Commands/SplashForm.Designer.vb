@@ -14,7 +14,7 @@ Namespace App.Commands
         Private Sub InitializeComponent()
             Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(SplashForm))
             Me.pictureBox1 = New System.Windows.Forms.PictureBox
-            Me.btnClose = New System.Windows.Forms.Button
+            Me.button1 = New System.Windows.Forms.Button
             Me.llmail = New System.Windows.Forms.LinkLabel
             Me.lblVersion = New System.Windows.Forms.Label
             Me.lblText = New System.Windows.Forms.Label
@@ -30,19 +30,19 @@ Namespace App.Commands
             Me.pictureBox1.TabIndex = 0
             Me.pictureBox1.TabStop = False
             '
-            'btnClose
+            'button1
             '
-            Me.btnClose.BackColor = System.Drawing.Color.White
-            Me.btnClose.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-            Me.btnClose.Location = New System.Drawing.Point(483, 4)
-            Me.btnClose.Name = "button1"
-            Me.btnClose.Size = New System.Drawing.Size(18, 18)
-            Me.btnClose.TabIndex = 1
-            Me.btnClose.UseVisualStyleBackColor = False
-            AddHandler Me.btnClose.Click, New System.EventHandler(AddressOf Me.btnClose_Click)
-            AddHandler Me.btnClose.Paint, New System.Windows.Forms.PaintEventHandler(AddressOf Me.btnClose_Paint)
-            AddHandler Me.btnClose.MouseDown, New System.Windows.Forms.MouseEventHandler(AddressOf Me.btnClose_MouseDown)
-            AddHandler Me.btnClose.MouseUp, New System.Windows.Forms.MouseEventHandler(AddressOf Me.btnClose_MouseUp)
+            Me.button1.BackColor = System.Drawing.Color.White
+            Me.button1.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+            Me.button1.Location = New System.Drawing.Point(483, 4)
+            Me.button1.Name = "button1"
+            Me.button1.Size = New System.Drawing.Size(18, 18)
+            Me.button1.TabIndex = 1
+            Me.button1.UseVisualStyleBackColor = False
+            AddHandler Me.button1.Click, New System.EventHandler(AddressOf Me.button1_Click)
+            AddHandler Me.button1.Paint, New System.Windows.Forms.PaintEventHandler(AddressOf Me.button1_Paint)
+            AddHandler Me.button1.MouseDown, New System.Windows.Forms.MouseEventHandler(AddressOf Me.button1_MouseDown)
+            AddHandler Me.button1.MouseUp, New System.Windows.Forms.MouseEventHandler(AddressOf Me.button1_MouseUp)
             '
             'llmail
             '
@@ -86,7 +86,7 @@ Namespace App.Commands
             Me.Controls.Add(Me.lblText)
             Me.Controls.Add(Me.lblVersion)
             Me.Controls.Add(Me.llmail)
-            Me.Controls.Add(Me.btnClose)
+            Me.Controls.Add(Me.button1)
             Me.Controls.Add(Me.pictureBox1)
             Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
             Me.Name = "SplashWindow"
@@ -101,7 +101,7 @@ Namespace App.Commands
         End Sub
 
         Private pictureBox1 As PictureBox
-        Private btnClose As Button
+        Private button1 As Button
         Private llmail As LinkLabel
         Private lblVersion As Label
         Private lblText As Label

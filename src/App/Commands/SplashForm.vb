@@ -22,11 +22,11 @@ Namespace App.Commands
         Public Sub New(ByVal isSplash As Boolean)
             InitializeComponent()
             If isSplash Then
-                btnClose.Visible = False
+                button1.Visible = False
                 lblText.Visible = False
                 llmail.Visible = False
             Else
-                btnClose.Visible = True
+                button1.Visible = True
                 lblText.Visible = True
                 llmail.Visible = True
             End If
@@ -196,21 +196,21 @@ Namespace App.Commands
         ''' held.
         ''' </summary>
         Private _closePressed As Boolean
-        Private Sub btnClose_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+        Private Sub button1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
             If _closePressed Then
-                ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, btnClose.Width, btnClose.Height, CaptionButton.Close, ButtonState.Pushed)
+                ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, button1.Width, button1.Height, CaptionButton.Close, ButtonState.Pushed)
             Else
-                ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, btnClose.Width, btnClose.Height, CaptionButton.Close, ButtonState.Flat)
+                ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, button1.Width, button1.Height, CaptionButton.Close, ButtonState.Flat)
             End If
         End Sub
-        Private Sub btnClose_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Private Sub button1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
             _closePressed = True
         End Sub
-        Private Sub btnClose_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Private Sub button1_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
             _closePressed = False
         End Sub
 
-        Private Sub btnClose_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub button1_Click(ByVal sender As Object, ByVal e As EventArgs)
             Me.Close()
         End Sub
 

@@ -7,20 +7,17 @@ Namespace App.Commands
 Public Class SymbolCommands
     Inherits CommandStack
 
-    Public Sub AddSymbol(ByVal type As String)
-        _selectedNames.Add(type)
-        Push(New LoadTableCommand(type))
+    Public Sub AddObjectRemoval(ByVal objectName As String)
+        _selectedNames.Add(objectName)
+        Push(New RemoveObjectCommand(objectName))
     End Sub
-    Public Sub AddFolder(ByVal type As String)
-        _selectedNames.Add(type)
-        Push(New RemoveTableCommand(type))
+    Public Sub AddNodeRemoval(ByVal nodeName As String)
+        _selectedNames.Add(nodeName)
+        Push(New RemoveNodeCommand(nodeName))
     End Sub
-    Public Sub AddReference(ByVal docid As String, ByVal pname As String)
-        _selectedNames.Add(Link.JoinNames(docid, pname))
-        Push(New RemoveConnectorCommand(docid, pname))
-    End Sub
-
-    Public Sub New()
+    Public Sub AddConnectorRemoval(ByVal fromName As String, ByVal toName As String)
+        _selectedNames.Add(Link.JoinNames(fromName, toName))
+        Push(New RemoveConnectorCommand(fromName, toName))
     End Sub
 End Class
 End Namespace

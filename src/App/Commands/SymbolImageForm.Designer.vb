@@ -107,7 +107,7 @@ Partial Class SymbolImageForm
         Me.MinimizeBox = False
         Me.Name = "SymbolImageConfiguration"
         Me.Text = "SymbolImageConfiguration"
-        AddHandler Load, New System.EventHandler(AddressOf Me.SymbolImageForm_Load)
+        AddHandler Load, New System.EventHandler(AddressOf Me.SymbolImageConfiguration_Load)
         CType(Me.pictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -15,7 +15,7 @@ Public Class SymbolImageForm
 		_symbol = symbol
 	End Sub
 
-	Private Sub SymbolImageForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub SymbolImageConfiguration_Load(ByVal sender As Object, ByVal e As System.EventArgs)
 		txtSymbolName1.Text = _symbol._currentName
 		txtSymbolName2.Text = _symbol._currentText
 	End Sub

@@ -169,7 +169,7 @@ Namespace App.Commands
             Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
             Me.Name = "SymbolImporter"
             Me.Text = "オブジェクトのインポート"
-            AddHandler Me.Load, AddressOf Me.SymbolImportForm_Load
+            AddHandler Me.Load, AddressOf Me.SymbolImporter_Load
             Me.ResumeLayout(False)
             Me.PerformLayout()
 

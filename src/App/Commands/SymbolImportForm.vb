@@ -141,7 +141,7 @@ Namespace App.Commands
         ''' Item height 20 replaces the designer's 12 for all three owner-drawn controls, and the
         ''' icon offsets below are computed from it.
         ''' </summary>
-        Private Sub SymbolImportForm_Load(sender As Object, e As EventArgs)
+        Private Sub SymbolImporter_Load(sender As Object, e As EventArgs)
 
             btnRight.Enabled = False
 

@@ -4,8 +4,8 @@ Partial Class SymbolListForm
 
     Private components As System.ComponentModel.IContainer ' 必要な Components を保持します
     Private tvSymbols As App.Files.TooltipTreeView
-    Private pnlMain As System.Windows.Forms.Panel
-    Private btnClose As System.Windows.Forms.Button
+    Private panel1 As System.Windows.Forms.Panel
+    Private button1 As System.Windows.Forms.Button
     Private cmsTreeView As System.Windows.Forms.ContextMenuStrip
     Private tsmiDelete As System.Windows.Forms.ToolStripMenuItem
     Private toolTip1 As System.Windows.Forms.ToolTip
@@ -23,12 +23,12 @@ Partial Class SymbolListForm
 
         Me.cmsTreeView = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.tsmiDelete = New System.Windows.Forms.ToolStripMenuItem
-        Me.pnlMain = New System.Windows.Forms.Panel
-        Me.btnClose = New System.Windows.Forms.Button
+        Me.panel1 = New System.Windows.Forms.Panel
+        Me.button1 = New System.Windows.Forms.Button
         Me.toolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         Me.tvSymbols = New App.Files.TooltipTreeView
         Me.cmsTreeView.SuspendLayout()
-        Me.pnlMain.SuspendLayout()
+        Me.panel1.SuspendLayout()
         Me.SuspendLayout()
         '
         'cmsTreeView
@@ -45,33 +45,33 @@ Partial Class SymbolListForm
         Me.tsmiDelete.Text = "削除"
         AddHandler Me.tsmiDelete.Click, AddressOf Me.tsmiDelete_Click
         '
-        'pnlMain
+        'panel1
         '
-        Me.pnlMain.Controls.Add(Me.btnClose)
-        Me.pnlMain.Controls.Add(Me.tvSymbols)
-        Me.pnlMain.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.pnlMain.Location = New System.Drawing.Point(0, 0)
-        Me.pnlMain.Name = "panel1"
-        Me.pnlMain.Size = New System.Drawing.Size(205, 590)
-        Me.pnlMain.TabIndex = 2
-        AddHandler Me.pnlMain.Paint, AddressOf Me.pnlMain_Paint
-        AddHandler Me.pnlMain.MouseDown, AddressOf Me.pnlMain_MouseDown
-        AddHandler Me.pnlMain.MouseEnter, AddressOf Me.pnlMain_MouseEnter
-        AddHandler Me.pnlMain.MouseMove, AddressOf Me.pnlMain_MouseMove
-        AddHandler Me.pnlMain.MouseUp, AddressOf Me.pnlMain_MouseUp
+        Me.panel1.Controls.Add(Me.button1)
+        Me.panel1.Controls.Add(Me.tvSymbols)
+        Me.panel1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.panel1.Location = New System.Drawing.Point(0, 0)
+        Me.panel1.Name = "panel1"
+        Me.panel1.Size = New System.Drawing.Size(205, 590)
+        Me.panel1.TabIndex = 2
+        AddHandler Me.panel1.Paint, AddressOf Me.panel1_Paint
+        AddHandler Me.panel1.MouseDown, AddressOf Me.panel1_MouseDown
+        AddHandler Me.panel1.MouseEnter, AddressOf Me.panel1_MouseEnter
+        AddHandler Me.panel1.MouseMove, AddressOf Me.panel1_MouseMove
+        AddHandler Me.panel1.MouseUp, AddressOf Me.panel1_MouseUp
         '
-        'btnClose
+        'button1
         '
-        Me.btnClose.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.btnClose.Location = New System.Drawing.Point(176, 3)
-        Me.btnClose.Name = "button1"
-        Me.btnClose.Size = New System.Drawing.Size(11, 11)
-        Me.btnClose.TabIndex = 6
-        Me.btnClose.UseVisualStyleBackColor = True
-        AddHandler Me.btnClose.Click, AddressOf Me.btnClose_Click
-        AddHandler Me.btnClose.Paint, AddressOf Me.btnClose_Paint
-        AddHandler Me.btnClose.MouseDown, AddressOf Me.btnClose_MouseDown
-        AddHandler Me.btnClose.MouseUp, AddressOf Me.btnClose_MouseUp
+        Me.button1.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.button1.Location = New System.Drawing.Point(176, 3)
+        Me.button1.Name = "button1"
+        Me.button1.Size = New System.Drawing.Size(11, 11)
+        Me.button1.TabIndex = 6
+        Me.button1.UseVisualStyleBackColor = True
+        AddHandler Me.button1.Click, AddressOf Me.button1_Click
+        AddHandler Me.button1.Paint, AddressOf Me.button1_Paint
+        AddHandler Me.button1.MouseDown, AddressOf Me.button1_MouseDown
+        AddHandler Me.button1.MouseUp, AddressOf Me.button1_MouseUp
         '
         'tvSymbols
         '
@@ -96,16 +96,16 @@ Partial Class SymbolListForm
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(205, 590)
         Me.ControlBox = False
-        Me.Controls.Add(Me.pnlMain)
+        Me.Controls.Add(Me.panel1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.Name = "SymbolList"
         Me.ShowInTaskbar = False
-        AddHandler Me.Activated, AddressOf Me.SymbolListForm_Activated
-        AddHandler Me.FormClosing, AddressOf Me.SymbolListForm_FormClosing
-        AddHandler Me.Load, AddressOf Me.SymbolListForm_Load
-        AddHandler Me.Resize, AddressOf Me.SymbolListForm_Resize
+        AddHandler Me.Activated, AddressOf Me.SymbolList_Activated
+        AddHandler Me.FormClosing, AddressOf Me.SymbolList_FormClosing
+        AddHandler Me.Load, AddressOf Me.SymbolList_Load
+        AddHandler Me.Resize, AddressOf Me.SymbolList_Resize
         Me.cmsTreeView.ResumeLayout(False)
-        Me.pnlMain.ResumeLayout(False)
+        Me.panel1.ResumeLayout(False)
         Me.ResumeLayout(False)
 
     End Sub

@@ -46,7 +46,7 @@ Public Class SymbolListForm
         ' The dragged data is the node's tag string, offered as a copy.
         DoDragDrop(node.Tag.ToString(), DragDropEffects.Copy)
     End Sub
-    Private Sub SymbolListForm_Load(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SymbolList_Load(ByVal sender As Object, ByVal e As EventArgs)
         Me.tvSymbols.ItemHeight = 18
         Me.tvSymbols.ImageList = ObjectRegistry.BuildImageList(IconSize.eSmallIcon)
         ' Appended after the type icons, so this icon lands at index ObjectTypes.Count, the index
@@ -56,22 +56,22 @@ Public Class SymbolListForm
         RefreshSymbols()
 
         ' 閉じるボタン
-        Me.btnClose.Width = CloseButtonSize
-        Me.btnClose.Height = CloseButtonSize
+        Me.button1.Width = CloseButtonSize
+        Me.button1.Height = CloseButtonSize
         ' The close button sits 2 px from the right edge and CaptionMargin from the top. Resize
         ' repeats this layout, so the two must stay in step.
-        Me.btnClose.Location = New Point(Me.pnlMain.Width - 2 - CloseButtonSize, CaptionMargin)
+        Me.button1.Location = New Point(Me.panel1.Width - 2 - CloseButtonSize, CaptionMargin)
 
         ' With the designer height of 590 the tree becomes 590 - 11 - 4 - 2 = 573. Because it is
         ' docked to the bottom, the 17 px left above it form the caption strip.
-        Me.tvSymbols.Height = Me.pnlMain.Height - CloseButtonSize - 4 - CaptionMargin
+        Me.tvSymbols.Height = Me.panel1.Height - CloseButtonSize - 4 - CaptionMargin
     End Sub
-    Private Sub pnlMain_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+    Private Sub panel1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
         ' The band ends 3 px above the tree. With the tree at Y 17 that gives a 14 px band.
         e.Graphics.FillRectangle(SystemBrushes.ActiveCaption, 1, 1, Me.tvSymbols.Width - 2, Me.tvSymbols.Location.Y - 3)
-        e.Graphics.DrawString("オブジェクトリスト", Me.Font, Brushes.White, Me.pnlMain.Location.X + 2, Me.pnlMain.Location.Y + 2, StringFormat.GenericDefault)
+        e.Graphics.DrawString("オブジェクトリスト", Me.Font, Brushes.White, Me.panel1.Location.X + 2, Me.panel1.Location.Y + 2, StringFormat.GenericDefault)
     End Sub
-    Private Sub btnClose_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+    Private Sub button1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
         ' The button is drawn pressed only between MouseDown and MouseUp on it.
         If _closePressed Then
             ControlPaint.DrawCaptionButton(e.Graphics, 0, 0, CloseButtonSize, CloseButtonSize, CaptionButton.Close, ButtonState.Pushed)
@@ -85,7 +85,7 @@ Public Class SymbolListForm
         Me.tvSymbols.Nodes.Clear()
         tvSymbols.Nodes.Add(ObjectRegistry.Current.RootNode)
     End Sub
-    Private Sub SymbolListForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
+    Private Sub SymbolList_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
         ' Closing only hides the form, so the shared instance stays usable. Owner closing, a
         ' Windows shutdown and Application.Exit really close it.
         If e.CloseReason <> CloseReason.FormOwnerClosing AndAlso e.CloseReason <> CloseReason.WindowsShutDown AndAlso e.CloseReason <> CloseReason.ApplicationExitCall Then
@@ -95,15 +95,15 @@ Public Class SymbolListForm
             MainForm.Instance.Activate()
         End If
     End Sub
-    Private Sub pnlMain_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub panel1_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
         ' イベント配送先となりフォーカスを当てる
         Me.Focus()
-        pnlMain.Select()
+        panel1.Select()
     End Sub
     Private Sub tvSymbols_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
         ' イベント配送先となりフォーカスを当てる
         Me.Focus()
-        pnlMain.Select()
+        panel1.Select()
     End Sub
 
     ' リストの移動　開始
@@ -111,16 +111,16 @@ Public Class SymbolListForm
     Private MouseDownPoint As Point
     Private _dragging As Boolean
     Private _closePressed As Boolean
-    Private Sub pnlMain_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub panel1_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
         _dragging = False
     End Sub
-    Private Sub pnlMain_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub panel1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
         If e.Button = MouseButtons.Left Then
             _dragging = True
             MouseDownPoint = New Point(e.X, e.Y)
         End If
     End Sub
-    Private Sub pnlMain_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub panel1_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         If e.Button = MouseButtons.Left Then
             If Not _dragging Then
                 Return
@@ -134,16 +134,16 @@ Public Class SymbolListForm
     End Sub
 #End Region
     ' リストの移動　終了
-    Private Sub btnClose_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub button1_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
         _closePressed = False
     End Sub
-    Private Sub btnClose_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub button1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
         _closePressed = True
     End Sub
-    Private Sub btnClose_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub button1_Click(ByVal sender As Object, ByVal e As EventArgs)
         Me.Close()
     End Sub
-    Private Sub SymbolListForm_Activated(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SymbolList_Activated(ByVal sender As Object, ByVal e As EventArgs)
         ' Each activation starts with no selection in the tree, unless a press on the tree brought
         ' it, since Mono's tree then already holds the pressed node for a drag.
         If Control.MouseButtons = MouseButtons.None Then Me.tvSymbols.SelectedNode = Nothing
@@ -154,7 +154,7 @@ Public Class SymbolListForm
         objectId = tvSymbols.SelectedNode.Tag.ToString()
 
         Dim cmd As SymbolCommands = New SymbolCommands
-        cmd.AddSymbol(objectId)
+        cmd.AddObjectRemoval(objectId)
         cmd.Apply()
         UndoManager.Execute(cmd)
     End Sub
@@ -218,10 +218,10 @@ Public Class SymbolListForm
         End If
     End Sub
 
-    Private Sub SymbolListForm_Resize(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SymbolList_Resize(ByVal sender As Object, ByVal e As EventArgs)
         ' Same layout as in Load.
-        Me.btnClose.Location = New Point(Me.pnlMain.Width - 2 - CloseButtonSize, CaptionMargin)
-        Me.tvSymbols.Height = Me.pnlMain.Height - CloseButtonSize - 4 - CaptionMargin
+        Me.button1.Location = New Point(Me.panel1.Width - 2 - CloseButtonSize, CaptionMargin)
+        Me.tvSymbols.Height = Me.panel1.Height - CloseButtonSize - 4 - CaptionMargin
         Me.Invalidate()
     End Sub
     Public Sub SetTreeEnabled(ByVal enabled As Boolean)

@@ -24,8 +24,8 @@ Namespace App.Commands
         ''' </summary>
         Private Sub InitializeComponent()
             Me.txtViewName = New System.Windows.Forms.TextBox()
-            Me.btnOK = New System.Windows.Forms.Button()
-            Me.btnCancel = New System.Windows.Forms.Button()
+            Me.button1 = New System.Windows.Forms.Button()
+            Me.button2 = New System.Windows.Forms.Button()
             Me.txtWidth = New System.Windows.Forms.TextBox()
             Me.txtHeight = New System.Windows.Forms.TextBox()
             Me.label1 = New System.Windows.Forms.Label()
@@ -42,25 +42,25 @@ Namespace App.Commands
             Me.txtViewName.Size = New System.Drawing.Size(178, 19)
             Me.txtViewName.TabIndex = 0
             '
-            'btnOK
+            'button1
             '
-            Me.btnOK.Location = New System.Drawing.Point(124, 92)
-            Me.btnOK.Name = "button1"
-            Me.btnOK.Size = New System.Drawing.Size(56, 23)
-            Me.btnOK.TabIndex = 1
-            Me.btnOK.Text = "OK"
-            Me.btnOK.UseVisualStyleBackColor = True
-            AddHandler Me.btnOK.Click, AddressOf Me.btnOK_Click
+            Me.button1.Location = New System.Drawing.Point(124, 92)
+            Me.button1.Name = "button1"
+            Me.button1.Size = New System.Drawing.Size(56, 23)
+            Me.button1.TabIndex = 1
+            Me.button1.Text = "OK"
+            Me.button1.UseVisualStyleBackColor = True
+            AddHandler Me.button1.Click, AddressOf Me.button1_Click
             '
-            'btnCancel
+            'button2
             '
-            Me.btnCancel.Location = New System.Drawing.Point(186, 92)
-            Me.btnCancel.Name = "button2"
-            Me.btnCancel.Size = New System.Drawing.Size(56, 23)
-            Me.btnCancel.TabIndex = 2
-            Me.btnCancel.Text = "Cancel"
-            Me.btnCancel.UseVisualStyleBackColor = True
-            AddHandler Me.btnCancel.Click, AddressOf Me.btnCancel_Click
+            Me.button2.Location = New System.Drawing.Point(186, 92)
+            Me.button2.Name = "button2"
+            Me.button2.Size = New System.Drawing.Size(56, 23)
+            Me.button2.TabIndex = 2
+            Me.button2.Text = "Cancel"
+            Me.button2.UseVisualStyleBackColor = True
+            AddHandler Me.button2.Click, AddressOf Me.button2_Click
             '
             'txtWidth
             '
@@ -135,8 +135,8 @@ Namespace App.Commands
             Me.Controls.Add(Me.label1)
             Me.Controls.Add(Me.txtHeight)
             Me.Controls.Add(Me.txtWidth)
-            Me.Controls.Add(Me.btnCancel)
-            Me.Controls.Add(Me.btnOK)
+            Me.Controls.Add(Me.button2)
+            Me.Controls.Add(Me.button1)
             Me.Controls.Add(Me.txtViewName)
             Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
             Me.MaximizeBox = False
@@ -144,7 +144,7 @@ Namespace App.Commands
             Me.Name = "ViewEdit"
             Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
             Me.Text = "ビューの追加"
-            AddHandler Me.Load, AddressOf Me.ViewEditDialog_Load
+            AddHandler Me.Load, AddressOf Me.ViewEdit_Load
             Me.ResumeLayout(False)
             Me.PerformLayout()
 
@@ -153,8 +153,8 @@ Namespace App.Commands
 #End Region
 
         Private txtViewName As System.Windows.Forms.TextBox
-        Private btnOK As System.Windows.Forms.Button
-        Private btnCancel As System.Windows.Forms.Button
+        Private button1 As System.Windows.Forms.Button
+        Private button2 As System.Windows.Forms.Button
         Private txtWidth As System.Windows.Forms.TextBox
         Private txtHeight As System.Windows.Forms.TextBox
         Private label1 As System.Windows.Forms.Label

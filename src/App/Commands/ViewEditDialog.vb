@@ -39,7 +39,7 @@ Namespace App.Commands
             txtHeight.Text = Brilenex.Container.View.DefaultHeight.ToString
         End Sub
 
-        Private Sub ViewEditDialog_Load(sender As System.Object, e As System.EventArgs)
+        Private Sub ViewEdit_Load(sender As System.Object, e As System.EventArgs)
             Me.TopMost = True
         End Sub
 
@@ -63,7 +63,7 @@ Namespace App.Commands
             End If
         End Sub
 
-        Private Sub btnOK_Click(sender As System.Object, e As System.EventArgs)
+        Private Sub button1_Click(sender As System.Object, e As System.EventArgs)
 
             Dim size As Integer
             If Not Integer.TryParse(txtWidth.Text, size) OrElse Not Integer.TryParse(txtHeight.Text, size) Then
@@ -120,7 +120,7 @@ Namespace App.Commands
             Me.Close()
         End Sub
 
-        Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs)
+        Private Sub button2_Click(sender As System.Object, e As System.EventArgs)
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
         End Sub
