@@ -111,7 +111,7 @@ Public Class ImportTests
         Assert.Equal(2, objects)
         Assert.Equal(3, nodes)
         Dim ok As Boolean, message As String = Nothing
-        AssignAndConfirm(New SymbolImportForm(DiagramLoader._pendingFiles, True, batch, ok, message), "人物")
+        AssignAndConfirm(New SymbolImportForm(DiagramLoader.UnregisteredNames, True, batch, ok, message), "人物")
         DiagramLoader.Bounds = New Rectangle(1000, 1000, 400, 300)
         DiagramLoader.ApplyLayout()
         Assert.Equal(3, form.CurrentView.Nodes.Count)

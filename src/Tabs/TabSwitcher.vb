@@ -15,31 +15,31 @@ Public Class TabSwitcher
 	''' its pages.
 	''' </summary>
 	Public Sub ActivateGroup(ByVal group As TabGroup)
-		If group.IsActive Then Return
+		If group._isActive Then Return
 		If group Is Me._current Then Return
 		For Each item As TabGroup In Me._groups
 			If item Is group Then
-				item.IsActive = True
+				item._isActive = True
 			Else
-				item.IsActive = False
+				item._isActive = False
 			End If
 		Next
 		' The new pages go in and are shown before the old ones come out: Mono's TabControl throws
 		' when the page holding the focus is removed while no page is left.
 		Dim oldPages As New List(Of TabPage)(Me._tabControl.TabPages.Cast(Of TabPage)())
-		For Each page As TabPage In group.Pages
+		For Each page As TabPage In group._pages
 			Me._tabControl.TabPages.Add(page)
 		Next
-		Me._tabControl.SelectedTab = group.Pages(0)
+		Me._tabControl.SelectedTab = group._pages(0)
 		For Each page As TabPage In oldPages
-			If Array.IndexOf(group.Pages, page) < 0 Then Me._tabControl.TabPages.Remove(page)
+			If Array.IndexOf(group._pages, page) < 0 Then Me._tabControl.TabPages.Remove(page)
 		Next
 		Me._current = group
 	End Sub
 
 	Public Sub DeactivateAll(ByVal flag As Boolean)
 		For Each item As TabGroup In Me._groups
-			item.IsActive = False
+			item._isActive = False
 		Next
 		Me._tabControl.TabPages.Clear()
 		Me._current = Nothing
@@ -47,12 +47,12 @@ Public Class TabSwitcher
 End Class
 
 Public Class TabGroup
-	Public Pages As TabPage()
-	Public IsActive As Boolean
+	Public _pages As TabPage()
+	Public _isActive As Boolean
 
 	Public Sub New(ByVal pages As TabPage())
-		Me.Pages = pages
-		Me.IsActive = False
+		Me._pages = pages
+		Me._isActive = False
 	End Sub
 End Class
 End Namespace

@@ -27,8 +27,7 @@ Public Class DiagramLoader
 		''' not trimmed, so "a, b" keeps the leading space.
 		''' </summary>
 		Public Sub New(ByVal line As String)
-			Dim text As String = line
-			Dim parts As String() = text.Split(","c)
+			Dim parts As String() = line.Split(","c)
 			If parts.Length <> 2 Then
 				Throw New Exception("ファイル形式が不正です。")
 			End If
@@ -67,8 +66,8 @@ Public Class DiagramLoader
 		End Get
 	End Property
 	Public Shared Bounds As Rectangle
-	Public Shared _pendingFiles As List(Of String)
-	Public Shared _missingFiles As List(Of String)
+	Public Shared UnregisteredNames As List(Of String)
+	Public Shared NamesToPlace As List(Of String)
 	Private Shared _pairs As List(Of LinePair)
 	Private Shared _batch As CommandBatch
 
@@ -115,14 +114,14 @@ Public Class DiagramLoader
 			stream.Close()
 		End Using
 
-		DiagramLoader._missingFiles = New List(Of String)
-		DiagramLoader._pendingFiles = New List(Of String)(names)
+		DiagramLoader.NamesToPlace = New List(Of String)
+		DiagramLoader.UnregisteredNames = New List(Of String)(names)
 
 		Dim firstUnknown As Boolean = True
 		Dim firstMissing As Boolean = True
 
 		Dim found As New List(Of String)
-		For Each name As String In DiagramLoader._pendingFiles
+		For Each name As String In DiagramLoader.UnregisteredNames
 			Dim node As LabelNode = ObjectRegistry.Current.FindObjectByName(name)
 
 			If node Is Nothing Then
@@ -137,7 +136,7 @@ Public Class DiagramLoader
 
 				unknownCount += 1
 				missingCount += 1
-				DiagramLoader._missingFiles.Add(name)
+				DiagramLoader.NamesToPlace.Add(name)
 			Else
 				If Not MainForm.Instance.CurrentView.ContainsItem(node) Then
 					If firstMissing Then
@@ -145,15 +144,15 @@ Public Class DiagramLoader
 						firstMissing = False
 					End If
 					missingCount += 1
-					DiagramLoader._missingFiles.Add(name)
+					DiagramLoader.NamesToPlace.Add(name)
 				End If
 				found.Add(name)
 			End If
 		Next
 		' Removal happens after the loop, because removing from a list during For Each throws.
-		' _pendingFiles ends with only the unregistered names.
+		' UnregisteredNames ends with only the unregistered names.
 		For Each name As String In found
-			DiagramLoader._pendingFiles.Remove(name)
+			DiagramLoader.UnregisteredNames.Remove(name)
 		Next
 
 		For Each item As LinePair In DiagramLoader._pairs
@@ -173,7 +172,7 @@ Public Class DiagramLoader
 		Dim maxWidth As Single = 0
 		Dim maxHeight As Single = 0
 		Dim node As LabelNode
-		For Each name As String In DiagramLoader._missingFiles
+		For Each name As String In DiagramLoader.NamesToPlace
 			node = ObjectRegistry.Current.FindObjectByName(name)
 			If maxWidth < CType(node, BoundedShape).Width Then
 				maxWidth = CType(node, BoundedShape).Width
@@ -194,7 +193,7 @@ Public Class DiagramLoader
 		Dim placeBatch As CommandBatch = New CommandBatch
 		Dim item As LabelNode
 		Dim area As Rectangle
-		For Each name As String In DiagramLoader._missingFiles
+		For Each name As String In DiagramLoader.NamesToPlace
 			item = ObjectRegistry.Current.FindObjectByName(name)
 
 			' Example with Bounds (0,0,300,200) and a maximum of 40×30: nodes go at y=15, 65, 115

@@ -62,7 +62,7 @@ Partial Class MainForm
         Me.statusStrip = New System.Windows.Forms.StatusStrip()
         Me.tssExplain = New System.Windows.Forms.ToolStripStatusLabel()
         Me.pb = New System.Windows.Forms.PictureBox()
-        Me.scHolizonal = New System.Windows.Forms.SplitContainer()
+        Me.scHorizontal = New System.Windows.Forms.SplitContainer()
         Me.tvNodes = New System.Windows.Forms.TreeView()
         Me.panel3 = New System.Windows.Forms.Panel()
         Me.label2 = New System.Windows.Forms.Label()
@@ -76,7 +76,7 @@ Partial Class MainForm
         Me.dgvView = New System.Windows.Forms.DataGridView()
         Me.panel2 = New System.Windows.Forms.Panel()
         Me.label1 = New System.Windows.Forms.Label()
-        Me.tmrScroll2 = New System.Windows.Forms.Timer(Me.components)
+        Me.tmrEdgeScroll = New System.Windows.Forms.Timer(Me.components)
         Me.msTop.SuspendLayout()
         Me.contextMenuStrip1.SuspendLayout()
         Me.pnlTop.SuspendLayout()
@@ -86,10 +86,10 @@ Partial Class MainForm
         Me.scVertical.SuspendLayout()
         Me.statusStrip.SuspendLayout()
         CType(Me.pb, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.scHolizonal, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.scHolizonal.Panel1.SuspendLayout()
-        Me.scHolizonal.Panel2.SuspendLayout()
-        Me.scHolizonal.SuspendLayout()
+        CType(Me.scHorizontal, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.scHorizontal.Panel1.SuspendLayout()
+        Me.scHorizontal.Panel2.SuspendLayout()
+        Me.scHorizontal.SuspendLayout()
         Me.panel3.SuspendLayout()
         Me.tc.SuspendLayout()
         Me.tpBasicInfo.SuspendLayout()
@@ -376,7 +376,7 @@ Partial Class MainForm
         '
         'scVertical.Panel2
         '
-        Me.scVertical.Panel2.Controls.Add(Me.scHolizonal)
+        Me.scVertical.Panel2.Controls.Add(Me.scHorizontal)
         Me.scVertical.Size = New System.Drawing.Size(1109, 642)
         Me.scVertical.SplitterDistance = 829
         Me.scVertical.TabIndex = 5
@@ -405,26 +405,26 @@ Partial Class MainForm
         Me.pb.TabIndex = 0
         Me.pb.TabStop = False
         '
-        'scHolizonal
+        'scHorizontal
         '
-        Me.scHolizonal.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.scHolizonal.FixedPanel = System.Windows.Forms.FixedPanel.Panel2
-        Me.scHolizonal.Location = New System.Drawing.Point(0, 0)
-        Me.scHolizonal.Name = "scHolizonal"
-        Me.scHolizonal.Orientation = System.Windows.Forms.Orientation.Horizontal
+        Me.scHorizontal.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.scHorizontal.FixedPanel = System.Windows.Forms.FixedPanel.Panel2
+        Me.scHorizontal.Location = New System.Drawing.Point(0, 0)
+        Me.scHorizontal.Name = "scHolizonal"
+        Me.scHorizontal.Orientation = System.Windows.Forms.Orientation.Horizontal
         '
-        'scHolizonal.Panel1
+        'scHorizontal.Panel1
         '
-        Me.scHolizonal.Panel1.Controls.Add(Me.tvNodes)
-        Me.scHolizonal.Panel1.Controls.Add(Me.panel3)
+        Me.scHorizontal.Panel1.Controls.Add(Me.tvNodes)
+        Me.scHorizontal.Panel1.Controls.Add(Me.panel3)
         '
-        'scHolizonal.Panel2
+        'scHorizontal.Panel2
         '
-        Me.scHolizonal.Panel2.Controls.Add(Me.tc)
-        Me.scHolizonal.Panel2.Controls.Add(Me.panel2)
-        Me.scHolizonal.Size = New System.Drawing.Size(276, 642)
-        Me.scHolizonal.SplitterDistance = 227
-        Me.scHolizonal.TabIndex = 0
+        Me.scHorizontal.Panel2.Controls.Add(Me.tc)
+        Me.scHorizontal.Panel2.Controls.Add(Me.panel2)
+        Me.scHorizontal.Size = New System.Drawing.Size(276, 642)
+        Me.scHorizontal.SplitterDistance = 227
+        Me.scHorizontal.TabIndex = 0
         '
         'tvNodes
         '
@@ -570,9 +570,9 @@ Partial Class MainForm
         Me.label1.Text = "プロパティ"
         Me.label1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
-        'tmrScroll2
+        'tmrEdgeScroll
         '
-        Me.tmrScroll2.Interval = 40
+        Me.tmrEdgeScroll.Interval = 40
         '
         'MainForm
         '
@@ -599,10 +599,10 @@ Partial Class MainForm
         Me.statusStrip.ResumeLayout(False)
         Me.statusStrip.PerformLayout()
         CType(Me.pb, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.scHolizonal.Panel1.ResumeLayout(False)
-        Me.scHolizonal.Panel2.ResumeLayout(False)
-        CType(Me.scHolizonal, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.scHolizonal.ResumeLayout(False)
+        Me.scHorizontal.Panel1.ResumeLayout(False)
+        Me.scHorizontal.Panel2.ResumeLayout(False)
+        CType(Me.scHorizontal, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.scHorizontal.ResumeLayout(False)
         Me.panel3.ResumeLayout(False)
         Me.tc.ResumeLayout(False)
         Me.tpBasicInfo.ResumeLayout(False)
@@ -622,14 +622,14 @@ Partial Class MainForm
     Private WithEvents contextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents pnlTop As System.Windows.Forms.Panel
     Private WithEvents scVertical As System.Windows.Forms.SplitContainer
-    Private WithEvents scHolizonal As System.Windows.Forms.SplitContainer
+    Private WithEvents scHorizontal As System.Windows.Forms.SplitContainer
     Friend WithEvents tvNodes As System.Windows.Forms.TreeView
     Friend WithEvents tc As System.Windows.Forms.TabControl
     Private WithEvents tpBasicInfo As System.Windows.Forms.TabPage
     Private WithEvents tpFile As System.Windows.Forms.TabPage
     Private WithEvents tpView As System.Windows.Forms.TabPage
     Private WithEvents tpConnector As System.Windows.Forms.TabPage
-    Friend WithEvents tmrScroll2 As System.Windows.Forms.Timer
+    Friend WithEvents tmrEdgeScroll As System.Windows.Forms.Timer
     Private WithEvents btnPalette As System.Windows.Forms.Button
     Private WithEvents tsmiNew As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents tsmiOpen As System.Windows.Forms.ToolStripMenuItem

@@ -57,8 +57,8 @@ Partial Public Class MainForm
 
     Private m_isEditingGrid As Boolean
     Private m_mouseMoved As Boolean
-    Private m_selectX As Integer
-    Private m_selectY As Integer
+    Private m_pressX As Integer
+    Private m_pressY As Integer
 
     Private m_tabSwitcher As TabSwitcher
     Private m_tabView As TabGroup
@@ -85,7 +85,7 @@ Partial Public Class MainForm
     Private m_resizeTool As ResizeTool = ResizeTool.Instance
 
     ''' <summary>
-    ''' These are candidate lists for DrawingObject, and they are cleared whenever the view changes.
+    ''' These are candidate lists for ElementAt, and they are cleared whenever the view changes.
     ''' </summary>
     Private m_nodeList As New ArrayList
     Private m_connectorList As New ArrayList
@@ -213,7 +213,7 @@ Partial Public Class MainForm
                 Me.dgvConnector.Item(1, 0).Value = conn.StartEnd.IsFilled
                 Me.dgvConnector.Item(1, 1).Value = conn.EndEnd.IsFilled
 
-                If DirectCast(conn, Link).Visible Then
+                If conn.Visible Then
                     Me.dgvConnector.Item(1, 0).Style.BackColor = Color.White
                     Me.dgvConnector.Item(1, 1).Style.BackColor = Color.White
                     Me.dgvConnector.Item(1, 0).ReadOnly = False
@@ -388,7 +388,7 @@ Partial Public Class MainForm
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint, True)
 
         '最初のビュー
-        Dim createView As UndoableCommand = New CreateViewCommand("新規ビュー1", 2560, 2048)
+        Dim createView As UndoableCommand = New CreateViewCommand("新規ビュー1", Brilenex.Container.View.DefaultWidth, Brilenex.Container.View.DefaultHeight)
         ' The first view is created through a command, and the stacks are then cleared. That view
         ' is not undoable and HasChanges starts False.
         createView.Execute()
@@ -404,10 +404,9 @@ Partial Public Class MainForm
         Me.tvNodes.ImageList = ObjectRegistry.BuildImageList(IconSize.Small)
         Me.tvNodes.ImageList.Images.Add(nodeIcon)
 
-        ' The tab indices follow the designer's order: 0 basic info, 1 file, 2 connector, 3 view.
-        Me.m_tabView = New TabGroup(New TabPage() {Me.tc.TabPages(3)})
-        Me.m_tabBasic = New TabGroup(New TabPage() {Me.tc.TabPages(0)})
-        Me.m_tabConnector = New TabGroup(New TabPage() {Me.tc.TabPages(2)})
+        Me.m_tabView = New TabGroup(New TabPage() {Me.tpView})
+        Me.m_tabBasic = New TabGroup(New TabPage() {Me.tpBasicInfo})
+        Me.m_tabConnector = New TabGroup(New TabPage() {Me.tpConnector})
 
         Me.m_tabSwitcher = New TabSwitcher(Me.tc, New TabGroup() {Me.m_tabBasic, Me.m_tabConnector})
 
@@ -522,14 +521,14 @@ Partial Public Class MainForm
                                                      New KeyValuePair(Of String, DisplayMode)("表示名２", DisplayMode.Name2), _
                                                      New KeyValuePair(Of String, DisplayMode)("表示名１＋表示名２", DisplayMode.Name1And2)}
 
-        Dim nnikCell As New DataGridViewComboBoxCell()
-        nnikCell.DataSource = pairs
-        nnikCell.ValueMember = "Value"
-        nnikCell.DisplayMember = "Key"
-        nnikCell.Value = DisplayMode.Name1
+        Dim displayModeCell As New DataGridViewComboBoxCell()
+        displayModeCell.DataSource = pairs
+        displayModeCell.ValueMember = "Value"
+        displayModeCell.DisplayMember = "Key"
+        displayModeCell.Value = DisplayMode.Name1
 
         Me.dgvView.Rows(1).Cells(0).Value = "名称表示方法"
-        Me.dgvView.Rows(1).Cells(1) = nnikCell
+        Me.dgvView.Rows(1).Cells(1) = displayModeCell
         Me.dgvView.Rows(1).Resizable = DataGridViewTriState.[False]
 
         Me.dgvConnector.RowHeadersVisible = False
@@ -599,8 +598,8 @@ Partial Public Class MainForm
         If Not Me.pb.Focus() Then Me.pb.Focus()
         m_mouseMoved = False
 
-        m_selectX = e.X
-        m_selectY = e.Y
+        m_pressX = e.X
+        m_pressY = e.Y
 
         'ノードの展開中
         If ExpandConfirmDialog.IsExpandEditing Then
@@ -608,7 +607,7 @@ Partial Public Class MainForm
             ExpandConfirmDialog.ExpandTarget.Highlighted = False
 
             '操作されたのは対象？
-            Dim target As DiagramElement = DrawingObject(CoordinateChangeFromFormToSpace(e.X, e.Y))
+            Dim target As DiagramElement = ElementAt(CoordinateChangeFromFormToSpace(e.X, e.Y))
             If TypeOf target Is ConnectorNodeBase AndAlso ExpandConfirmDialog.ExpandTarget IsNot target OrElse Not TypeOf target Is ConnectorNodeBase Then
                 Dim dialogResult As DialogResult = MessageBox.Show("処理を中止しますか？", "ノードの展開", _
                                                                    MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -639,7 +638,7 @@ Partial Public Class MainForm
         ElseIf m_resizeTool.HitTestHandle(New Point(e.X, e.Y)) Is Nothing Then
 
             'マウスにより選択されているオブジェクト
-            Dim hit As DiagramElement = DrawingObject(CoordinateChangeFromFormToSpace(e.X, e.Y))
+            Dim hit As DiagramElement = ElementAt(CoordinateChangeFromFormToSpace(e.X, e.Y))
 
             ' While an import range is being chosen, hits are ignored, so a plain press pans
             ' instead of selecting.
@@ -694,8 +693,8 @@ Partial Public Class MainForm
         ' press point. With the press at (100, 100), (103, 100) is still a click and (104, 100) is
         ' a move.
         If m_currentTool Is m_panTool AndAlso Not m_mouseMoved Then
-            If e.X < m_selectX - MoveTolerance OrElse m_selectX + MoveTolerance < e.X OrElse _
-               e.Y < m_selectY - MoveTolerance OrElse m_selectY + MoveTolerance < e.Y Then
+            If e.X < m_pressX - MoveTolerance OrElse m_pressX + MoveTolerance < e.X OrElse _
+               e.Y < m_pressY - MoveTolerance OrElse m_pressY + MoveTolerance < e.Y Then
                 m_mouseMoved = True
             End If
         End If
@@ -724,11 +723,11 @@ Partial Public Class MainForm
                 End If
 
                 If m_scrollDirection <> AnchorSide.None Then
-                    Me.tmrScroll2.Start()
+                    Me.tmrEdgeScroll.Start()
                     Exit Sub
                 End If
 
-                Me.tmrScroll2.Stop()
+                Me.tmrEdgeScroll.Stop()
 
             End If
 
@@ -767,7 +766,7 @@ Partial Public Class MainForm
 
             End If
 
-            Dim obj As DiagramElement = DrawingObject(CoordinateChangeFromFormToSpace(e.X, e.Y))
+            Dim obj As DiagramElement = ElementAt(CoordinateChangeFromFormToSpace(e.X, e.Y))
 
             If obj IsNot Nothing Then
 
@@ -810,7 +809,7 @@ Partial Public Class MainForm
                 SelectItem(Nothing, False)
             End If
 
-            Me.tmrScroll2.Stop()
+            Me.tmrEdgeScroll.Stop()
             m_currentTool.MouseUp()
 
         End If
@@ -861,9 +860,9 @@ Partial Public Class MainForm
             ' A double click on a node toggles it: an attached node is collapsed, any other is
             ' expanded.
             If n.IsAttached Then
-                closeExpand(n)
+                CollapseNode(n)
             Else
-                expand(n)
+                ExpandNode(n)
             End If
 
         ElseIf TypeOf item Is Connector Then
@@ -874,12 +873,12 @@ Partial Public Class MainForm
             ' click on the line only selects it.
             Select Case conn.HitSegment
                 Case ConnectorArrowKind.StartPoint
-                    If DirectCast(conn, Link).Visible Then
+                    If conn.Visible Then
                         changeArrowOfConnector(conn, True, Not conn.StartEnd.IsFilled)
                     End If
 
                 Case ConnectorArrowKind.EndPoint
-                    If DirectCast(conn, Link).Visible Then
+                    If conn.Visible Then
                         changeArrowOfConnector(conn, False, Not conn.EndEnd.IsFilled)
                     End If
 
@@ -941,41 +940,41 @@ Partial Public Class MainForm
     ''' wide, leftward scrolling stops once OffsetX exceeds 414. Rightward scrolling stops once
     ''' OffsetX is below -2146.
     ''' </summary>
-    Private Sub tmrScroll2_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrScroll2.Tick
+    Private Sub tmrEdgeScroll_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrEdgeScroll.Tick
 
         Dim dirX As Integer = 0
         Dim dirY As Integer = 0
-        Dim sgCorner1 As Single = CurrentView.Transform.OffsetX
-        Dim sgCorner2 As Single = CurrentView.Transform.OffsetY
+        Dim offsetX As Single = CurrentView.Transform.OffsetX
+        Dim offsetY As Single = CurrentView.Transform.OffsetY
 
-        Dim sgCorner3 As Single = ToPixels(CurrentView.Width)
-        Dim sgCorner4 As Single = ToPixels(CurrentView.Height)
+        Dim viewWidth As Single = ToPixels(CurrentView.Width)
+        Dim viewHeight As Single = ToPixels(CurrentView.Height)
 
         If m_scrollDirection = AnchorSide.Left Then
             dirX = 40
             dirY = 0
-            If Me.CanvasHalfWidth < sgCorner1 Then
+            If Me.CanvasHalfWidth < offsetX Then
                 dirX = 0
             End If
 
         ElseIf m_scrollDirection = AnchorSide.Right Then
             dirX = -40
             dirY = 0
-            If sgCorner3 - Me.CanvasHalfWidth < -1.0F * sgCorner1 Then
+            If viewWidth - Me.CanvasHalfWidth < -1.0F * offsetX Then
                 dirX = 0
             End If
 
         ElseIf m_scrollDirection = AnchorSide.Top Then
             dirX = 0
             dirY = 40
-            If Me.CanvasHalfHeight < sgCorner2 Then
+            If Me.CanvasHalfHeight < offsetY Then
                 dirY = 0
             End If
 
         ElseIf m_scrollDirection = AnchorSide.Bottom Then
             dirX = 0
             dirY = -40
-            If sgCorner4 - Me.CanvasHalfHeight < -1.0F * sgCorner2 Then
+            If viewHeight - Me.CanvasHalfHeight < -1.0F * offsetY Then
                 dirY = 0
             End If
 
@@ -1171,7 +1170,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 座標を８の格子に丸める
     ''' </summary>
-    Public Function PointConvertDgit(ByVal x As Single, ByVal y As Single) As Point
+    Public Function SnapToGrid(ByVal x As Single, ByVal y As Single) As Point
 
         ' The value rounds up to the next line only when the remainder is above half a cell. x =
         ' 12 gives 8, and x = 13 gives 16.
@@ -1197,14 +1196,14 @@ Partial Public Class MainForm
     ''' <param name="y"></param>
     ''' <param name="originX">グリッドの原点</param>
     ''' <param name="originY">グリッドの原点</param>
-    Public Function PointConvertDgit(ByVal x As Single, ByVal y As Single, ByVal originX As Single, ByVal originY As Single) As Point
+    Public Function SnapToGrid(ByVal x As Single, ByVal y As Single, ByVal originX As Single, ByVal originY As Single) As Point
 
         ' The origin is first snapped to the 8 grid, then the point is snapped to 16 steps from
         ' it. With origin (13, 5) the origin becomes (16, 8). Then x = 50 gives px 34, which is 2
         ' cells with remainder 2, so 16 + 32 = 48.
         Dim size As Integer = 16
 
-        Dim origin As Point = PointConvertDgit(originX, originY)
+        Dim origin As Point = SnapToGrid(originX, originY)
 
         Dim px As Integer = CInt(Fix(x - origin.X))
         Dim py As Integer = CInt(Fix(y - origin.Y))
@@ -1230,7 +1229,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 座標にある図形を返す
     ''' </summary>
-    Public Function DrawingObject(ByVal x As Integer, ByVal y As Integer) As DiagramElement
+    Public Function ElementAt(ByVal x As Integer, ByVal y As Integer) As DiagramElement
 
         ' Only elements already in HitNodes or HitConnectors can be found, and nodes are tested
         ' before connectors. The first match wins, and empty lists give Nothing.
@@ -1255,8 +1254,8 @@ Partial Public Class MainForm
         Return obj
     End Function
 
-    Public Function DrawingObject(ByVal p As Point) As DiagramElement
-        Return DrawingObject(p.X, p.Y)
+    Public Function ElementAt(ByVal p As Point) As DiagramElement
+        Return ElementAt(p.X, p.Y)
     End Function
 
     ''' <summary>
@@ -1265,7 +1264,7 @@ Partial Public Class MainForm
     Public Function SelectAt(ByVal x As Integer, ByVal y As Integer, ByVal append As Boolean) As DiagramElement
 
         Dim obj As DiagramElement = Nothing
-        obj = DrawingObject(x, y)
+        obj = ElementAt(x, y)
 
         If obj Is Nothing Then
             Return Nothing
@@ -1312,8 +1311,8 @@ Partial Public Class MainForm
         Dim found As Boolean = False
 
         For Each port As ConnectorNodeBase In CurrentView.Ports
-            If DirectCast(port, DiagramElement).Enabled AndAlso rect.Contains(port.Bounds) Then
-                DirectCast(port, DiagramElement).Selected = True
+            If port.Enabled AndAlso rect.Contains(port.Bounds) Then
+                port.Selected = True
                 found = True
             End If
         Next
@@ -1339,7 +1338,7 @@ Partial Public Class MainForm
         Dim count As Integer = 0
 
         For Each port As ConnectorNodeBase In CurrentView.Ports
-            If TypeOf port Is ImageObject AndAlso DirectCast(port, DiagramElement).Selected Then
+            If TypeOf port Is ImageObject AndAlso port.Selected Then
                 count += 1
                 If 2 <= count Then
                     MultipleNodesSelected = True
@@ -1439,7 +1438,7 @@ Partial Public Class MainForm
             Dim p As Point = pb.PointToClient(New Point(e.X, e.Y))
             p = CoordinateChangeFromFormToSpace(p)
 
-            Dim snapped As Point = PointConvertDgit(CSng(p.X), CSng(p.Y))
+            Dim snapped As Point = SnapToGrid(CSng(p.X), CSng(p.Y))
 
             ' The node is added before the checks below run. When it is rejected, it is removed
             ' from the view and the tree, and from the registry when this drop created it there,
@@ -1977,7 +1976,7 @@ Partial Public Class MainForm
 
             SelectItem(n, False)
             SelectItem(n, False)
-            m_panTool.ApplyTransform(n)
+            m_panTool.CenterOn(n)
 
             pb.Invalidate()
         End If
@@ -1992,18 +1991,18 @@ Partial Public Class MainForm
                 Case Keys.Escape
                     SelectItem(Nothing, False)
                 Case Keys.Delete
-                    deleteNodeBase()
+                    DeleteFromView()
             End Select
 
         ElseIf e.Control AndAlso e.Shift Then
             If e.KeyCode = Keys.C Then
-                copyvalue()
+                CopyDisplayName2()
             End If
 
         ElseIf e.Control Then
             Select Case e.KeyCode
                 Case Keys.C
-                    copyName()
+                    CopyDisplayName1()
                 Case Keys.K
                     AddConnector()
             End Select
@@ -2019,7 +2018,7 @@ Partial Public Class MainForm
                     End If
                 Next
                 If deletable Then
-                    completeDeleteNode()
+                    DeleteCompletely()
                 Else
                     MessageBox.Show("他のビューにノードが存在しているため、完全に削除することができません。", "オブジェクトの削除", _
                                     MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -2225,7 +2224,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 変更があれば保存を確認する。キャンセルされた場合はTrueを返す。
     ''' </summary>
-    Private Function IsSaveToFiles() As Boolean
+    Private Function IsSaveCancelled() As Boolean
 
         ' It returns True for Cancel, or for Yes when no save happened. No discards the changes,
         ' and Yes saves to the current file or asks for a name.
@@ -2261,7 +2260,7 @@ Partial Public Class MainForm
 
     Private Sub tsmiOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiOpen.Click
 
-        If IsSaveToFiles() Then
+        If IsSaveCancelled() Then
             Exit Sub
         End If
 
@@ -2312,24 +2311,24 @@ Partial Public Class MainForm
         End If
 
         Dim succeedShowDialog As Boolean = False
-        Dim g_Error_Text As String = ""
+        Dim errorMessage As String = ""
 
         Dim batch As New CommandBatch()
         Dim increaseCount As Integer
 
-        Dim impt As New SymbolImportForm(importFilePath, _
+        Dim importForm As New SymbolImportForm(importFilePath, _
                                          False, batch, _
-                                         succeedShowDialog, g_Error_Text, increaseCount)
+                                         succeedShowDialog, errorMessage, increaseCount)
 
         If Not succeedShowDialog Then
-            MessageBox.Show(g_Error_Text, "オブジェクトのインポート", _
+            MessageBox.Show(errorMessage, "オブジェクトのインポート", _
                         MessageBoxButtons.OK, MessageBoxIcon.Information)
         ElseIf 99999 < ObjectRegistry.Current.CountAll() + increaseCount Then
             MessageBox.Show("インポートしようとしているオブジェクトの数が多すぎます。" + vbLf + _
             "オブジェクトの最大" + 99999.ToString() + "個まで登録することができます。", "オブジェクトのインポート", _
                        MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Else
-            If impt.ShowDialog() = DialogResult.OK Then UndoManager.Execute(batch)
+            If importForm.ShowDialog() = DialogResult.OK Then UndoManager.Execute(batch)
         End If
 
         pb.Invalidate()
@@ -2358,7 +2357,7 @@ Partial Public Class MainForm
 
         Dim ok As Boolean = True
         Dim success As Boolean = True
-        Dim g_Error_Text As String = ""
+        Dim errorMessage As String = ""
         Dim dialogRes As System.Windows.Forms.DialogResult = System.Windows.Forms.DialogResult.OK
 
         Dim batch As New CommandBatch()
@@ -2397,10 +2396,10 @@ Partial Public Class MainForm
                         Exit Sub
                     End If
 
-                    Dim impt As New SymbolImportForm(DiagramLoader._pendingFiles, True, batch, _
-                                                     success, g_Error_Text)
+                    Dim importForm As New SymbolImportForm(DiagramLoader.UnregisteredNames, True, batch, _
+                                                     success, errorMessage)
 
-                    dialogRes = impt.ShowDialog()
+                    dialogRes = importForm.ShowDialog()
 
                 Else
                     ' Declining to register stops the import without a message.
@@ -2427,7 +2426,7 @@ Partial Public Class MainForm
                             tssExplain.Text = "シフトキーを押したままドラッグし、ノードをインポートする範囲を指定してください。"
                         End If
                     Else
-                        MessageBox.Show(g_Error_Text, "ノードのインポート", _
+                        MessageBox.Show(errorMessage, "ノードのインポート", _
                         MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
                 End If
@@ -2446,7 +2445,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub tsmiNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiNew.Click
 
-        If IsSaveToFiles() Then
+        If IsSaveCancelled() Then
             Exit Sub
         End If
 
@@ -2465,7 +2464,7 @@ Partial Public Class MainForm
         ObjectRegistry.ResetCurrent()
 
         'ビューを作成
-        Dim createView As UndoableCommand = New CreateViewCommand("新規ビュー1", 2560, 2048)
+        Dim createView As UndoableCommand = New CreateViewCommand("新規ビュー1", Brilenex.Container.View.DefaultWidth, Brilenex.Container.View.DefaultHeight)
         createView.Execute()
         UndoManager.Clear()
 
@@ -2575,16 +2574,16 @@ Partial Public Class MainForm
         Dim oldViews As ViewCollection = ViewCollection.Current
         Try
             Using fs As New FileStream(filePath, FileMode.Open)
-                Using wr As BinaryReader = New BinaryReader(fs)
-                    ObjectRegistry.Load(wr)
-                    ViewCollection.Load(wr)
+                Using reader As BinaryReader = New BinaryReader(fs)
+                    ObjectRegistry.Load(reader)
+                    ViewCollection.Load(reader)
 
                     ' The version string is skipped, and the last string names the view to show.
-                    wr.ReadString()
-                    Dim viewName As String = wr.ReadString()
+                    reader.ReadString()
+                    Dim viewName As String = reader.ReadString()
                     Me.CurrentView = ViewCollection.Current.FindView(viewName)
 
-                    wr.Close()
+                    reader.Close()
                 End Using
                 fs.Close()
             End Using
@@ -2653,7 +2652,7 @@ Partial Public Class MainForm
         Me.tsmiDeleteConnector.Visible = False
 
         '右クリックされた座標にある図形により、表示するメニューを選択する。
-        Dim obj As DiagramElement = DrawingObject(CoordinateChangeFromFormToSpace(m_contextMenuPoint))
+        Dim obj As DiagramElement = ElementAt(CoordinateChangeFromFormToSpace(m_contextMenuPoint))
         If obj IsNot Nothing Then
 
             If TypeOf obj Is ImageObject Then
@@ -2726,11 +2725,11 @@ Partial Public Class MainForm
 
         ' The element is looked up again at the point where the menu was opened. If no node is
         ' there now, nothing happens.
-        Dim o As DiagramElement = DrawingObject(CoordinateChangeFromFormToSpace(m_contextMenuPoint))
+        Dim o As DiagramElement = ElementAt(CoordinateChangeFromFormToSpace(m_contextMenuPoint))
 
         If TypeOf o Is ImageObject Then
             Dim cmp As ImageObject = TryCast(o, ImageObject)
-            expand(cmp)
+            ExpandNode(cmp)
         End If
 
         pb.Invalidate()
@@ -2739,17 +2738,17 @@ Partial Public Class MainForm
 
     Private Sub miCollapse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miCollapse.Click
 
-        Dim o As DiagramElement = DrawingObject(CoordinateChangeFromFormToSpace(m_contextMenuPoint))
+        Dim o As DiagramElement = ElementAt(CoordinateChangeFromFormToSpace(m_contextMenuPoint))
 
         If TypeOf o Is ImageObject Then
-            closeExpand(DirectCast(o, ImageObject))
+            CollapseNode(DirectCast(o, ImageObject))
         End If
 
         pb.Invalidate()
 
     End Sub
 
-    Private Sub expand(ByVal n As ImageObject)
+    Private Sub ExpandNode(ByVal n As ImageObject)
 
         ' CheckSpace may decline, and Declined is reset after every call. If expand editing
         ' starts, the command waits on PendingCommands instead of being recorded now.
@@ -2771,7 +2770,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub closeExpand(ByVal n As ImageObject)
+    Private Sub CollapseNode(ByVal n As ImageObject)
 
         Dim command As ObjectExpandCommand = New ObjectExpandCommand(n.Name, False)
         command.Apply()
@@ -2780,19 +2779,19 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub tsmiCopyDisplayName1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiCopyDisplayName1.Click
-        copyName()
+        CopyDisplayName1()
     End Sub
 
     Private Sub tsmiCopyDisplayName2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiCopyDisplayName2.Click
-        copyvalue()
+        CopyDisplayName2()
     End Sub
 
     Private Sub tsmiDeletePartial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiDeletePartial.Click
-        deleteNodeBase()
+        DeleteFromView()
     End Sub
 
     Private Sub tsmiDeletePerfect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmiDeletePerfect.Click
-        completeDeleteNode()
+        DeleteCompletely()
     End Sub
 
     ''' <summary>
@@ -2811,12 +2810,12 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub tsmiDeleteConnector_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsmiDeleteConnector.Click
-        deleteNodeBase()
+        DeleteFromView()
     End Sub
 
 #Region "クリップボードへコピー"
 
-    Private Sub copyName()
+    Private Sub CopyDisplayName1()
         If TypeOf CurrentView.Selection Is ImageObject Then
 
             Dim n As ImageObject = TryCast(CurrentView.Selection, ImageObject)
@@ -2827,7 +2826,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub copyvalue()
+    Private Sub CopyDisplayName2()
         If TypeOf CurrentView.Selection Is ImageObject Then
 
             Dim n As ImageObject = TryCast(CurrentView.Selection, ImageObject)
@@ -2842,7 +2841,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 選択されている図形を現在のビューから削除する。
     ''' </summary>
-    Private Sub deleteNodeBase()
+    Private Sub DeleteFromView()
 
         ' The selection is cleared before recording, because the deleted elements must not stay
         ' selected.
@@ -2862,7 +2861,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 選択されている図形を完全に削除する。
     ''' </summary>
-    Private Sub completeDeleteNode()
+    Private Sub DeleteCompletely()
 
         ' Names are gathered before the command is built. Node removal and symbol removal then
         ' share one command, so a single undo restores both.
@@ -2958,7 +2957,7 @@ Partial Public Class MainForm
 
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' The form stays open when the save prompt is cancelled.
-        If IsSaveToFiles() Then
+        If IsSaveCancelled() Then
             e.Cancel = True
         End If
     End Sub

@@ -36,7 +36,7 @@ Namespace App.Commands
         ''' Centers the view on n. Example: canvas 800 wide, scale 2, CenterX 300 gives translate
         ''' -100. The translation is in diagram units, and the screen x is 2*(300-100) = 400.
         ''' </summary>
-        Public Sub ApplyTransform(ByVal n As ConnectorNodeBase)
+        Public Sub CenterOn(ByVal n As ConnectorNodeBase)
             MainForm.Instance.CurrentView.Transform.Reset()
 
             Dim centerX As Single = -1 * (n.CenterX - MainForm.Instance.CanvasWidth / MainForm.Instance.CurrentView.Zoom / 2)

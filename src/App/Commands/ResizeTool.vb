@@ -9,7 +9,6 @@ Namespace App.Commands
 Public Class ResizeTool
 	Implements Tool
 
-	' オブジェクト
 	Public Shared _instance As New ResizeTool()
 
 	Public Shared ReadOnly Property Instance() As ResizeTool
@@ -151,7 +150,7 @@ Public Class ResizeTool
 		If Not selected Then Exit Sub
 
 		Dim ptMouseMove As Point = MainForm.Instance.CoordinateChangeFromFormToSpace(x, y)
-		ptMouseMove = MainForm.Instance.PointConvertDgit(CSng(ptMouseMove.X), CSng(ptMouseMove.Y), Me._startX, Me._startY)
+		ptMouseMove = MainForm.Instance.SnapToGrid(CSng(ptMouseMove.X), CSng(ptMouseMove.Y), Me._startX, Me._startY)
 
 		' The corner opposite the dragged one stays fixed, and each axis is accepted on its own.
 		' With left 100 and width 200 the right edge is 300: a mouse X of 120 gives width 180 and
@@ -242,25 +241,25 @@ Public Class ResizeTool
 		' 位置の補正
 		For i As Integer = MainForm.Instance.HitNodes.Count - 1 To 0 Step -1
 			If TypeOf MainForm.Instance.HitNodes.Item(i) Is LabelShape Then
-				Dim win As LabelShape = CType(MainForm.Instance.HitNodes.Item(i), LabelShape)
-				CType(MainForm.Instance.HitNodes.Item(i), DiagramElement).Paint(MainForm.Instance.BackBufferGraphicsProperty, False)
-				If win.Enabled Then
+				Dim label As LabelShape = CType(MainForm.Instance.HitNodes.Item(i), LabelShape)
+				label.Paint(MainForm.Instance.BackBufferGraphicsProperty, False)
+				If label.Enabled Then
 					' Enabled labels that stray outside the area are pulled back with a 10 unit
 					' margin. With view height 600 and height 40, a label past the bottom gets CenterY
 					' 570.
 					Dim diff As Single = 10
-					If Not MainForm.Instance.CurrentView.Bounds.Contains(win.Bounds) Then
-						If MainForm.Instance.CurrentView.Height < win.Bottom Then
-							win.CenterY = MainForm.Instance.CurrentView.Height - win.Height / 2 - diff
+					If Not MainForm.Instance.CurrentView.Bounds.Contains(label.Bounds) Then
+						If MainForm.Instance.CurrentView.Height < label.Bottom Then
+							label.CenterY = MainForm.Instance.CurrentView.Height - label.Height / 2 - diff
 						End If
-						If MainForm.Instance.CurrentView.Width < win.Right Then
-							win.CenterX = MainForm.Instance.CurrentView.Width - win.Width / 2 - diff
+						If MainForm.Instance.CurrentView.Width < label.Right Then
+							label.CenterX = MainForm.Instance.CurrentView.Width - label.Width / 2 - diff
 						End If
-						If win.Top < 0 Then
-							win.CenterY = win.Height / 2 + diff
+						If label.Top < 0 Then
+							label.CenterY = label.Height / 2 + diff
 						End If
-						If win.Left < 0 Then
-							win.CenterX = win.Width / 2 + diff
+						If label.Left < 0 Then
+							label.CenterX = label.Width / 2 + diff
 						End If
 					End If
 				End If
@@ -280,7 +279,7 @@ Public Class ResizeTool
 		MainForm.Instance.BackBufferGraphicsProperty.FillRectangle(Brushes.White, 0.0F, 0.0F, wid, hei)
 		MainForm.Instance.BackBufferGraphicsProperty.DrawRectangle(Pens.Black, 0.0F, 0.0F, wid, hei)
 
-		' テキスト
+		' コネクタ
 		For i As Integer = MainForm.Instance.HitConnectors.Count - 1 To 0 Step -1
 			CType(MainForm.Instance.HitConnectors.Item(i), Link).Paint(MainForm.Instance.BackBufferGraphicsProperty, False)
 		Next
@@ -446,24 +445,24 @@ Public Class ResizeTool
 	''' Members.
 	''' </summary>
 	Private Function CanPlace(ByVal o As ImageObject, ByVal area As RectangleF) As Boolean
-		Dim isCalcel As Boolean = True
+		Dim fits As Boolean = True
 
 		' 移動先に図形していれば移動できない
-		For Each o2 As ImageObject In MainForm.Instance.CurrentView.Nodes.Values
+		For Each other As ImageObject In MainForm.Instance.CurrentView.Nodes.Values
 
 			' 自分自身はスキップ
-			If o2.IsDetached Then Continue For
-			If o2.Members Is o.Members Then Continue For
+			If other.IsDetached Then Continue For
+			If other.Members Is o.Members Then Continue For
 
-			If area.IntersectsWith(o2.Bounds) AndAlso Not area.Contains(o2.Bounds) Then
-				If Not o2.Bounds.Contains(area) Then
-					isCalcel = False
+			If area.IntersectsWith(other.Bounds) AndAlso Not area.Contains(other.Bounds) Then
+				If Not other.Bounds.Contains(area) Then
+					fits = False
 					Exit For
 				End If
 			End If
 		Next
 
-		Return isCalcel
+		Return fits
 	End Function
 End Class
 

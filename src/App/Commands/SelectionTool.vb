@@ -11,7 +11,7 @@ Namespace App.Commands
         Private baseX, baseY As Integer
         Private deltaX, deltaY As Single
         Private firstMove As Boolean
-        Private cc As MoveCommand
+        Private moveCommand As MoveCommand
 
         Public Shared ReadOnly Property Instance() As SelectionTool
             Get
@@ -51,7 +51,7 @@ Namespace App.Commands
             ' them.
             CollectVisibleItems()
             firstMove = True
-            cc = New MoveCommand()
+            moveCommand = New MoveCommand()
         End Sub
 
         'ドラッグ中
@@ -62,7 +62,7 @@ Namespace App.Commands
             ' scrollX is 70, and OffsetX is -70+20 = -50, the negative of the distance moved.
             Dim dotX As Single = v.X + deltaX
             Dim dotY As Single = v.Y + deltaY
-            Dim raw As Point = MainForm.Instance.PointConvertDgit(dotX, dotY)
+            Dim raw As Point = MainForm.Instance.SnapToGrid(dotX, dotY)
 
             Dim scrollX As Single = raw.X - baseX
             Dim scrollY As Single = raw.Y - baseY
@@ -103,23 +103,23 @@ Namespace App.Commands
             If IsValidPlacement() Then
                 For Each n As ConnectorNodeBase In MainForm.Instance.CurrentView.SelectedItems
                     If TypeOf (n) Is ImageObject Then
-                        cc.AddMove(TryCast(n, ImageObject).Name, False, BoundedShape.OffsetX, BoundedShape.OffsetY)
+                        moveCommand.AddMove(TryCast(n, ImageObject).Name, False, BoundedShape.OffsetX, BoundedShape.OffsetY)
                     ElseIf TypeOf (n) Is LabelShape Then
                         ' Labels are recorded under their node's name, with isLabel True.
-                        cc.AddMove(TryCast(n, LabelShape).CurrentNode.Name, True, BoundedShape.OffsetX, BoundedShape.OffsetY)
+                        moveCommand.AddMove(TryCast(n, LabelShape).CurrentNode.Name, True, BoundedShape.OffsetX, BoundedShape.OffsetY)
                     End If
                 Next
-                cc.Apply()
+                moveCommand.Apply()
 
                 ' While IsExpandEditing is set, this move joins PendingCommands and runs as one undo unit
                 ' with it. The flag is cleared, so only one move joins.
                 If ExpandConfirmDialog.IsExpandEditing Then
                     ExpandConfirmDialog.IsExpandEditing = False
-                    ExpandConfirmDialog.PendingCommands.Push(cc)
+                    ExpandConfirmDialog.PendingCommands.Push(moveCommand)
                     UndoManager.Execute(ExpandConfirmDialog.PendingCommands)
                     MainForm.Instance.SetStatusText("")
                 Else
-                    UndoManager.Execute(cc)
+                    UndoManager.Execute(moveCommand)
                 End If
             End If
 

@@ -20,11 +20,11 @@ Namespace App.Commands
             Me.InitializeComponent()
 
             isValid = True
-            Dim allRegistered As Boolean = True
+            Dim exists As Boolean = True
             newCount = 0
             Me._importBatch = batch
 
-            Dim rows As New List(Of String())
+            Dim objList As New List(Of String())
 
             ' Only IOException is caught; any other exception leaves the constructor.
             Try
@@ -35,15 +35,15 @@ Namespace App.Commands
                     Dim ec As System.Text.Encoding = App.Files.EncodingDetector.DetectEncoding(fs)
 
                     Using sr As New System.IO.StreamReader(fs, ec)
-                        Dim line As String = sr.ReadLine()
+                        Dim l As String = sr.ReadLine()
                         ' A title line is skipped, so it is neither checked nor imported.
-                        If hasTitle Then line = sr.ReadLine()
+                        If hasTitle Then l = sr.ReadLine()
 
 
-                        While line IsNot Nothing
+                        While l IsNot Nothing
                             '取り込み対象ファイルのデータ取得
 
-                            Dim fields() As String = line.Split(","c)
+                            Dim fields() As String = l.Split(","c)
 
 
                             ' Plain Split with no quoting: a field containing a comma gives more
@@ -54,15 +54,15 @@ Namespace App.Commands
                             End If
 
                             If Brilenex.Container.ObjectRegistry.Current.FindObjectByName(fields(0)) Is Nothing Then
-                                allRegistered = False
+                                exists = False
 
                                 newCount = newCount + 1
                             End If
 
 
-                            rows.Add(fields)
+                            objList.Add(fields)
 
-                            line = sr.ReadLine()
+                            l = sr.ReadLine()
                         End While
 
                         sr.Close()
@@ -88,9 +88,9 @@ Namespace App.Commands
 
 
 
-            ' allRegistered stays True only if every row is already in the registry. An empty file also
+            ' exists stays True only if every row is already in the registry. An empty file also
             ' ends here and is reported as already imported.
-            If allRegistered Then
+            If exists Then
                 message = "既に取り込まれています。"
                 isValid = False
 
@@ -101,7 +101,7 @@ Namespace App.Commands
 
             ' _importRows is set only on success; after the early exits it stays the empty list
             ' from the field.
-            Me._importRows = rows
+            Me._importRows = objList
 
         End Sub
 
@@ -117,7 +117,7 @@ Namespace App.Commands
 
             Me._importBatch = batch
 
-            Dim rows As New List(Of String())
+            Dim objList As New List(Of String())
 
             For Each objName As String In objNameList
 
@@ -129,11 +129,11 @@ Namespace App.Commands
                 If Not ValidateRow(data, message) Then
                     isValid = False
                 End If
-                rows.Add(data)
+                objList.Add(data)
 
             Next
 
-            Me._importRows = rows
+            Me._importRows = objList
 
         End Sub
 
@@ -234,11 +234,11 @@ Namespace App.Commands
         ''' </summary>
         Private Sub btnRight_Click(sender As Object, e As EventArgs)
 
-            Dim selectedType As SymbolTypeItem = CType(Me.cmbSymbol.SelectedItem, SymbolTypeItem)
+            Dim objType As SymbolTypeItem = CType(Me.cmbSymbol.SelectedItem, SymbolTypeItem)
 
-            For Each row As ImportItem In lbImportObjects.SelectedItems
+            For Each objInfo As ImportItem In lbImportObjects.SelectedItems
 
-                Me.lbAfterRelate.Items.Add(New ImportItem(row.RowValues, selectedType.SymbolType))
+                Me.lbAfterRelate.Items.Add(New ImportItem(objInfo.RowValues, objType.SymbolType))
 
             Next
 
@@ -246,9 +246,9 @@ Namespace App.Commands
             ' from SelectedItems, which would shift the indexes still to be visited.
             For i As Integer = Me.lbImportObjects.SelectedItems.Count - 1 To 0 Step -1
 
-                Dim item As ImportItem = CType(Me.lbImportObjects.SelectedItems(i), ImportItem)
+                Dim objCtl As ImportItem = CType(Me.lbImportObjects.SelectedItems(i), ImportItem)
 
-                Me.lbImportObjects.Items.Remove(item)
+                Me.lbImportObjects.Items.Remove(objCtl)
 
 
             Next
@@ -264,17 +264,17 @@ Namespace App.Commands
 
 
             ' Rows moved back lose their assigned type.
-            For Each row As ImportItem In Me.lbAfterRelate.SelectedItems
+            For Each objInfo As ImportItem In Me.lbAfterRelate.SelectedItems
 
-                Me.lbImportObjects.Items.Add(New ImportItem(row.RowValues, Nothing))
+                Me.lbImportObjects.Items.Add(New ImportItem(objInfo.RowValues, Nothing))
 
             Next
 
             For i As Integer = Me.lbAfterRelate.SelectedItems.Count - 1 To 0 Step -1
 
-                Dim item As ImportItem = CType(Me.lbAfterRelate.SelectedItems(i), ImportItem)
+                Dim objCtl As ImportItem = CType(Me.lbAfterRelate.SelectedItems(i), ImportItem)
 
-                Me.lbAfterRelate.Items.Remove(item)
+                Me.lbAfterRelate.Items.Remove(objCtl)
 
 
             Next

@@ -16,11 +16,11 @@ Public Class SymbolRenameCommand
     ''' Old captions are captured here from the registry entry, so construct the command before the
     ''' symbol changes; undo restores exactly these values.
     ''' </summary>
-    Public Sub New(ByVal strKeyId As String, ByVal inputField1 As String, ByVal inputField2 As String)
-        _key = strKeyId
-        _newName = inputField1
-        _newText = inputField2
-        Dim symbol As SymbolImageData = CType(ObjectRegistry.ObjectTypes(strKeyId), SymbolImageData)
+    Public Sub New(ByVal typeName As String, ByVal newName As String, ByVal newText As String)
+        _key = typeName
+        _newName = newName
+        _newText = newText
+        Dim symbol As SymbolImageData = CType(ObjectRegistry.ObjectTypes(typeName), SymbolImageData)
         _oldName = symbol._currentName
         _oldText = symbol._currentText
     End Sub
@@ -35,9 +35,9 @@ Public Class SymbolRenameCommand
         symbol._currentText = _newText
 
         '表示　2011/7/4
-        Dim wNode_SelectionShapeName As TreeNode = TreeHelper.FindNode(ObjectRegistry.Current.RootNode, _key)
-        If wNode_SelectionShapeName IsNot Nothing Then
-            wNode_SelectionShapeName.Text = _newText
+        Dim typeNode As TreeNode = TreeHelper.FindNode(ObjectRegistry.Current.RootNode, _key)
+        If typeNode IsNot Nothing Then
+            typeNode.Text = _newText
         End If
         SymbolListForm.Instance.RefreshSymbols()
         PaletteForm.Instance.RefreshItems()
@@ -52,9 +52,9 @@ Public Class SymbolRenameCommand
         symbol._currentText = _oldText
 
         '表示　2011/7/4
-        Dim wNode_SelectionShapeName As TreeNode = TreeHelper.FindNode(ObjectRegistry.Current.RootNode, _key)
-        If wNode_SelectionShapeName IsNot Nothing Then
-            wNode_SelectionShapeName.Text = _oldText
+        Dim typeNode As TreeNode = TreeHelper.FindNode(ObjectRegistry.Current.RootNode, _key)
+        If typeNode IsNot Nothing Then
+            typeNode.Text = _oldText
         End If
         SymbolListForm.Instance.RefreshSymbols()
         PaletteForm.Instance.RefreshItems()

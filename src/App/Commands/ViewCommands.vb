@@ -37,13 +37,13 @@ Namespace App.Commands
 
     Public Class CreateViewCommand
         Inherits ViewTransformAction
-        Private _ViewName As String
-        Private _TmpViewId As String
+        Private _title As String
+        Private _createdViewName As String
         Private _Width, _Height As Integer
         Private viewNameSet As Boolean
 
-        Public Sub New(viewName As String, width As Integer, height As Integer)
-            _ViewName = viewName
+        Public Sub New(title As String, width As Integer, height As Integer)
+            _title = title
             _Width = width
             _Height = height
             viewNameSet = True
@@ -58,7 +58,7 @@ Namespace App.Commands
                 MainForm.Instance.CurrentView.ClearSelection()
             End If
 
-            Dim newView As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.CreateView(_ViewName, _Width, _Height)
+            Dim newView As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.CreateView(_title, _Width, _Height)
             MainForm.Instance.CurrentView = newView
             MainForm.Instance.CenterView()
             _currentMatrixElements = MainForm.Instance.CurrentView.Transform.Elements
@@ -66,7 +66,7 @@ Namespace App.Commands
             ' Only the first application stores the view name; later applications still create a
             ' view, and undo removes by the stored name.
             If viewNameSet Then
-                _TmpViewId = newView.Name
+                _createdViewName = newView.Name
                 viewNameSet = False
             End If
 
@@ -75,7 +75,7 @@ Namespace App.Commands
 
         Protected Overrides Sub BuildPreviewTransform()
             ' Afterwards the first remaining view becomes current, or Nothing if none is left.
-            Brilenex.Container.ViewCollection.Current.RemoveView(_TmpViewId)
+            Brilenex.Container.ViewCollection.Current.RemoveView(_createdViewName)
             MainForm.Instance.CurrentView = Brilenex.Container.ViewCollection.Current.First()
             MainForm.Instance.RefreshViewCombo()
         End Sub

@@ -9,13 +9,13 @@ Namespace App.Commands
             Edit = 1
         End Enum
 
-        Private _mode As ViewEditMode
-        Private _view As Brilenex.Container.View
+        Private _DialogType As ViewEditMode
+        Private _EditView As Brilenex.Container.View
 
         Public Sub New(view As Brilenex.Container.View)
             InitializeComponent()
-            _mode = ViewEditMode.Edit
-            _view = view
+            _DialogType = ViewEditMode.Edit
+            _EditView = view
 
             txtViewName.Text = view.Title
             txtWidth.Text = view.Width.ToString
@@ -30,7 +30,7 @@ Namespace App.Commands
             InitializeComponent()
 
             '--追加時はデフォルト値をいれる
-            _mode = ViewEditMode.Create
+            _DialogType = ViewEditMode.Create
 
             Dim nextViewId As Integer = Brilenex.Container.ViewCollection.Current.NextId()
 
@@ -72,24 +72,24 @@ Namespace App.Commands
             End If
 
             ' UndoManager.Execute only records the command, so it is applied here first.
-            If _mode = ViewEditMode.Create Then
+            If _DialogType = ViewEditMode.Create Then
                 Dim addView As UndoableCommand = New CreateViewCommand(txtViewName.Text, Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text))
                 addView.Execute()
 
                 UndoManager.Execute(addView)
             Else
                 Dim fitsInView As Boolean = True
-                Dim oldWidth As Integer = _view.Width
-                Dim oldHeight As Integer = _view.Height
+                Dim oldWidth As Integer = _EditView.Width
+                Dim oldHeight As Integer = _EditView.Height
 
                 ' The new size is set first so Bounds can test it; it is put back if any expanded
                 ' non-link item falls outside.
-                _view.Width = Integer.Parse(txtWidth.Text)
-                _view.Height = Integer.Parse(txtHeight.Text)
+                _EditView.Width = Integer.Parse(txtWidth.Text)
+                _EditView.Height = Integer.Parse(txtHeight.Text)
 
-                For Each node As ConnectorNodeBase In _view.Ports
+                For Each node As ConnectorNodeBase In _EditView.Ports
                     If node.Enabled AndAlso Not TypeOf node Is LabelShape Then
-                        fitsInView = _view.Bounds.Contains(node.Bounds)
+                        fitsInView = _EditView.Bounds.Contains(node.Bounds)
                         If Not fitsInView Then
                             Exit For
                         End If
@@ -97,18 +97,18 @@ Namespace App.Commands
                 Next node
 
                 If Not fitsInView Then
-                    _view.Width = oldWidth
-                    _view.Height = oldHeight
+                    _EditView.Width = oldWidth
+                    _EditView.Height = oldHeight
 
                     MessageBox.Show("いくつかのノードがビューからはみ出ます。", "ビューの編集", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Return
                 End If
 
-                Dim oldName As String = _view.Title
-                ' Title and size are set on _view here, since Execute does not apply the
+                Dim oldName As String = _EditView.Title
+                ' Title and size are set on _EditView here, since Execute does not apply the
                 ' command. Undo and redo later act on MainForm.Instance.CurrentView, not on
-                ' _view.
-                _view.Title = txtViewName.Text
+                ' _EditView.
+                _EditView.Title = txtViewName.Text
 
                 Dim command As ViewEditCommand = New ViewEditCommand(Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text), oldWidth, oldHeight, txtViewName.Text, oldName)
 

@@ -50,8 +50,7 @@ Public MustInherit Class ViewTransformAction
     ''' </summary>
     Public Sub Apply(ByVal isRedo As Boolean)
         ' View のカレントをセットし直す
-        Dim newV As Brilenex.Container.View = Brilenex.Container.ViewCollection.Current.FindView(_containerKey)
-        MainForm.Instance.CurrentView = newV
+        MainForm.Instance.CurrentView = Brilenex.Container.ViewCollection.Current.FindView(_containerKey)
 
         BuildTransform()
 
@@ -96,7 +95,7 @@ Public MustInherit Class ViewTransformAction
         Next
     End Sub
 
-    Public Sub ApplyPreview() Implements UndoableCommand.Undo
+    Public Sub Revert() Implements UndoableCommand.Undo
         Dim targetView As Brilenex.Container.View
         ' For ReloadProjectCommand the current view is left as it is.
         If Not TypeOf Me Is ReloadProjectCommand Then
@@ -107,7 +106,7 @@ Public MustInherit Class ViewTransformAction
         BuildPreviewTransform()
 
         MainForm.Instance.CurrentView.ClearSelection()
-        ' The preview restores the state captured at construction.
+        ' Undo restores the state captured at construction.
         Dim mx As Matrix = New Matrix(_initialMatrixElements(0), _initialMatrixElements(1), _initialMatrixElements(2), _initialMatrixElements(3), _initialMatrixElements(4), _initialMatrixElements(5))
         MainForm.Instance.CurrentView.Transform = mx
         MainForm.Instance.CurrentView.Zoom = _initialZoom
