@@ -31,9 +31,9 @@ Namespace App.Model
         ReadOnly Property IsHidden() As Boolean
         Property Active() As Boolean
         ReadOnly Property HitRegion() As System.Drawing.Region
-        Function ProjectX(ByVal gS As Direction, ByVal sni As Single) As Single
-        Function ProjectY(ByVal gS As Direction, ByVal sni As Single) As Single
-        Function Overlaps(ByVal dr As ConnectorNodeBase) As Boolean
+        Function ProjectX(ByVal diagonal As Direction, ByVal y As Single) As Single
+        Function ProjectY(ByVal diagonal As Direction, ByVal x As Single) As Single
+        Function Overlaps(ByVal other As ConnectorNodeBase) As Boolean
     End Interface
 
     Public Enum AnchorSide

@@ -435,12 +435,12 @@ Public Class ImageObject
 		Return Me._target.HitTest(pt)
 	End Function
 
-	Public Function ProjectX(ByVal direction As Direction, ByVal y As Single) As Single Implements ConnectorNodeBase.ProjectX
-		Return Me._target.ProjectX(direction, y)
+	Public Function ProjectX(ByVal diagonal As Direction, ByVal y As Single) As Single Implements ConnectorNodeBase.ProjectX
+		Return Me._target.ProjectX(diagonal, y)
 	End Function
 
-	Public Function ProjectY(ByVal direction As Direction, ByVal x As Single) As Single Implements ConnectorNodeBase.ProjectY
-		Return Me._target.ProjectY(direction, x)
+	Public Function ProjectY(ByVal diagonal As Direction, ByVal x As Single) As Single Implements ConnectorNodeBase.ProjectY
+		Return Me._target.ProjectY(diagonal, x)
 	End Function
 
 	Public Function Intersects(ByVal targetDraw As ConnectorNodeBase) As Boolean Implements ConnectorNodeBase.Overlaps

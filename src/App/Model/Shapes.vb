@@ -190,7 +190,7 @@ Public MustInherit Class Shape
     Public MustOverride Property Caption() As String Implements DiagramElement.Caption
     Public MustOverride Property Selected() As Boolean Implements DiagramElement.Selected
     Public MustOverride Property Enabled() As Boolean Implements DiagramElement.Enabled
-    Public MustOverride Sub Paint(ByVal p0 As System.Drawing.Graphics, ByVal useDisplay As Boolean) Implements DiagramElement.Paint
+    Public MustOverride Sub Paint(ByVal g As System.Drawing.Graphics, ByVal useDisplay As Boolean) Implements DiagramElement.Paint
     Public MustOverride Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean Implements DiagramElement.HitTest
     Public Sub New()
     End Sub
@@ -198,9 +198,9 @@ Public MustInherit Class Shape
     ''' <summary>
     ''' Returns this shape when the point hits it, otherwise Nothing.
     ''' </summary>
-    Public Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As DiagramElement Implements DiagramElement.ShapeAt
+    Public Function ShapeAt(ByVal pt As System.Drawing.PointF) As DiagramElement Implements DiagramElement.ShapeAt
         Dim rs As DiagramElement = Nothing
-        If HitTest(PtMia) Then rs = Me
+        If HitTest(pt) Then rs = Me
         Return rs
     End Function
 
@@ -447,7 +447,7 @@ Public MustInherit Class BoundedShape
         End Get
     End Property
 
-    Public MustOverride Sub Draw(ByVal p0 As System.Drawing.Graphics, ByVal useDisplay As Boolean)
+    Public MustOverride Sub Draw(ByVal g As System.Drawing.Graphics, ByVal useDisplay As Boolean)
 
     ''' <summary>
     ''' Display bounds grown 5 pixels on each side, so a 40 by 20 shape yields a 50 by 30 region.
@@ -474,35 +474,35 @@ Public MustInherit Class BoundedShape
     End Property
 
     ''' <summary>
-    ''' X of the point at height sni on a diagonal through the center. Positive is the top-left to
+    ''' X of the point at height y on a diagonal through the center. Positive is the top-left to
     ''' bottom-right diagonal, Negative the other. Example: Width 40, Height 20, center (100, 50),
-    ''' sni 60 gives 120 for Positive and 80 for Negative. Height 0 gives infinity or NaN, not an
+    ''' y 60 gives 120 for Positive and 80 for Negative. Height 0 gives infinity or NaN, not an
     ''' exception.
     ''' </summary>
-    Public Function ProjectX(ByVal gS As Direction, ByVal sni As Single) As Single Implements ConnectorNodeBase.ProjectX
+    Public Function ProjectX(ByVal diagonal As Direction, ByVal y As Single) As Single Implements ConnectorNodeBase.ProjectX
         Dim hei As Single = Me.Height
         Dim wid As Single = Me.Width
-        Dim edg As Single = wid / hei
+        Dim slope As Single = wid / hei
         Dim i As Integer = 1
-        If gS = Direction.Negative Then
+        If diagonal = Direction.Negative Then
             i = -1
         End If
-        Return i * edg * sni + Me.CenterX - i * edg * Me.CenterY
+        Return i * slope * y + Me.CenterX - i * slope * Me.CenterY
     End Function
 
     ''' <summary>
-    ''' Y of the point at x = sni on the same diagonals. Example: Width 40, Height 20, center (100,
-    ''' 50), sni 120 gives 60 for Positive and 40 for Negative.
+    ''' Y of the point at x on the same diagonals. Example: Width 40, Height 20, center (100,
+    ''' 50), x 120 gives 60 for Positive and 40 for Negative.
     ''' </summary>
-    Public Function ProjectY(ByVal gS As Direction, ByVal sni As Single) As Single Implements ConnectorNodeBase.ProjectY
+    Public Function ProjectY(ByVal diagonal As Direction, ByVal x As Single) As Single Implements ConnectorNodeBase.ProjectY
         Dim wid As Single = Me.Width
         Dim hei As Single = Me.Height
-        Dim edg As Single = hei / wid
+        Dim slope As Single = hei / wid
         Dim i As Integer = 1
-        If gS = Direction.Negative Then
+        If diagonal = Direction.Negative Then
             i = -1
         End If
-        Return i * edg * sni + Me.CenterY - i * edg * Me.CenterX
+        Return i * slope * x + Me.CenterY - i * slope * Me.CenterX
     End Function
 
     ''' <summary>
@@ -510,12 +510,12 @@ Public MustInherit Class BoundedShape
     ''' use display coordinates. It shadows Shape.ShapeAt, so calls through a Shape reference get
     ''' the element-returning version.
     ''' </summary>
-    Public Overridable Shadows Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As Boolean
+    Public Overridable Shadows Function ShapeAt(ByVal pt As System.Drawing.PointF) As Boolean
         Dim bEx As Boolean = False
-        If Left <= PtMia.X AndAlso _
-            PtMia.X <= Left + Width AndAlso _
-            Top <= PtMia.Y AndAlso _
-            PtMia.Y <= Top + Height Then
+        If Left <= pt.X AndAlso _
+            pt.X <= Left + Width AndAlso _
+            Top <= pt.Y AndAlso _
+            pt.Y <= Top + Height Then
             bEx = True
         End If
         Return bEx
@@ -535,13 +535,13 @@ Public MustInherit Class BoundedShape
     ''' Uses display coordinates. A shape never overlaps itself, and rectangles that only share an
     ''' edge do not count.
     ''' </summary>
-    Public Function Overlaps(ByVal dr As ConnectorNodeBase) As Boolean Implements ConnectorNodeBase.Overlaps
+    Public Function Overlaps(ByVal other As ConnectorNodeBase) As Boolean Implements ConnectorNodeBase.Overlaps
         Dim bEx As Boolean = False
-        If Me Is dr Then
+        If Me Is other Then
             bEx = False
         Else
             Dim r0 As RectangleF = New RectangleF(DisplayLeft, DisplayTop, Width, Height)
-            Dim r1 As RectangleF = New RectangleF(dr.DisplayLeft, dr.DisplayTop, dr.Width, dr.Height)
+            Dim r1 As RectangleF = New RectangleF(other.DisplayLeft, other.DisplayTop, other.Width, other.Height)
             bEx = r0.IntersectsWith(r1)
         End If
         Return bEx
@@ -722,7 +722,7 @@ Public Class ContainerShape
     ''' 192 by 160 frame at (0, 0), point (100, 100) misses, (2, 100) hits the band, and (100, 10)
     ''' hits the tab, which spans 0 to 209 by 0 to 17. Coordinates are truncated first.
     ''' </summary>
-    Public Overrides Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As Boolean
+    Public Overrides Function ShapeAt(ByVal pt As System.Drawing.PointF) As Boolean
         Dim bEx As Boolean = False
         Dim rX0 As RectangleF
         Dim rX1 As RectangleF
@@ -730,9 +730,9 @@ Public Class ContainerShape
         rX0 = New RectangleF(Left - _borderHitWidth, Top - _borderHitWidth, Width + _borderHitWidth * 2, Height + _borderHitWidth * 2)
         rX1 = New RectangleF(Left + _borderHitWidth, Top + _borderHitWidth, Width - _borderHitWidth * 2, Height - _borderHitWidth * 2)
         rA0 = New RectangleF(Left, Top, Width + _tabLength, _tabLength)
-        If rX0.Contains(Fix(PtMia.X), Fix(PtMia.Y)) AndAlso _
-        rX1.Contains(Fix(PtMia.X), Fix(PtMia.Y)) = False OrElse _
-            rA0.Contains(Fix(PtMia.X), Fix(PtMia.Y)) Then
+        If rX0.Contains(Fix(pt.X), Fix(pt.Y)) AndAlso _
+        rX1.Contains(Fix(pt.X), Fix(pt.Y)) = False OrElse _
+            rA0.Contains(Fix(pt.X), Fix(pt.Y)) Then
             bEx = True
         End If
 
@@ -756,23 +756,23 @@ Public Class ContainerShape
     ''' <summary>
     ''' By default a direct child is not counted, and display coordinates are used.
     ''' </summary>
-    Public Function IsInside(ByVal dr As ConnectorNodeBase) As Boolean
-        Return IsInside(dr, False, True)
+    Public Function IsInside(ByVal node As ConnectorNodeBase) As Boolean
+        Return IsInside(node, False, True)
     End Function
 
     ''' <summary>
-    ''' For an attached node whose group is this one, the result is qum alone, with no geometry.
-    ''' Otherwise dr's rectangle must lie wholly within this one, edges included. euA picks display
-    ''' coordinates over model ones.
+    ''' For an attached node whose group is this one, the result is childResult alone, with no
+    ''' geometry. Otherwise node's rectangle must lie wholly within this one, edges included.
+    ''' useDisplay picks display coordinates over model ones.
     ''' </summary>
-    Public Function IsInside(ByVal dr As ConnectorNodeBase, ByVal qum As Boolean, ByVal euA As Boolean) As Boolean
+    Public Function IsInside(ByVal node As ConnectorNodeBase, ByVal childResult As Boolean, ByVal useDisplay As Boolean) As Boolean
         Dim bEx As Boolean = False
         Dim gp As ContainerShape = Nothing
-        If TypeOf dr Is ImageObject Then
-            If CType(dr, ImageObject).IsAttached Then gp = CType(dr, ImageObject).Members
+        If TypeOf node Is ImageObject Then
+            If CType(node, ImageObject).IsAttached Then gp = CType(node, ImageObject).Members
         End If
         If gp Is Me Then
-            If qum Then
+            If childResult Then
                 ' 子最大の境界の場合は前も内部だと判定されてしまうため条件外す
                 bEx = True
             Else
@@ -780,20 +780,20 @@ Public Class ContainerShape
             End If
         Else
             Dim gx1, gy1, gx2, gy2 As Single
-            If euA Then
+            If useDisplay Then
                 gx1 = DisplayLeft
                 gy1 = DisplayTop
-                gx2 = dr.DisplayLeft
-                gy2 = dr.DisplayTop
+                gx2 = node.DisplayLeft
+                gy2 = node.DisplayTop
             Else
                 gx1 = Left
                 gy1 = Top
-                gx2 = dr.Left
-                gy2 = dr.Top
+                gx2 = node.Left
+                gy2 = node.Top
             End If
 
             Dim r0 As RectangleF = New RectangleF(gx1, gy1, Width, Height)
-            Dim r1 As RectangleF = New RectangleF(gx2, gy2, dr.Width, dr.Height)
+            Dim r1 As RectangleF = New RectangleF(gx2, gy2, node.Width, node.Height)
 
             bEx = r0.Contains(r1)
         End If
@@ -805,17 +805,17 @@ Public Class ContainerShape
     ''' True for the owner node, any direct child, or anything under a child's group, searched
     ''' depth-first. Every child must have a non-Nothing Members.
     ''' </summary>
-    Public Function IsDescendant(ByVal yd As ImageObject) As Boolean
+    Public Function IsDescendant(ByVal node As ImageObject) As Boolean
         Dim bEx As Boolean = False
-        If OwnerNode Is yd Then
+        If OwnerNode Is node Then
             bEx = True
         Else
-            For Each j0 As ImageObject In Children
-                If yd Is j0 Then
+            For Each child As ImageObject In Children
+                If node Is child Then
                     bEx = True
                     Exit For
                 End If
-                If j0.Members.IsDescendant(yd) Then
+                If child.Members.IsDescendant(node) Then
                     bEx = True
                     Exit For
                 End If
@@ -885,7 +885,7 @@ Public MustInherit Class Link
         DrawLink(pG, useDisplay)
     End Sub
 
-    Public MustOverride Sub DrawLink(ByVal p0 As System.Drawing.Graphics, ByVal useDisplay As Boolean)
+    Public MustOverride Sub DrawLink(ByVal g As System.Drawing.Graphics, ByVal useDisplay As Boolean)
 
     Public Overrides Function HitTest(ByVal pt As System.Drawing.PointF) As Boolean
         If FromNode.IsHidden Then Return False
@@ -894,12 +894,12 @@ Public MustInherit Class Link
         Return ShapeAt(pt)
     End Function
 
-    Public MustOverride Shadows Function ShapeAt(ByVal PtMia As System.Drawing.PointF) As Boolean
+    Public MustOverride Shadows Function ShapeAt(ByVal pt As System.Drawing.PointF) As Boolean
 
-    Public Function Connects(ByVal n0 As ConnectorNodeBase) As Boolean
+    Public Function Connects(ByVal node As ConnectorNodeBase) As Boolean
         Dim bEx As Boolean = False
-        If _fromNode Is n0 Then bEx = True
-        If _toNode Is n0 Then bEx = True
+        If _fromNode Is node Then bEx = True
+        If _toNode Is node Then bEx = True
         Return bEx
     End Function
 
@@ -986,60 +986,60 @@ Public MustInherit Class Link
     ''' <summary>
     ''' Same as the overload below, with the ratio discarded.
     ''' </summary>
-    Protected Function ComputeEdgeOffset(ByVal naK As ConnectorNodeBase, ByVal nc As ConnectorNodeBase, ByVal sis As AnchorSide) As Single
-        Dim brk As Single = 0
-        Return ComputeEdgeOffset(naK, nc, sis, brk)
+    Protected Function ComputeEdgeOffset(ByVal node As ConnectorNodeBase, ByVal other As ConnectorNodeBase, ByVal side As AnchorSide) As Single
+        Dim ratio As Single = 0
+        Return ComputeEdgeOffset(node, other, side, ratio)
     End Function
 
     ' Nodeの境界から直線を伸ばして、ncからnisに向かったものとの境界との座標を求める
-    Protected Function ComputeEdgeOffset(ByVal naK As ConnectorNodeBase, ByVal nc As ConnectorNodeBase, ByVal sis As AnchorSide, ByRef brk As Single) As Single
+    Protected Function ComputeEdgeOffset(ByVal node As ConnectorNodeBase, ByVal other As ConnectorNodeBase, ByVal side As AnchorSide, ByRef ratio As Single) As Single
         'デフォルトは求めず
         Dim rsl As Single
-        ' brk is where nc's center falls between naK's two diagonals, 0 on one and 1 on the other,
-        ' and is then mapped onto side sis. Example: naK 40 by 20 at (100, 50), nc at (110, 30),
-        ' Top: the diagonals cross y 30 at x 60 and 140, so brk = 50 / 80 = 0.625 and the result
-        ' is 80 + 40 * 0.625 = 105.
+        ' ratio is where other's center falls between node's two diagonals, 0 on one and 1 on the
+        ' other, and is then mapped onto the side. Example: node 40 by 20 at (100, 50), other at
+        ' (110, 30), Top: the diagonals cross y 30 at x 60 and 140, so ratio = 50 / 80 = 0.625 and
+        ' the result is 80 + 40 * 0.625 = 105.
         Dim ver As Single = 0
         Dim hoz As Single = 0
-        Select Case sis
+        Select Case side
             Case AnchorSide.Top '上辺
-                hoz = naK.ProjectX(Direction.Negative, nc.CenterY) - naK.ProjectX(Direction.Positive, nc.CenterY)
-                ver = nc.CenterX - naK.ProjectX(Direction.Positive, nc.CenterY)
-                ' hoz is 0 when the two diagonals meet at nc's coordinate, that is at naK's center
-                ' line. Then 0 is returned and brk keeps the caller's value.
+                hoz = node.ProjectX(Direction.Negative, other.CenterY) - node.ProjectX(Direction.Positive, other.CenterY)
+                ver = other.CenterX - node.ProjectX(Direction.Positive, other.CenterY)
+                ' hoz is 0 when the two diagonals meet at other's coordinate, that is at node's center
+                ' line. Then 0 is returned and ratio keeps the caller's value.
                 If hoz = 0 Then
                     '　例外処理
                     Return 0
                 End If
-                brk = CType(ver, Single) / CType(hoz, Single)
-                rsl = naK.Left + naK.Width * brk
+                ratio = CType(ver, Single) / CType(hoz, Single)
+                rsl = node.Left + node.Width * ratio
             Case AnchorSide.Right '右辺
-                hoz = naK.ProjectY(Direction.Positive, nc.CenterX) - naK.ProjectY(Direction.Negative, nc.CenterX)
-                ver = nc.CenterY - naK.ProjectY(Direction.Negative, nc.CenterX)
+                hoz = node.ProjectY(Direction.Positive, other.CenterX) - node.ProjectY(Direction.Negative, other.CenterX)
+                ver = other.CenterY - node.ProjectY(Direction.Negative, other.CenterX)
                 If hoz = 0 Then
                     '　例外処理
                     Return 0
                 End If
-                brk = CType(ver, Single) / CType(hoz, Single)
-                rsl = naK.Top + naK.Height * brk
+                ratio = CType(ver, Single) / CType(hoz, Single)
+                rsl = node.Top + node.Height * ratio
             Case AnchorSide.Bottom '下辺
-                hoz = naK.ProjectX(Direction.Positive, nc.CenterY) - naK.ProjectX(Direction.Negative, nc.CenterY)
-                ver = nc.CenterX - naK.ProjectX(Direction.Negative, nc.CenterY)
+                hoz = node.ProjectX(Direction.Positive, other.CenterY) - node.ProjectX(Direction.Negative, other.CenterY)
+                ver = other.CenterX - node.ProjectX(Direction.Negative, other.CenterY)
                 If hoz = 0 Then
                     '　例外処理
                     Return 0
                 End If
-                brk = CType(ver, Single) / CType(hoz, Single)
-                rsl = naK.Left + naK.Width * brk
+                ratio = CType(ver, Single) / CType(hoz, Single)
+                rsl = node.Left + node.Width * ratio
             Case AnchorSide.Left '左辺
-                hoz = naK.ProjectY(Direction.Negative, nc.CenterX) - naK.ProjectY(Direction.Positive, nc.CenterX)
-                ver = nc.CenterY - naK.ProjectY(Direction.Positive, nc.CenterX)
+                hoz = node.ProjectY(Direction.Negative, other.CenterX) - node.ProjectY(Direction.Positive, other.CenterX)
+                ver = other.CenterY - node.ProjectY(Direction.Positive, other.CenterX)
                 If hoz = 0 Then
                     '　例外処理
                     Return 0
                 End If
-                brk = CType(ver, Single) / CType(hoz, Single)
-                rsl = naK.Top + naK.Height * brk
+                ratio = CType(ver, Single) / CType(hoz, Single)
+                rsl = node.Top + node.Height * ratio
         End Select
 
         ' Any other side, including None, leaves rsl at 0.
@@ -1050,13 +1050,13 @@ Public MustInherit Class Link
     ''' The same two nodes in either order are equal.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        Dim msd As Link = TryCast(obj, Link)
-        If msd Is Nothing Then Return False
+        Dim other As Link = TryCast(obj, Link)
+        If other Is Nothing Then Return False
 
-        If FromNode Is msd.FromNode AndAlso _
-            ToNode Is msd.ToNode OrElse _
-            FromNode Is msd.ToNode AndAlso _
-            ToNode Is msd.FromNode Then
+        If FromNode Is other.FromNode AndAlso _
+            ToNode Is other.ToNode OrElse _
+            FromNode Is other.ToNode AndAlso _
+            ToNode Is other.FromNode Then
             Return True
         End If
         Return False
@@ -1071,19 +1071,19 @@ Public MustInherit Class Link
     End Function
 
     ''' <summary>
-    ''' lstとhsuを通る直線に対して、prjがどちら側にあるかを判定するメソッドです。
+    ''' lineStartとlineEndを通る直線に対して、pointがどちら側にあるかを判定するメソッドです。
     ''' </summary>
-    Public Shared Function IsBelowLine(ByVal prj As PointF, ByVal lst As PointF, ByVal hsu As PointF) As Boolean
+    Public Shared Function IsBelowLine(ByVal point As PointF, ByVal lineStart As PointF, ByVal lineEnd As PointF) As Boolean
         ' Points exactly on the line give False. Example: for the line through (0, 0) and (10,
-        ' 10), prj (5, 2) lies above it since 2 < 5, so the result is True.
+        ' 10), point (5, 2) lies above it since 2 < 5, so the result is True.
         Dim rsl As Boolean = False
 
-        Dim bkx As Single = hsu.X - lst.X
-        Dim bky As Single = hsu.Y - lst.Y
-        If bkx = 0.0F Then
-            ' hsuのx座標からlstのx座標を引いたらゼロだった場合、lst hsuは縦軸に沿って重なっている
-            ' その場合、prjがlstよりも左にあればtrue
-            If prj.X < lst.X Then
+        Dim dx As Single = lineEnd.X - lineStart.X
+        Dim dy As Single = lineEnd.Y - lineStart.Y
+        If dx = 0.0F Then
+            ' lineEndのx座標からlineStartのx座標を引いたらゼロだった場合、lineStart lineEndは縦軸に沿って重なっている
+            ' その場合、pointがlineStartよりも左にあればtrue
+            If point.X < lineStart.X Then
                 rsl = True
             Else
                 rsl = False
@@ -1092,13 +1092,13 @@ Public MustInherit Class Link
             Return rsl
         End If
 
-        Dim slp As Double = bky / bkx
-        ' bkx bkyからなるベクトルに対して
-        ' prjがどちら側にあるかで判定する
-        ' lstを通る傾きslpの直線を考える
+        Dim slope As Double = dy / dx
+        ' dx dyからなるベクトルに対して
+        ' pointがどちら側にあるかで判定する
+        ' lineStartを通る傾きslopeの直線を考える
         ' この座標系においてy軸は下向きがプラス（画面の特徴）だから
-        ' prjがこの直線より上にあればtrue
-        If prj.Y < slp * prj.X + lst.Y - slp * lst.X Then
+        ' pointがこの直線より上にあればtrue
+        If point.Y < slope * point.X + lineStart.Y - slope * lineStart.X Then
             rsl = True
         End If
 
@@ -1108,24 +1108,24 @@ Public MustInherit Class Link
     ''' <summary>
     ''' 境界の上下左右どの位置にあるかを返す
     ''' </summary>
-    Public Shared Function GetSide(ByVal naK As ConnectorNodeBase, ByVal nc As ConnectorNodeBase) As AnchorSide
-        ' Compares nc's center with naK's two diagonals at nc.CenterX. Above both is Top and below
-        ' both is Bottom; between them gives Right or Left. A center exactly on a diagonal goes to
-        ' the earlier branch. None remains only when every comparison fails, as with NaN from a
-        ' zero width.
+    Public Shared Function GetSide(ByVal node As ConnectorNodeBase, ByVal other As ConnectorNodeBase) As AnchorSide
+        ' Compares other's center with node's two diagonals at other.CenterX. Above both is Top
+        ' and below both is Bottom; between them gives Right or Left. A center exactly on a
+        ' diagonal goes to the earlier branch. None remains only when every comparison fails, as
+        ' with NaN from a zero width.
         Dim rsl As AnchorSide = AnchorSide.None
         ' 基本的に失敗のデフォルト
-        If nc.CenterY <= naK.ProjectY(Direction.Positive, nc.CenterX) _
-            AndAlso nc.CenterY <= naK.ProjectY(Direction.Negative, nc.CenterX) Then
+        If other.CenterY <= node.ProjectY(Direction.Positive, other.CenterX) _
+            AndAlso other.CenterY <= node.ProjectY(Direction.Negative, other.CenterX) Then
             rsl = AnchorSide.Top
-        ElseIf nc.CenterY <= naK.ProjectY(Direction.Positive, nc.CenterX) _
-            AndAlso nc.CenterY >= naK.ProjectY(Direction.Negative, nc.CenterX) Then
+        ElseIf other.CenterY <= node.ProjectY(Direction.Positive, other.CenterX) _
+            AndAlso other.CenterY >= node.ProjectY(Direction.Negative, other.CenterX) Then
             rsl = AnchorSide.Right
-        ElseIf nc.CenterY >= naK.ProjectY(Direction.Positive, nc.CenterX) _
-            AndAlso nc.CenterY >= naK.ProjectY(Direction.Negative, nc.CenterX) Then
+        ElseIf other.CenterY >= node.ProjectY(Direction.Positive, other.CenterX) _
+            AndAlso other.CenterY >= node.ProjectY(Direction.Negative, other.CenterX) Then
             rsl = AnchorSide.Bottom
-        ElseIf nc.CenterY >= naK.ProjectY(Direction.Positive, nc.CenterX) _
-            AndAlso nc.CenterY <= naK.ProjectY(Direction.Negative, nc.CenterX) Then
+        ElseIf other.CenterY >= node.ProjectY(Direction.Positive, other.CenterX) _
+            AndAlso other.CenterY <= node.ProjectY(Direction.Negative, other.CenterX) Then
             rsl = AnchorSide.Left
         End If
         Return rsl

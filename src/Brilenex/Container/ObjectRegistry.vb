@@ -394,32 +394,32 @@ Public Class ObjectRegistry
             Dim dic As New System.Collections.SortedList
             Dim doccnt As Integer = reader.ReadInt32()
             For j As Integer = 0 To doccnt - 1
-                Dim ItemId As String = reader.ReadString()
-                Dim doc_type As String = LabelNode.ParentName(ItemId)
-                Dim disp As String = reader.ReadString()
-                Dim filename As String = reader.ReadString()
-                Dim desc As String = reader.ReadString()
-                Dim IsDrawed As Boolean = reader.ReadBoolean()
-                Dim bmemo As String = reader.ReadString()
+                Dim caption As String = reader.ReadString()
+                Dim doc_type As String = LabelNode.ParentName(caption)
+                Dim label As String = reader.ReadString()
+                Dim displayLabel As String = reader.ReadString()
+                Dim subtitle As String = reader.ReadString()
+                Dim useLabel As Boolean = reader.ReadBoolean()
+                Dim labelText As String = reader.ReadString()
 
                 ' 新しいアイテムとして書き込み
-                Dim doc As LabelNode = Current.AddObject(doc_type, ItemId, disp, filename, desc, bmemo)
+                Dim doc As LabelNode = Current.AddObject(doc_type, caption, label, displayLabel, subtitle, labelText)
                 ' Objects are re-added with their stored IDs through the overload that does not
                 ' renumber.
-                doc.UseLabel = IsDrawed
+                doc.UseLabel = useLabel
             Next
         Next
 
-        Dim obj_li_cnt As Integer = reader.ReadInt32()
-        For c As Integer = 0 To obj_li_cnt - 1
-            Dim ot As String = reader.ReadString()
-            Dim njp As String = reader.ReadString()
-            Dim ajp As String = reader.ReadString()
+        Dim typeCount As Integer = reader.ReadInt32()
+        For c As Integer = 0 To typeCount - 1
+            Dim typeName As String = reader.ReadString()
+            Dim currentName As String = reader.ReadString()
+            Dim currentText As String = reader.ReadString()
 
             ' A type name not in ObjectTypes gives Nothing here, and the assignments below throw.
-            Dim li As SymbolImageData = CType(ObjectTypes(ot), SymbolImageData)
-            li._currentName = njp
-            li._currentText = ajp
+            Dim symbol As SymbolImageData = CType(ObjectTypes(typeName), SymbolImageData)
+            symbol._currentName = currentName
+            symbol._currentText = currentText
         Next
     End Sub
     Public Shared Function GetImageIndex(ByVal d As ImageObject) As Integer
