@@ -39,11 +39,11 @@ Namespace App.Commands
         Public Sub CenterOn(ByVal n As ConnectorNodeBase)
             MainForm.Instance.CurrentView.Transform.Reset()
 
-            Dim centerX As Single = -1 * (n.CenterX - MainForm.Instance.CanvasWidth / MainForm.Instance.CurrentView.Zoom / 2)
-            Dim centerY As Single = -1 * (n.CenterY - MainForm.Instance.CanvasHeight / MainForm.Instance.CurrentView.Zoom / 2)
+            Dim translateX As Single = -1 * (n.CenterX - MainForm.Instance.CanvasWidth / MainForm.Instance.CurrentView.Zoom / 2)
+            Dim translateY As Single = -1 * (n.CenterY - MainForm.Instance.CanvasHeight / MainForm.Instance.CurrentView.Zoom / 2)
 
             MainForm.Instance.CurrentView.Transform.Scale(MainForm.Instance.CurrentView.Zoom, MainForm.Instance.CurrentView.Zoom)
-            MainForm.Instance.CurrentView.Transform.Translate(Fix(centerX), Fix(centerY))
+            MainForm.Instance.CurrentView.Transform.Translate(Fix(translateX), Fix(translateY))
 
             ' Both buffers get the same transform, so the back buffer and overlay stay aligned.
             MainForm.Instance.BackBufferGraphicsProperty.Transform = MainForm.Instance.CurrentView.Transform
