@@ -141,7 +141,7 @@ Namespace App.Commands
                 Next
 
                 For i As Integer = MainForm.Instance.HitNodes.Count - 1 To 0 Step -1
-                    CType(CType(MainForm.Instance.HitNodes(i), ConnectorNodeBase), DiagramElement).Paint(MainForm.Instance.BackBufferGraphicsProperty, False)
+                    CType(MainForm.Instance.HitNodes(i), DiagramElement).Paint(MainForm.Instance.BackBufferGraphicsProperty, False)
                 Next
 
                 g.DrawImage(MainForm.Instance.BackBufferProperty, 0.0F, 0.0F, MainForm.Instance.ViewBounds, GraphicsUnit.Pixel)
@@ -154,7 +154,7 @@ Namespace App.Commands
 
                 Dim selected As ArrayList = MainForm.Instance.CurrentView.SelectedItems
                 For i As Integer = selected.Count - 1 To 0 Step -1
-                    CType(CType(selected(i), ConnectorNodeBase), DiagramElement).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
+                    CType(selected(i), DiagramElement).Paint(MainForm.Instance.OverlayGraphicsProperty, True)
                 Next
 
                 g.DrawImage(MainForm.Instance.BackBufferProperty, 0.0F, 0.0F, MainForm.Instance.ViewBounds, GraphicsUnit.Pixel)

@@ -65,15 +65,15 @@ Namespace App.Commands
 
         Private Sub button1_Click(sender As System.Object, e As System.EventArgs)
 
-            Dim size As Integer
-            If Not Integer.TryParse(txtWidth.Text, size) OrElse Not Integer.TryParse(txtHeight.Text, size) Then
+            Dim newWidth, newHeight As Integer
+            If Not Integer.TryParse(txtWidth.Text, newWidth) OrElse Not Integer.TryParse(txtHeight.Text, newHeight) Then
                 MessageBox.Show("幅と高さには数値を入力してください。", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return
             End If
 
             ' UndoManager.Execute only records the command, so it is applied here first.
             If _DialogType = ViewEditMode.Create Then
-                Dim addView As UndoableCommand = New CreateViewCommand(txtViewName.Text, Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text))
+                Dim addView As UndoableCommand = New CreateViewCommand(txtViewName.Text, newWidth, newHeight)
                 addView.Execute()
 
                 UndoManager.Execute(addView)
@@ -84,8 +84,8 @@ Namespace App.Commands
 
                 ' The new size is set first so Bounds can test it; it is put back if any expanded
                 ' non-link item falls outside.
-                _EditView.Width = Integer.Parse(txtWidth.Text)
-                _EditView.Height = Integer.Parse(txtHeight.Text)
+                _EditView.Width = newWidth
+                _EditView.Height = newHeight
 
                 For Each node As ConnectorNodeBase In _EditView.Ports
                     If node.Enabled AndAlso Not TypeOf node Is LabelShape Then
@@ -110,7 +110,7 @@ Namespace App.Commands
                 ' _EditView.
                 _EditView.Title = txtViewName.Text
 
-                Dim command As ViewEditCommand = New ViewEditCommand(Integer.Parse(txtWidth.Text), Integer.Parse(txtHeight.Text), oldWidth, oldHeight, txtViewName.Text, oldName)
+                Dim command As ViewEditCommand = New ViewEditCommand(newWidth, newHeight, oldWidth, oldHeight, txtViewName.Text, oldName)
 
                 UndoManager.Execute(command)
                 MainForm.Instance.RefreshViewCombo()
